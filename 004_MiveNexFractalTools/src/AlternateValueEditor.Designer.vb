@@ -1,0 +1,143 @@
+Namespace MiveNex.FractalTools
+Partial Class AlternateValueEditor
+    Inherits System.Windows.Forms.UserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+        HandleDispose()
+    End Sub
+
+    Friend WithEvents gbMain As System.Windows.Forms.GroupBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents fdv As AlternateValueControl
+    Friend WithEvents cboAlternateValue As System.Windows.Forms.ComboBox
+    Friend WithEvents lblInSync As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cmdSynchronize As System.Windows.Forms.Button
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.gbMain = New System.Windows.Forms.GroupBox
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.cmdSynchronize = New System.Windows.Forms.Button
+        Me.lblInSync = New System.Windows.Forms.Label
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.Label10 = New System.Windows.Forms.Label
+        Me.cboAlternateValue = New System.Windows.Forms.ComboBox
+        Me.fdv = New AlternateValueControl
+        Me.gbMain.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'gbMain
+        '
+        Me.gbMain.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.gbMain.Controls.Add(Me.Label2)
+        Me.gbMain.Controls.Add(Me.cmdSynchronize)
+        Me.gbMain.Controls.Add(Me.lblInSync)
+        Me.gbMain.Controls.Add(Me.Label1)
+        Me.gbMain.Controls.Add(Me.Label10)
+        Me.gbMain.Controls.Add(Me.cboAlternateValue)
+        Me.gbMain.Location = New System.Drawing.Point(0, 0)
+        Me.gbMain.Name = "gbMain"
+        Me.gbMain.Size = New System.Drawing.Size(576, 96)
+        Me.gbMain.TabIndex = 0
+        Me.gbMain.TabStop = False
+        Me.gbMain.Text = "Fractal Data Value"
+        '
+        'Label2
+        '
+        Me.Label2.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Label2.AutoEllipsis = True
+        Me.Label2.Location = New System.Drawing.Point(352, 56)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(216, 21)
+        Me.Label2.TabIndex = 101
+        Me.Label2.Text = "Reset from saved instructions"
+        Me.Label2.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'cmdSynchronize
+        '
+        Me.cmdSynchronize.Location = New System.Drawing.Point(216, 56)
+        Me.cmdSynchronize.Name = "cmdSynchronize"
+        Me.cmdSynchronize.Size = New System.Drawing.Size(128, 24)
+        Me.cmdSynchronize.TabIndex = 1
+        Me.cmdSynchronize.Text = "Synchronize"
+        '
+        'lblInSync
+        '
+        Me.lblInSync.Location = New System.Drawing.Point(168, 56)
+        Me.lblInSync.Name = "lblInSync"
+        Me.lblInSync.Size = New System.Drawing.Size(40, 21)
+        Me.lblInSync.TabIndex = 2
+        Me.lblInSync.Text = "No"
+        Me.lblInSync.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'Label1
+        '
+        Me.Label1.AutoEllipsis = True
+        Me.Label1.Location = New System.Drawing.Point(8, 56)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(152, 21)
+        Me.Label1.TabIndex = 98
+        Me.Label1.Text = "In Sync:"
+        Me.Label1.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        '
+        'Label10
+        '
+        Me.Label10.AutoEllipsis = True
+        Me.Label10.Location = New System.Drawing.Point(8, 24)
+        Me.Label10.Name = "Label10"
+        Me.Label10.Size = New System.Drawing.Size(152, 21)
+        Me.Label10.TabIndex = 94
+        Me.Label10.Text = "Based On:"
+        Me.Label10.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        '
+        'cboAlternateValue
+        '
+        Me.cboAlternateValue.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cboAlternateValue.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboAlternateValue.Location = New System.Drawing.Point(168, 24)
+        Me.cboAlternateValue.MaxDropDownItems = 24
+        Me.cboAlternateValue.Name = "cboAlternateValue"
+        Me.cboAlternateValue.Size = New System.Drawing.Size(400, 21)
+        Me.cboAlternateValue.TabIndex = 0
+        '
+        'fdv
+        '
+        Me.fdv.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.fdv.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.fdv.Location = New System.Drawing.Point(0, 104)
+        Me.fdv.Name = "fdv"
+        Me.fdv.Size = New System.Drawing.Size(576, 283)
+        Me.fdv.TabIndex = 1
+        '
+        'AlternateValueEditor
+        '
+        Me.Controls.Add(Me.fdv)
+        Me.Controls.Add(Me.gbMain)
+        Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Name = "AlternateValueEditor"
+        Me.Size = New System.Drawing.Size(576, 394)
+        Me.gbMain.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,1026 @@
+Option Explicit On 
+Option Strict On
+Option Infer Off
+Imports MiveNex.Geometry
+Imports MiveNex.ImageTools
+Imports MiveNex.MathTools
+Imports MiveNex.Utilities
+Imports MiveNex.Utilities.XMLTools
+Imports MiveNex.Interfaces
+
+Namespace MiveNex.FractalTools
+''' <summary>
+''' Settings that reduce several orbit-trap samples of one pixel to a single value and pick the
+''' sample that carries it.
+''' </summary>
+Public Class OrbitTrapValueBlend
+    Public Enum BlendType
+        'value based
+        Minimum
+        Sum
+        Product
+
+
+        'harmonic to arithmetic 
+        PowerMeanNeg2
+        PowerMeanNeg1
+        PowerMean0
+        PowerMean1
+        PowerMean2
+
+        'contraharmonic->
+        LehmerMeanNeg2
+        LehmerMeanNeg1
+        LehmerMean0
+        LehmerMean1
+        LehmerMean2
+
+
+        GeneralizedMean1
+        GeneralizedMean2
+        GeneralizedMean3
+        GeneralizedMean4
+        GeneralizedMean5
+        GeneralizedMean6
+        GeneralizedMean7
+        GeneralizedMean8
+        GeneralizedMean9
+        GeneralizedMean10
+        GeneralizedMean11
+        GeneralizedMean12
+        GeneralizedMean13
+        GeneralizedMean14
+
+
+        'second moment
+        Variance
+    End Enum
+    Public Enum BlendSampleMap
+        MinimumValue
+        MaximumValue
+        MinimumDelta
+        MaximumDelta
+    End Enum
+
+    Private Const Default_Blend As BlendType = BlendType.Minimum
+    Private Const Default_BlendSampleMapping As BlendSampleMap = BlendSampleMap.MinimumValue
+    Private Const Default_BlendArgR As Single = 1.0!
+    Private Const Default_BlendAbs As Boolean = False
+
+    ''' <summary>
+    ''' Holds one entry per BlendType member in declaration order, 28 in all. Adding, removing or
+    ''' reordering a member needs the same change here. The same array instance is returned on every
+    ''' call, so a caller that writes into it changes it for all later callers.
+    ''' </summary>
+    Public Shared Function BlendTypeDescriptors() As String()
+        'ensure this is usable from outside the class (editor)
+        Static descriptors As String()
+        If descriptors Is Nothing Then
+            descriptors = New String() {
+                            "Minimum", _
+                            "Sum", _
+                            "Product", _
+                            "Power Mean: -2", _
+                            "Power Mean: -1 (Harmonic Mean)", _
+                            "Power Mean: 0 (Geometric Mean)", _
+                            "Power Mean: 1 (Arithmetic Mean)", _
+                            "Power Mean: 2 (Quadratic Mean)", _
+                            "Lehmer Mean: -2", _
+                            "Lehmer Mean: -1", _
+                            "Lehmer Mean: 0 (Harmonic Mean)", _
+                            "Lehmer Mean: 1 (Arithmetic Mean)", _
+                            "Lehmer Mean: 2 (ContraHarmonic Mean)", _
+                            "Generalized Mean: f(x)=(x+R)/(x-R)", _
+                            "Generalized Mean: f(x)=(R-x)/(x+R)", _
+                            "Generalized Mean: f(x)=1/(R+x)+1/(R-x)", _
+                            "Generalized Mean: f(x)= x/(R+x)-x/(R-x)", _
+                            "Generalized Mean: f(x)=Sin(R*x)", _
+                            "Generalized Mean: f(x)=Cos(R*x)", _
+                            "Generalized Mean: f(x)=Tan(R*x)", _
+                            "Generalized Mean: f(x)=Cot(R*x)", _
+                            "Generalized Mean: f(x)=Sec(R*x)", _
+                            "Generalized Mean: f(x)=Csc(R*x)", _
+                            "Generalized Mean: f(x)=Sinh(x)", _
+                            "Generalized Mean: f(x)=Csch(x)", _
+                            "Generalized Mean: f(x)=Log(x)", _
+                            "Generalized Mean: f(x)=Exp(x)", _
+                            "Variance"}
+        End If
+        Return descriptors
+    End Function
+    ''' <summary>
+    ''' Holds one entry per BlendSampleMap member in declaration order, and the same instance is
+    ''' shared by every caller.
+    ''' </summary>
+    Public Shared Function BlendSampleMapDescriptors() As String()
+        'ensure this is usable from outside the class (editor)
+        Static descriptors As String()
+        If descriptors Is Nothing Then
+            descriptors = New String() {"Minimum Value", "Maximum Value", "Minimum Delta", "Maximum Delta"}
+        End If
+        Return descriptors
+    End Function
+
+
+    Public Blend As BlendType = Default_Blend
+    Public BlendSampleMapping As BlendSampleMap = Default_BlendSampleMapping
+    Public BlendArgR As Single = Default_BlendArgR
+    Public BlendAbs As Boolean = Default_BlendAbs
+    Public Const ElementName As String = "OrbitTrapValueBlend"
+
+    Private m_Fractal As Fractal
+
+    ''' <summary>
+    ''' Attribute names must match those written by Save, or saved settings stop loading. Any other
+    ''' element throws.
+    ''' </summary>
+    Friend Sub Load(ByVal xtr As XmlTextReaderEx)
+        If xtr.IsElement(ElementName) Then
+            Me.Blend = CType(xtr.LoadAttribute("Blend", GetType(BlendType), CObj(BlendType.Minimum)), BlendType)
+            Me.BlendSampleMapping = CType(xtr.LoadAttribute("BlendSampleMapping", GetType(BlendSampleMap), CObj(BlendSampleMap.MinimumValue)), BlendSampleMap)
+
+            Me.BlendArgR = xtr.LoadAttribute("BlendArgR", Default_BlendArgR)
+            Me.BlendAbs = xtr.LoadAttribute("BlendAbs", Default_BlendAbs)
+        Else
+            Throw New System.Exception("bad file format")
+        End If
+    End Sub
+    Friend Sub Save(ByVal xtw As XmlTextWriterEx)
+        xtw.WriteStartElement(ElementName)
+        xtw.SaveAttribute("Blend", CType(Me.Blend, System.Enum).ToString, CType(Default_Blend, System.Enum).ToString)
+        xtw.SaveAttribute("BlendSampleMapping", CType(Me.BlendSampleMapping, System.Enum).ToString, CType(Default_BlendSampleMapping, System.Enum).ToString)
+
+        xtw.SaveAttribute("BlendArgR", Me.BlendArgR, Default_BlendArgR)
+        xtw.SaveAttribute("BlendAbs", Me.BlendAbs, Default_BlendAbs)
+
+        xtw.WriteEndElement()
+    End Sub
+    ''' <summary>
+    ''' Copy, Equals and Clone cover the four settings only. The fractal set by Solidify is neither
+    ''' copied nor compared.
+    ''' </summary>
+    Public Sub Copy(ByVal source As OrbitTrapValueBlend)
+        Me.Blend = source.Blend
+        Me.BlendSampleMapping = source.BlendSampleMapping
+
+        Me.BlendArgR = source.BlendArgR
+        Me.BlendAbs = source.BlendAbs
+    End Sub
+    ''' <summary>
+    ''' BlendArgR is compared exactly as a Single.
+    ''' </summary>
+    Public Overloads Function Equals(ByVal target As OrbitTrapValueBlend) As Boolean
+        If Me.Blend <> target.Blend OrElse
+            Me.BlendSampleMapping <> target.BlendSampleMapping OrElse
+            Me.BlendArgR <> target.BlendArgR OrElse
+            Me.BlendAbs <> target.BlendAbs Then
+
+            Return False
+        End If
+
+        Return True
+    End Function
+    Public Function Clone() As OrbitTrapValueBlend
+        Dim target As New OrbitTrapValueBlend
+        target.Copy(Me)
+        Return target
+    End Function
+    Public Sub Solidify(ByVal f As Fractal)
+        m_Fractal = f
+    End Sub
+
+    ''' <summary>
+    ''' Blends TrapValue over the first count samples, writes the blended value into the chosen
+    ''' sample and returns that sample's index; the other samples keep their own values. count must
+    ''' not exceed trapped.Length. An infinite sample or a zero denominator in a generalized mean
+    ''' gives Single.MaxValue. A zero sample in the reciprocal power and Lehmer means gives 0.
+    ''' </summary>
+    Public Function Apply(ByVal trapped As SamplePoint(), ByVal count As Integer) As Integer
+
+        'a zero value gives "NaN" results
+        Dim FailNonZero As Boolean
+        Dim bErr As Boolean
+
+        Dim result As Integer = 0
+
+        Dim i As Integer
+        Dim sibv As Double, mulv As Double = 1.0
+        Dim lehnum As Double, lehden As Double
+        Dim bestmin As Double = Single.MaxValue, bestmax As Double = 0.0
+        Dim caval As Double = Single.MaxValue, caf As Double
+        Dim mean As Double
+        Dim innert As Double
+        Dim argr As Double
+        Dim abv As Double
+
+        ' Variance needs the mean before the deviations can be summed, so it takes an extra pass
+        ' with the same BlendAbs folding as the main loop.
+        If Me.Blend = BlendType.Variance Then
+            For i = 0 To count - 1
+                If Single.IsInfinity(trapped(i).TrapValue) Then
+                    bErr = True
+                    Exit For
+                End If
+                innert = trapped(i).TrapValue
+
+                If Me.BlendAbs AndAlso innert < 0 Then
+                    innert = -innert
+                End If
+                sibv += innert
+            Next i
+
+            ' If an infinite sample stopped that pass, the main loop stops on the same sample and
+            ' reports Single.MaxValue, so this zero mean never reaches a result.
+            If bErr Then
+                mean = 0
+            Else
+                mean = CType(sibv / count, Double)
+            End If
+
+            ' Both are reused by the main loop, which must start from zero.
+            bErr = False
+            sibv = 0.0
+        End If
+
+
+        ' Every Exit For in this loop also stops the per-sample mapping above the blend, so result
+        ' only considers samples before the failing one.
+        For i = 0 To count - 1
+            If Single.IsInfinity(trapped(i).TrapValue) Then
+                FailNonZero = True
+                Exit For
+            End If
+            innert = trapped(i).TrapValue
+
+            If Me.BlendAbs AndAlso innert < 0 Then
+                innert = -innert
+            End If
+
+            'do per sample
+            Select Case Me.BlendSampleMapping
+                ' Selection is by magnitude, and the strict comparison keeps the first of equal
+                ' samples. bestmin starts at Single.MaxValue and result at 0, so sample 0 is
+                ' returned when no magnitude is smaller.
+                Case BlendSampleMap.MinimumValue
+                    If innert < 0.0 Then
+                        abv = -innert
+                    Else
+                        abv = innert
+                    End If
+
+                    If abv < bestmin Then
+                        bestmin = abv
+                        result = i
+                    End If
+                Case BlendSampleMap.MaximumValue
+                    If innert < 0.0 Then
+                        abv = -innert
+                    Else
+                        abv = innert
+                    End If
+
+                    ' bestmax starts at 0, so when every sample is zero, sample 0 is chosen.
+                    If abv > bestmax Then
+                        bestmax = abv
+                        result = i
+                    End If
+            End Select
+
+            'accumulate orbit value
+            Select Case Me.Blend
+                Case BlendType.Minimum
+                    ' Keeps the signed value with the smallest magnitude, starting from
+                    ' Single.MaxValue. For -1 and 2 it gives -1.
+                    If Math.Abs(innert) < Math.Abs(caval) Then
+                        caval = innert
+                    End If
+                Case BlendType.Sum
+                    sibv += innert
+                Case BlendType.Product
+                    mulv *= innert
+
+                Case BlendType.PowerMean0
+                    mulv *= innert
+                Case BlendType.PowerMean1
+                    sibv += innert
+                ' Squares keep the sign of their sample, and normalization roots the magnitude and
+                ' restores the sign. For 1 and -3: 1 - 9 = -8, then -sqrt(8 / 2) = -2.
+                Case BlendType.PowerMean2
+                    Dim sgn As Double
+                    If innert < 0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    sibv += sgn * innert * innert
+
+                Case BlendType.PowerMeanNeg1
+                    If innert = 0 Then
+                        bErr = True
+                        Exit For
+                    End If
+                    sibv += 1.0 / innert
+
+                Case BlendType.PowerMeanNeg2
+                    If innert = 0 Then
+                        bErr = True
+                        Exit For
+                    End If
+
+                    Dim sgn As Double
+                    If innert < 0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    sibv += sgn / (innert * innert)
+
+                ' A Lehmer mean of order p divides the sum of x^p by the sum of x^(p-1). Here p =
+                ' 0, so the numerator counts samples and the denominator sums reciprocals.
+                Case BlendType.LehmerMean0
+                    If innert = 0 Then
+                        bErr = True
+                        Exit For
+                    End If
+                    lehnum += 1.0
+                    lehden += 1.0 / innert
+
+                Case BlendType.LehmerMean1
+                    'no zero error
+                    lehnum += innert
+                    lehden += 1.0
+
+                ' Order 2: signed squares over the plain sum. For 1 and 3: (1 + 9) / 4 = 2.5.
+                Case BlendType.LehmerMean2
+                    Dim sgn As Double
+                    If innert < 0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    lehnum += sgn * innert * innert
+                    lehden += innert
+
+                Case BlendType.LehmerMeanNeg1
+                    If innert = 0 Then
+                        bErr = True
+                        Exit For
+                    End If
+
+                    Dim sgn As Double
+                    If innert < 0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    lehnum += 1.0 / innert
+                    lehden += sgn / (innert * innert)
+
+                ' Order -2: signed x^-2 over x^-3.
+                Case BlendType.LehmerMeanNeg2
+                    If innert = 0 Then
+                        bErr = True
+                        Exit For
+                    End If
+
+                    Dim sgn As Double
+                    If innert < 0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+
+                    caf = innert * innert
+                    lehnum += sgn / caf
+                    lehden += 1.0 / (innert * caf)
+
+                ' Each generalized mean applies f to every sample, averages, and maps the average
+                ' back through an inverse of f at normalization. Zero denominators in this group
+                ' set FailNonZero, not bErr.
+                Case BlendType.GeneralizedMean1
+                    argr = innert - Me.BlendArgR
+                    If argr = 0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += (innert + Me.BlendArgR) / argr
+
+                Case BlendType.GeneralizedMean2
+                    caf = innert + Me.BlendArgR
+                    If caf = 0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += (BlendArgR - innert) / caf
+
+                Case BlendType.GeneralizedMean3
+                    caf = Me.BlendArgR + innert
+                    Dim caval2 As Double = Me.BlendArgR - innert
+
+                    If caf = 0 OrElse caval2 = 0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += 1.0 / caf + 1.0 / caval2
+
+                Case BlendType.GeneralizedMean4
+                    caf = Me.BlendArgR + innert
+                    Dim caval2 As Double = Me.BlendArgR - innert
+
+                    If caf = 0 OrElse caval2 = 0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += innert / caf + innert / caval2
+
+                Case BlendType.GeneralizedMean5
+                    sibv += Math.Sin(innert * Me.BlendArgR)
+                Case BlendType.GeneralizedMean6
+                    sibv += Math.Cos(innert * Me.BlendArgR)
+                Case BlendType.GeneralizedMean7
+                    Dim TanVal As Double = Math.Tan(innert * Me.BlendArgR)
+                    If Double.IsInfinity(TanVal) Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+                    sibv += TanVal
+
+                Case BlendType.GeneralizedMean8
+                    Dim TanVal As Double = Math.Tan(innert * Me.BlendArgR)
+
+                    If TanVal = 0.0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += 1.0 / TanVal
+
+                Case BlendType.GeneralizedMean9
+                    Dim CosVal As Double = Math.Cos(innert * Me.BlendArgR)
+
+                    If CosVal = 0.0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += 1.0 / CosVal
+
+                Case BlendType.GeneralizedMean10
+                    Dim SinVal As Double = Math.Sin(innert * Me.BlendArgR)
+
+                    If SinVal = 0.0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += 1.0 / SinVal
+
+                Case BlendType.GeneralizedMean11
+                    sibv += Math.Sinh(innert)
+                Case BlendType.GeneralizedMean12
+                    Dim SinhVal As Double = Math.Sinh(innert)
+
+                    If SinhVal = 0.0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += 1.0 / SinhVal
+
+                Case BlendType.GeneralizedMean13
+                    ' Log of a zero magnitude has no finite value, so a zero sample fails here.
+                    If innert = 0 Then
+                        FailNonZero = True
+                        Exit For
+                    End If
+
+                    sibv += Math.Log(Math.Abs(innert))
+                Case BlendType.GeneralizedMean14
+                    sibv += Math.Exp(innert)
+
+                Case BlendType.Variance
+                    caf = innert - mean
+                    sibv += caf * caf
+            End Select
+        Next i
+
+        'do normalization
+        If FailNonZero Then
+            innert = Single.MaxValue
+        ElseIf bErr Then
+            innert = 0
+        Else
+            Select Case Me.Blend
+                Case BlendType.Minimum
+                    innert = caval
+                Case BlendType.Sum
+                    innert = sibv
+                Case BlendType.Product
+                    innert = mulv
+
+                ' Roots the product's magnitude and restores its sign. For 2 and 8: sqrt(16) = 4.
+                ' For -2 and 8: -4.
+                Case BlendType.PowerMean0
+                    Dim sgn As Double
+
+                    If mulv < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+
+                    'questionable - may disable and return NaN
+                    innert = sgn * Math.Pow(Math.Abs(mulv), 1.0 / count)
+
+                Case BlendType.PowerMean1
+                    innert = sibv / count
+
+                Case BlendType.PowerMean2
+                    Dim sgn As Double
+
+                    If sibv < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+
+                    innert = sgn * Math.Sqrt(Math.Abs(sibv) / count)
+
+                ' Harmonic mean: count over the sum of reciprocals. For 1 and 3: 2 / (4/3) = 1.5.
+                Case BlendType.PowerMeanNeg1
+                    innert = count / sibv
+
+                ' Signed reciprocal squares. For 1 and 2: 1 + 0.25 = 1.25, then sqrt(2 / 1.25) ≈
+                ' 1.265.
+                Case BlendType.PowerMeanNeg2
+                    Dim sgn As Double
+
+                    If sibv < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+
+                    innert = sgn * Math.Sqrt(count / Math.Abs(sibv))
+
+                Case BlendType.LehmerMean0, _
+                BlendType.LehmerMean1, _
+                BlendType.LehmerMean2, _
+                BlendType.LehmerMeanNeg1, _
+                BlendType.LehmerMeanNeg2
+
+                    ' The denominator can sum to zero without any zero sample, for example 1 and
+                    ' -1 under order 2.
+                    If lehden = 0.0 Then
+                        'see powermean if max error not desired
+                        '       does appear to help some though
+                        innert = Double.MaxValue
+                    Else
+                        innert = lehnum / lehden
+                    End If
+
+                ' Inverse of f(x) = (x+R)/(x-R) is x = R(y+1)/(y-1). With R = 1 and samples 2 and
+                ' 3, f gives 3 and 2, y = 2.5, and the result is 3.5 / 1.5 ≈ 2.33. An average of
+                ' exactly 1 gives Double.MaxValue.
+                Case BlendType.GeneralizedMean1
+                    innert = sibv / count
+                    Dim caval2 As Double = innert - 1.0
+                    If caval2 = 0 Then
+                        innert = Double.MaxValue
+                    Else
+                        innert = (innert + 1.0) / caval2 * Me.BlendArgR
+                    End If
+
+                ' Inverse of (R-x)/(x+R) is x = R(1-y)/(1+y).
+                Case BlendType.GeneralizedMean2
+                    innert = sibv / count
+                    Dim caval2 As Double = innert + 1.0
+                    If caval2 = 0 Then
+                        innert = Double.MaxValue
+                    Else
+                        innert = (1.0 - innert) / caval2 * Me.BlendArgR
+                    End If
+
+                ' Solves y = 2R/(R²-x²) for x. The square root makes this result never negative.
+                Case BlendType.GeneralizedMean3
+                    innert = sibv / count
+                    If innert = 0 Then
+                        innert = Double.MaxValue
+                    Else
+                        innert = Math.Sqrt(Math.Abs(BlendArgR * (BlendArgR - 2.0 / innert)))
+                    End If
+
+                ' When the average is 0, innert stays 0.
+                Case BlendType.GeneralizedMean4
+                    innert = sibv / count
+                    If innert <> 0 Then
+                        Dim caval2 As Double = 1.0 - 2.0 / innert
+                        If caval2 = 0 Then
+                            innert = Double.MaxValue
+                        Else
+                            innert = Math.Sqrt(Math.Abs(BlendArgR * BlendArgR / caval2))
+                        End If
+                    End If
+
+                Case BlendType.GeneralizedMean5
+                    innert = sibv / count
+                    innert = Math.Asin(innert) / BlendArgR
+
+                Case BlendType.GeneralizedMean6
+                    innert = sibv / count
+                    innert = Math.Acos(innert)
+                    innert -= Math.PI / 2.0
+                    innert /= BlendArgR
+
+                Case BlendType.GeneralizedMean7
+                    innert = sibv / count
+                    innert = Math.Atan(innert) / BlendArgR
+
+                Case BlendType.GeneralizedMean8
+                    innert = sibv / count
+                    innert = Math.PI / 2.0 - Math.Atan(innert)
+                    innert -= Math.PI / 2.0
+                    innert /= BlendArgR
+
+                Case BlendType.GeneralizedMean9
+                    Dim sgn As Double
+
+                    innert = sibv / count
+                    If innert < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    innert = Math.PI / 2.0 - Math.Atan(sgn / Math.Sqrt(innert * innert - 1.0))
+                    innert -= Math.PI / 2.0
+                    innert /= BlendArgR
+
+                Case BlendType.GeneralizedMean10
+                    Dim sgn As Double
+
+                    innert = sibv / count
+                    If innert < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+                    innert = Math.Atan(sgn / Math.Sqrt(innert * innert - 1.0)) / BlendArgR
+
+                ' Inverse hyperbolic sine, written as log(y + sqrt(y²+1)).
+                Case BlendType.GeneralizedMean11
+                    innert = sibv / count
+                    innert = Math.Log(innert + Math.Sqrt(innert * innert + 1.0))
+
+                ' Inverse hyperbolic cosecant. The sign picks the branch, so a negative average
+                ' gives a negative result.
+                Case BlendType.GeneralizedMean12
+                    Dim sgn As Double
+
+                    innert = sibv / count
+                    If innert < 0.0 Then
+                        sgn = -1.0
+                    Else
+                        sgn = 1.0
+                    End If
+
+                    innert = Math.Log((sgn * Math.Sqrt(innert * innert + 1.0) + 1.0) / innert)
+
+                ' With f the log of the magnitude, this is the geometric mean of magnitudes and is
+                ' never negative. For 2 and 8: exp((ln 2 + ln 8) / 2) = 4.
+                Case BlendType.GeneralizedMean13
+                    innert = sibv / count
+                    innert = Math.Exp(innert)
+
+                Case BlendType.GeneralizedMean14
+                    innert = sibv / count
+                    innert = Math.Log(innert)
+
+                ' Population variance divides by count. For 1 and 3: mean 2, (1 + 1) / 2 = 1.
+                Case BlendType.Variance
+                    innert = CType(sibv / count, Double)
+            End Select
+        End If
+
+        'sample mapping pass
+        Select Case Me.BlendSampleMapping
+            ' Delta mappings pick by the distance between the blended value and each raw
+            ' TrapValue; BlendAbs is not applied here. The first loop leaves bestmin and bestmax
+            ' untouched under a delta mapping, so they still hold their start values. When
+            ' FailNonZero is set the scan is skipped and sample 0 is used. After bErr the scan
+            ' runs against 0.
+            Case BlendSampleMap.MinimumDelta
+                If Not FailNonZero Then
+                    For i = 0 To count - 1
+                        abv = CType(innert - trapped(i).TrapValue, Double)
+
+                        If abv < 0 Then
+                            abv = -abv
+                        End If
+
+                        If abv < bestmin Then
+                            bestmin = abv
+                            result = i
+                        End If
+                    Next i
+                End If
+
+            ' bestmax starts at 0, so if every sample equals the blended value, sample 0 is kept.
+            Case BlendSampleMap.MaximumDelta
+                If Not FailNonZero Then
+                    For i = 0 To count - 1
+                        abv = CType(innert - trapped(i).TrapValue, Double)
+
+                        If abv < 0 Then
+                            abv = -abv
+                        End If
+
+                        If abv > bestmax Then
+                            bestmax = abv
+                            result = i
+                        End If
+                    Next i
+                End If
+        End Select
+
+        'output 
+
+        trapped(result).TrapValue = CType(innert, Single)
+
+        Return result
+    End Function
+
+End Class
+''' <summary>
+''' Orbit trap made of Curves oscillator curves, whose offsets are spread from CurveK0 to CurveK1.
+''' PointStep reorders the points into groups.
+''' </summary>
+Public Class OscillatorOrbitTrap
+    Inherits CurveOrbitTrap
+
+    Private Const Default_Points As Integer = 200
+    Private Const Default_PointStep As Integer = 1
+    Private Shared Default_Amplitude As New PointF(Single.Epsilon, Single.Epsilon)
+    Private Shared Default_Frequency As New PointF(1.0!, 1.0!)
+    Private Const Default_PhaseDiff As Single = 0.0!
+    Private Const Default_Curves As Integer = 1
+    Private Const Default_CurveK0 As Single = 0.0!
+    Private Const Default_CurveK1 As Single = 0.0!
+    Private Const Default_MergeMode As MergeModes = MergeModes.Blend
+
+    Public Points As Integer = Default_Points
+    Public PointStep As Integer = Default_PointStep
+    Public Amplitude As PointF = Default_Amplitude
+    Public Frequency As PointF = Default_Frequency
+    Public PhaseDiff As Single = Default_PhaseDiff
+    Public Curves As Integer = Default_Curves
+    Public CurveK0 As Single = Default_CurveK0
+    Public CurveK1 As Single = Default_CurveK1
+    Public MergeMode As MergeModes = Default_MergeMode
+    Public Const ElementName As String = "OscillatorOrbitTrap"
+
+    Public Sub New()
+        MyBase.New("Oscillator")
+    End Sub
+
+    Public Overrides ReadOnly Property XMLElementName() As String
+        Get
+            Return ElementName
+        End Get
+    End Property
+
+    Public Overrides Sub Load(ByVal xtr As XmlTextReaderEx)
+        If xtr.IsElement(ElementName) Then
+            Me.LoadCurveAttributes(xtr)
+
+            Me.Points = xtr.LoadAttribute("Points", Default_Points)
+            Me.PointStep = xtr.LoadAttribute("PointStep", Default_PointStep)
+            ' Amplitude and Frequency are fields holding PointF structures, so member assignment
+            ' updates this instance's copy and the shared defaults stay unchanged.
+            Amplitude.X = xtr.LoadAttribute("Amplitude.X", Default_Amplitude.X)
+            Amplitude.Y = xtr.LoadAttribute("Amplitude.Y", Default_Amplitude.Y)
+            Frequency.X = xtr.LoadAttribute("Frequency.X", Default_Frequency.X)
+            Frequency.Y = xtr.LoadAttribute("Frequency.Y", Default_Frequency.Y)
+            Me.PhaseDiff = xtr.LoadAttribute("PhaseDiff", Default_PhaseDiff)
+            Me.Curves = xtr.LoadAttribute("Curves", Default_Curves)
+            Me.CurveK0 = xtr.LoadAttribute("CurveK0", Default_CurveK0)
+            Me.CurveK1 = xtr.LoadAttribute("CurveK1", Default_CurveK1)
+            Me.MergeMode = CType(xtr.LoadAttribute("MergeMode", GetType(MergeModes), CObj(Default_MergeMode)), MergeModes)
+        Else
+            Throw New System.Exception("bad file format")
+        End If
+    End Sub
+    Public Overrides Sub Save(ByVal xtw As XmlTextWriterEx)
+        xtw.WriteStartElement(ElementName)
+        Me.SaveCurveAttributes(xtw)
+        xtw.SaveAttribute("Points", Me.Points, Default_Points)
+        xtw.SaveAttribute("PointStep", Me.PointStep, Default_PointStep)
+        xtw.SaveAttribute("Amplitude.X", Me.Amplitude.X, Default_Amplitude.X)
+        xtw.SaveAttribute("Amplitude.Y", Me.Amplitude.Y, Default_Amplitude.Y)
+        xtw.SaveAttribute("Frequency.X", Me.Frequency.X, Default_Frequency.X)
+        xtw.SaveAttribute("Frequency.Y", Me.Frequency.Y, Default_Frequency.Y)
+        xtw.SaveAttribute("PhaseDiff", Me.PhaseDiff, Default_PhaseDiff)
+        xtw.SaveAttribute("Curves", Me.Curves, Default_Curves)
+        xtw.SaveAttribute("CurveK0", Me.CurveK0, Default_CurveK0)
+        xtw.SaveAttribute("CurveK1", Me.CurveK1, Default_CurveK1)
+        xtw.SaveAttribute("MergeMode", CType(Me.MergeMode, System.Enum).ToString, CType(Default_MergeMode, System.Enum).ToString)
+        xtw.WriteEndElement()
+    End Sub
+
+    Public Overrides Function ToString() As String
+        Return Me.LongTrapName
+    End Function
+    ''' <summary>
+    ''' Base curve fields are copied first.
+    ''' </summary>
+    Public Sub Copy(ByVal source As OscillatorOrbitTrap)
+        MyBase.Copy(CType(source, CurveOrbitTrap))
+
+        Me.Points = source.Points
+        Me.PointStep = source.PointStep
+        Me.Amplitude = source.Amplitude
+        Me.Frequency = source.Frequency
+        Me.PhaseDiff = source.PhaseDiff
+        Me.Curves = source.Curves
+        Me.CurveK0 = source.CurveK0
+        Me.CurveK1 = source.CurveK1
+        Me.MergeMode = source.MergeMode
+    End Sub
+    ''' <summary>
+    ''' Only another OscillatorOrbitTrap can be equal, and base curve settings are compared first.
+    ''' PhaseDiff uses Single.Equals, which counts NaN as equal to NaN, unlike &lt;&gt; on the other
+    ''' fields.
+    ''' </summary>
+    Public Overrides Overloads Function Equals(ByVal target As IOrbitTrap) As Boolean
+
+        If TypeOf target Is OscillatorOrbitTrap Then
+            Dim m As OscillatorOrbitTrap = CType(target, OscillatorOrbitTrap)
+
+            If Not MyBase.Equals(CType(m, CurveOrbitTrap)) OrElse _
+                Me.Points <> m.Points OrElse _
+                Me.PointStep <> m.PointStep OrElse _
+                Not Me.Amplitude.Equals(m.Amplitude) OrElse _
+                Not Me.Frequency.Equals(m.Frequency) OrElse _
+                Not Me.PhaseDiff.Equals(m.PhaseDiff) OrElse _
+                Me.Curves <> m.Curves OrElse _
+                Me.CurveK0 <> m.CurveK0 OrElse _
+                Me.CurveK1 <> m.CurveK1 OrElse _
+                Me.MergeMode <> m.MergeMode Then
+
+                Return False
+            End If
+
+            Return True
+        Else
+            Return False
+        End If
+
+    End Function
+    Public Overrides Overloads Function Clone() As CurveOrbitTrap
+        Dim target As New OscillatorOrbitTrap
+        target.Copy(Me)
+        Return target
+    End Function
+
+    ''' <summary>
+    ''' f is not used. The node holds this instance, so edits apply to it directly.
+    ''' </summary>
+    Public Overrides Function Editor(ByVal f As Fractal) As IPropertiesEditorNode
+        Return New OscillatorOrbitTrapEditorNode(Me)
+    End Function
+    Friend Class OscillatorOrbitTrapEditorNode
+        Implements IPropertiesEditorNode
+
+        Private m_Trap As OscillatorOrbitTrap
+        Public Sub New(ByVal trap As OscillatorOrbitTrap)
+            m_Trap = trap
+        End Sub
+
+        ''' <summary>
+        ''' Leaf node: there are no child nodes.
+        ''' </summary>
+        Private Function ChildrenIPropertiesEditorNode() As MiveNex.Utilities.IPropertiesEditorNode() Implements MiveNex.Utilities.IPropertiesEditorNode.Children
+            Return Nothing
+        End Function
+
+        Private Function CreateEditorIPropertiesEditorNode(ByVal container As MiveNex.Utilities.IPropertiesEditorContainer) As MiveNex.Utilities.IPropertiesEditor Implements MiveNex.Utilities.IPropertiesEditorNode.CreateEditor
+            Return New OscillatorOrbitTrapEditor(Me.LabelIPropertiesEditorNode(), Me.m_Trap)
+        End Function
+
+        Private Function LabelIPropertiesEditorNode() As String Implements MiveNex.Utilities.IPropertiesEditorNode.Label
+            Return Me.m_Trap.LongTrapName
+        End Function
+
+        Public Function IsInstructionsEditor() As Boolean Implements MiveNex.Utilities.IPropertiesEditorNode.IsInstructionsEditor
+            Return False
+        End Function
+        Public Function HelpPath() As String Implements MiveNex.Utilities.IPropertiesEditorNode.HelpPath
+            Return "proppage\otmosc.htm"
+        End Function
+        ''' <summary>
+        ''' Disposes the control of the editor being released.
+        ''' </summary>
+        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements MiveNex.Utilities.IPropertiesEditorNode.ReleaseEditor
+            editor.Control.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' f is not used here.
+    ''' </summary>
+    Public Overrides Sub Solidify(ByVal f As Fractal)
+        Me.Initialize()
+
+        Me.GenerateCurves()
+    End Sub
+    ''' <summary>
+    ''' Offsets step evenly from CurveK0 to CurveK1. With Curves = 3, K0 = 0 and K1 = 1 the step is
+    ''' 0.5, giving offsets 0, 0.5 and 1. A single curve uses CurveK0 alone, which also avoids
+    ''' dividing by zero.
+    ''' </summary>
+    Private Sub GenerateCurves()
+        Dim cuv0 As Double
+        If Me.Curves = 1 Then
+            cuv0 = 0.0
+        Else
+            cuv0 = (Me.CurveK1 - Me.CurveK0) / (Me.Curves - 1)
+        End If
+
+        Dim i As Integer
+        For i = 0 To Me.Curves - 1
+            Dim cuva As Double
+            Dim osc As Oscillator
+            Dim scl0 As OscillatorParallel
+            Dim p0 As PointR()
+
+            cuva = Me.CurveK0 + cuv0 * i
+            ' A zero offset uses Oscillator; any other offset uses OscillatorParallel with that
+            ' offset.
+            If cuva = 0 Then
+                osc = New Oscillator(CType(Me.Amplitude.X, Double), CType(Me.Amplitude.Y, Double), CType(Me.Frequency.X, Double), CType(Me.Frequency.Y, Double), CType(Me.PhaseDiff, Double))
+                ' Points + 1 points are generated, while the count passed on is Points.
+                p0 = osc.GenerateCurve(Me.Points + 1)
+            Else
+                scl0 = New OscillatorParallel(CType(Me.Amplitude.X, Double), CType(Me.Amplitude.Y, Double), CType(Me.Frequency.X, Double), CType(Me.Frequency.Y, Double), CType(Me.PhaseDiff, Double), cuva)
+                p0 = scl0.GenerateCurve(Me.Points + 1)
+            End If
+
+            If Me.PointStep = 1 Then
+                Dim scaleindex As Integer = 0
+
+                ' Blend gives every curve index 0, NewAbove uses the curve number, and NewBelow
+                ' reverses it.
+                Select Case Me.MergeMode
+                    Case MergeModes.Blend
+                    Case MergeModes.NewAbove
+                        scaleindex = i
+                    Case MergeModes.NewBelow
+                        scaleindex = Me.Curves - i - 1
+                End Select
+
+                Me.AddCurve(p0, Me.Points, True, CornerStyles.Round, 1.0, 0.0, ComplexConstants.ComplexZero, scaleindex, i, -1)
+            Else
+                Me.GenerateCurves(p0, 1.0!, i)
+            End If
+        Next i
+    End Sub
+    ''' <summary>
+    ''' Walks the points in strides of PointStep modulo Points. Each time the walk returns to 0 it
+    ''' emits a curve and restarts one point further on. With Points = 6 and PointStep = 2 this
+    ''' gives curves 0,2,4 and 1,3,5. With Points = 5 and PointStep = 2 it gives one curve
+    ''' 0,2,4,1,3. For positive PointStep there are gcd(PointStep, Points) curves of Points / gcd
+    ''' points each, so indices stay below Points.
+    ''' </summary>
+    Private Sub GenerateCurves(ByVal p0 As PointR(), ByVal scale As Single, ByVal index As Integer)
+
+        Dim i, i2, mergeindex, i1, i4 As Integer
+        Dim oscpts(0 To Me.Points - 1) As PointR
+        i4 = 0 : i1 = 0 : i2 = 0 : mergeindex = 0
+
+        Select Case Me.MergeMode
+            Case MergeModes.Blend
+            Case MergeModes.NewAbove
+                mergeindex = index
+            Case MergeModes.NewBelow
+                mergeindex = Me.Curves - index - 1
+        End Select
+
+        For i = 0 To Me.Points - 1
+            oscpts(i2) = p0(i4 + i1)
+            i2 += 1
+            i4 = (i4 + Me.PointStep) Mod Me.Points
+            If i4 = 0 Then
+                ' Emits the i2 points gathered so far, then oscpts is refilled from the start for
+                ' the next group.
+                Me.AddCurve(oscpts, i2, True, CornerStyles.Round, CType(scale, Double), 0.0, ComplexConstants.ComplexZero, mergeindex, index, -1)
+                i2 = 0
+                i1 += 1
+            End If
+        Next i
+    End Sub
+
+End Class
+End Namespace
