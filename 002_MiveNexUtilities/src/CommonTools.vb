@@ -306,6 +306,10 @@ Public Class CommonTools
     Return System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)
   End Function
 
+  Public Shared Function CurrentFolder() As String
+    Return System.Environment.CurrentDirectory
+  End Function
+
   ' DOCUMENTATION
 
   Public Shared Function DocumentationVersionFile(ByVal folder As String) As String
