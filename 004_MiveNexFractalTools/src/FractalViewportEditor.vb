@@ -114,6 +114,17 @@ Partial Public Class FractalViewportEditor
 
     End Function
 
+    'Converts control values to fractal values (the angle back to radians)
+    Private Sub UpdateValues(ByRef center As PointR, ByRef angle As Double, ByRef magnification As Double, ByRef pixels As PointI)
+
+        Dim c As ComplexNumber = txtCenter.Value.Data
+        center = New PointR(c.R, c.I)
+        angle = txtAngle.Value * Math.PI / 180.0#
+        magnification = StringToValue(txtMagnification.Text, m_Fractal.Magnification)
+        pixels = ImageSize()
+
+    End Sub
+
     'UpdateData:  update data controls with fractal data
     Public Sub UpdateData()
 

@@ -28,29 +28,29 @@ Public Class KochTriangleOrbitTrapEditor
         cboStyle.Items.AddRange(KochTriangleOrbitTrap.GenerationStyleDescriptors())
         ' Items must be loaded before SelectedIndex is set. The index is the enum's integer value,
         ' so the descriptors must stay in GenerationStyle order.
-        cboStyle.SelectedIndex = CInt(m_KochTriangleOrbitTrap.Style())
+        cboStyle.SelectedIndex = CInt(m_KochTriangleOrbitTrap.Style)
 
-        txtCenter.Value = m_KochTriangleOrbitTrap.Center()
-        txtRadius.Value = CSng(m_KochTriangleOrbitTrap.Scale())
-        txtAngle.Value = CSng(m_KochTriangleOrbitTrap.Angle())
-        txtDepth.Value = CSng(m_KochTriangleOrbitTrap.Depth())
-        chkAlternateAngle.Checked = m_KochTriangleOrbitTrap.AlternateAngle()
-        txtLineWidth.Value = CSng(m_KochTriangleOrbitTrap.LineWidth())
+        txtCenter.Value = m_KochTriangleOrbitTrap.Center
+        txtRadius.Value = CSng(m_KochTriangleOrbitTrap.Scale)
+        txtAngle.Value = CSng(m_KochTriangleOrbitTrap.Angle)
+        txtDepth.Value = CSng(m_KochTriangleOrbitTrap.Depth)
+        chkAlternateAngle.Checked = m_KochTriangleOrbitTrap.AlternateAngle
+        txtLineWidth.Value = CSng(m_KochTriangleOrbitTrap.LineWidth)
 
         m_Frozen = False
     End Sub
 
     Private Sub UpdateData()
-        m_KochTriangleOrbitTrap.Center() = txtCenter.Value
-        m_KochTriangleOrbitTrap.Scale() = txtRadius.Value
-        m_KochTriangleOrbitTrap.Angle() = txtAngle.Value
+        m_KochTriangleOrbitTrap.Center = txtCenter.Value
+        m_KochTriangleOrbitTrap.Scale = txtRadius.Value
+        m_KochTriangleOrbitTrap.Angle = txtAngle.Value
         ' The depth box is set up for whole numbers from 1 to 5, so narrowing to Short keeps the
         ' value.
-        m_KochTriangleOrbitTrap.Depth() = CShort(txtDepth.Value)
+        m_KochTriangleOrbitTrap.Depth = CShort(txtDepth.Value)
         ' Reverses the index mapping in Reset, so it relies on the same descriptor order.
         m_KochTriangleOrbitTrap.Style = CType(cboStyle.SelectedIndex, KochTriangleOrbitTrap.GenerationStyle)
-        m_KochTriangleOrbitTrap.AlternateAngle() = chkAlternateAngle.Checked
-        m_KochTriangleOrbitTrap.LineWidth() = txtLineWidth.Value
+        m_KochTriangleOrbitTrap.AlternateAngle = chkAlternateAngle.Checked
+        m_KochTriangleOrbitTrap.LineWidth = txtLineWidth.Value
     End Sub
 
 #Region "IPropertiesEditor"

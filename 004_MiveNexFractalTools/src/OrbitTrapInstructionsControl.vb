@@ -215,21 +215,21 @@ Public Class OrbitTrapInstructionsControl
 
 #Region "Interface Implementations"
 
-    Private Function ExtControl() As System.Windows.Forms.Control Implements Utilities.IObjectControl.Control
+    Private Function ExtControl() As System.Windows.Forms.Control Implements IObjectControl.Control
         Return Me
     End Function
 
     ''' <summary>
     ''' This returns the full size from the last Reset, even in the compact view.
     ''' </summary>
-    Private Function ExtControlSize() As System.Drawing.Size Implements Utilities.IObjectControl.ControlSize
+    Private Function ExtControlSize() As System.Drawing.Size Implements IObjectControl.ControlSize
         Return m_ControlSize
     End Function
 
     ''' <summary>
     ''' A False flag leaves the enabled and read-only settings as they already are.
     ''' </summary>
-    Private Sub ExtReset(ByVal obj As Object, ByVal isReadOnly As Boolean) Implements Utilities.IObjectControl.Reset
+    Private Sub ExtReset(ByVal obj As Object, ByVal isReadOnly As Boolean) Implements IObjectControl.Reset
 
         Reset(DirectCast(obj, OrbitTrapInstructions))
         If isReadOnly Then
@@ -239,19 +239,19 @@ Public Class OrbitTrapInstructionsControl
 
     End Sub
 
-    Private Sub ExtUpdateData() Implements Utilities.IObjectControl.UpdateData
+    Private Sub ExtUpdateData() Implements IObjectControl.UpdateData
         UpdateData()
     End Sub
 
-    Private Function ExtObjectId() As System.Guid Implements Utilities.IObjectControl.ObjectId
+    Private Function ExtObjectId() As System.Guid Implements IObjectControl.ObjectId
         Return m_Id
     End Function
 
-    Private Function ExtInstructions() As Utilities.RichTextBoxEx Implements Utilities.IObjectControl.Instructions
+    Private Function ExtInstructions() As Utilities.RichTextBoxEx Implements IObjectControl.Instructions
         Return txtInstructions
     End Function
 
-    Private Property ExtTitle() As String Implements Utilities.IObjectControl.Title
+    Private Property ExtTitle() As String Implements IObjectControl.Title
         Get
             Return m_Title
         End Get
@@ -265,7 +265,7 @@ Public Class OrbitTrapInstructionsControl
     ''' This is true only for the same instance whose stored state equals what the controls now
     ''' show. A fresh item is filled so the comparison leaves the held one untouched.
     ''' </summary>
-    Private Function ExtObjectMatch(ByVal obj As Object) As Boolean Implements Utilities.IObjectControl.ObjectMatch
+    Private Function ExtObjectMatch(ByVal obj As Object) As Boolean Implements IObjectControl.ObjectMatch
 
         Dim trap As OrbitTrapInstructions = DirectCast(obj, OrbitTrapInstructions)
 
@@ -281,7 +281,7 @@ Public Class OrbitTrapInstructionsControl
 
     End Function
 
-    Private Sub ExtCodeView(ByVal enabled As Boolean) Implements Utilities.IObjectControl.CodeView
+    Private Sub ExtCodeView(ByVal enabled As Boolean) Implements IObjectControl.CodeView
         CodeView(enabled)
     End Sub
 

@@ -84,7 +84,7 @@ Public Class OrbitalSampleNormalizationEditor
             Me.chkMinCutoffIsPercentile.Enabled = m_Normalizer.Descriptor.MinCutoffActive
             Me.chkMaxCutoffIsPercentile.Enabled = m_Normalizer.Descriptor.MaxCutoffActive
 
-            Dim enableTransferPower As Boolean = (m_Normalizer.Descriptor.TransferFunction <> MiveNex.LSystemTools.TransferFunction.TransferFunctionType.Linear)
+            Dim enableTransferPower As Boolean = (m_Normalizer.Descriptor.TransferFunction <> TransferFunction.TransferFunctionType.Linear)
 
             Me.lblPower.Enabled = enableTransferPower
             Me.sdrPower.Enabled = enableTransferPower
@@ -115,6 +115,20 @@ Public Class OrbitalSampleNormalizationEditor
             UpdateImage(e.Graphics)
 
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Draws the transfer curve, one point per pixel column: input 0..1 left to right, output 0..1
+    ''' bottom to top.
+    ''' </summary>
+    Private Sub UpdateImage(ByVal g As Graphics)
+        Dim points(m_ImageSize.X - 1) As Point
+        For x As Integer = 0 To m_ImageSize.X - 1
+            Dim v As Double = TransferFunction.Transform(x / (m_ImageSize.X - 1), m_Normalizer.Descriptor.TransferFunction, m_Normalizer.Descriptor.TransferPower)
+            points(x) = New Point(x, CInt((m_ImageSize.Y - 1) * (1 - v)))
+        Next
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        g.DrawLines(Pens.Black, points)
     End Sub
 End Class
 End Namespace
