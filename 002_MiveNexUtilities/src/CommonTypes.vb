@@ -11,13 +11,43 @@ Public Interface IPropertiesEditor
   Enum CommandType
     Save
     RefreshPropertyPages
+    SaveProgram = Save
+    SaveConfiguration = Save
+    Refresh = RefreshPropertyPages
+    Reset = RefreshPropertyPages
+    ResetProperties = RefreshPropertyPages
+    Restore = RefreshPropertyPages
   End Enum
 End Interface
 
 Public Interface IPropertiesEditorContainer
+  ''' <summary>
+  ''' Editors name the same two requests in their own words; each alias shares the value of the
+  ''' request it stands for.
+  ''' </summary>
   Enum ServiceRequestType
     UpdateChildren
     UpdateLabel
+    ResetChildren = UpdateChildren
+    RefreshChildren = UpdateChildren
+    InvalidateChildren = UpdateChildren
+    UpdateNodeChildren = UpdateChildren
+    UpdateChildEditor = UpdateChildren
+    UpdateChildLabels = UpdateChildren
+    ChildVariableChanged = UpdateChildren
+    UpdateProperties = UpdateChildren
+    UpdateContainer = UpdateChildren
+    UpdateDisplay = UpdateChildren
+    UpdateForDisplay = UpdateChildren
+    FractalChanged = UpdateChildren
+    ImageDataChanged = UpdateChildren
+    Resize = UpdateChildren
+    View = UpdateChildren
+    ChangeLabel = UpdateLabel
+    RefreshLabel = UpdateLabel
+    UpdateNodeLabel = UpdateLabel
+    VariableChanged = UpdateLabel
+    UpdateLayers = UpdateLabel
   End Enum
 
   Sub ServiceRequest(ByVal type As ServiceRequestType)

@@ -8,6 +8,8 @@ Public Class DebugOutput
         Public Enum ChangeType
             TextAdded
             TextCleared
+            Add = TextAdded
+            Clear = TextCleared
         End Enum
 
         Public Type As ChangeType

@@ -21,6 +21,15 @@ Public Class GlobalState
     Private Const Default_PreviewWindowScale As Integer = 32
     Private Const Default_ConstrainAspectRatio As Boolean = False
     Private Const Default_AutoResize As Boolean = False
+    Private Const Default_GFI_UniformSpacing As Boolean = False  'generate gradient from image
+    Private Const Default_GFI_Count As Integer = 50
+    Private Const Default_GFI_MinimumDistance As Integer = 4
+    Private Const Default_GFI_MaximumDistance As Integer = 16
+    Private Const Default_GFI_Amplitude As Single = 0.8!
+    Private Const Default_GFI_XFrequency As Integer = 1
+    Private Const Default_GFI_YFrequency As Integer = 1
+    Private Const Default_GFI_PhaseShift As Integer = 90
+    Private Const Default_GFI_ImagePath As String = ""
 
     'preview defaults - set from app
     Private Shared Default_FilesFolder As String = ProductInfo.MyFiles
@@ -55,6 +64,15 @@ Public Class GlobalState
     Public Shared PreviewWindowScale As Integer = Default_PreviewWindowScale
     Public Shared ConstrainAspectRatio As Boolean = Default_ConstrainAspectRatio
     Public Shared AutoResize As Boolean = Default_AutoResize
+    Public Shared GFI_UniformSpacing As Boolean = Default_GFI_UniformSpacing
+    Public Shared GFI_Count As Integer = Default_GFI_Count
+    Public Shared GFI_MinimumDistance As Integer = Default_GFI_MinimumDistance
+    Public Shared GFI_MaximumDistance As Integer = Default_GFI_MaximumDistance
+    Public Shared GFI_Amplitude As Single = Default_GFI_Amplitude
+    Public Shared GFI_XFrequency As Integer = Default_GFI_XFrequency
+    Public Shared GFI_YFrequency As Integer = Default_GFI_YFrequency
+    Public Shared GFI_PhaseShift As Integer = Default_GFI_PhaseShift
+    Public Shared GFI_ImagePath As String = Default_GFI_ImagePath
 
     'range of file and image locations
     Private Shared m_Folders As New Hashtable(100)
@@ -113,6 +131,15 @@ Public Class GlobalState
             PreviewWindowScale = xtr.LoadAttribute("PreviewWindowScale", Default_PreviewWindowScale)
             ConstrainAspectRatio = xtr.LoadAttribute("ConstrainAspectRatio", Default_ConstrainAspectRatio)
             AutoResize = xtr.LoadAttribute("AutoResize", Default_AutoResize)
+            GFI_UniformSpacing = xtr.LoadAttribute("GFI_UniformSpacing", Default_GFI_UniformSpacing)
+            GFI_Count = xtr.LoadAttribute("GFI_Count", Default_GFI_Count)
+            GFI_MinimumDistance = xtr.LoadAttribute("GFI_MinimumDistance", Default_GFI_MinimumDistance)
+            GFI_MaximumDistance = xtr.LoadAttribute("GFI_MaximumDistance", Default_GFI_MaximumDistance)
+            GFI_Amplitude = xtr.LoadAttribute("GFI_Amplitude", Default_GFI_Amplitude)
+            GFI_XFrequency = xtr.LoadAttribute("GFI_XFrequency", Default_GFI_XFrequency)
+            GFI_YFrequency = xtr.LoadAttribute("GFI_YFrequency", Default_GFI_YFrequency)
+            GFI_PhaseShift = xtr.LoadAttribute("GFI_PhaseShift", Default_GFI_PhaseShift)
+            GFI_ImagePath = xtr.LoadAttribute("GFI_ImagePath", Default_GFI_ImagePath)
 
             'load folder elements
             xtr.Read()
@@ -167,6 +194,15 @@ Public Class GlobalState
         xtw.SaveAttribute("PreviewWindowScale", PreviewWindowScale, Default_PreviewWindowScale)
         xtw.SaveAttribute("ConstrainAspectRatio", ConstrainAspectRatio, Default_ConstrainAspectRatio)
         xtw.SaveAttribute("AutoResize", AutoResize, Default_AutoResize)
+        xtw.SaveAttribute("GFI_UniformSpacing", GFI_UniformSpacing, Default_GFI_UniformSpacing)
+        xtw.SaveAttribute("GFI_Count", GFI_Count, Default_GFI_Count)
+        xtw.SaveAttribute("GFI_MinimumDistance", GFI_MinimumDistance, Default_GFI_MinimumDistance)
+        xtw.SaveAttribute("GFI_MaximumDistance", GFI_MaximumDistance, Default_GFI_MaximumDistance)
+        xtw.SaveAttribute("GFI_Amplitude", GFI_Amplitude, Default_GFI_Amplitude)
+        xtw.SaveAttribute("GFI_XFrequency", GFI_XFrequency, Default_GFI_XFrequency)
+        xtw.SaveAttribute("GFI_YFrequency", GFI_YFrequency, Default_GFI_YFrequency)
+        xtw.SaveAttribute("GFI_PhaseShift", GFI_PhaseShift, Default_GFI_PhaseShift)
+        xtw.SaveAttribute("GFI_ImagePath", GFI_ImagePath, Default_GFI_ImagePath)
 
         xtw.WriteStartElement(FoldersElementName)
         Dim de As DictionaryEntry
