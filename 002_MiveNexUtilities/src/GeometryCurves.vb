@@ -1,0 +1,226 @@
+Namespace Global.MiveNex.Geometry
+
+    ''' <summary>
+    ''' A closed plane curve whose parameter t runs over one Period.
+    ''' </summary>
+    Public MustInherit Class ParametricCurve
+        Protected Period As Double = 2 * Math.PI
+
+        Protected MustOverride Function Position(ByVal t As Double) As PointR
+
+        Public Overridable Function CurvePoint(ByVal t As Double) As PointR
+            Return Position(t)
+        End Function
+
+        ''' <summary>
+        ''' count points equally spaced in t over one period; the last point is the first again.
+        ''' </summary>
+        Public Function GenerateCurve(ByVal count As Integer) As PointR()
+            Dim p(count - 1) As PointR
+            For i As Integer = 0 To count - 1
+                p(i) = CurvePoint(i * Period / (count - 1))
+            Next
+            Return p
+        End Function
+
+        ''' <summary>
+        ''' The point at distance k from the curve along its normal, to the right of the direction
+        ''' of travel (outside for a counterclockwise curve). Where the curve stops (a cusp) the
+        ''' direction just after t is used.
+        ''' </summary>
+        Protected Function ParallelPoint(ByVal t As Double, ByVal k As Double) As PointR
+            Const h As Double = 0.000001
+            Dim p As PointR = Position(t)
+            Dim d As PointR = Position(t + h)
+            d.Subtract(Position(t - h))
+            Dim length As Double = Math.Sqrt(d.X * d.X + d.Y * d.Y)
+            If length < h * 0.001 Then
+                d = Position(t + h)
+                d.Subtract(p)
+                length = Math.Sqrt(d.X * d.X + d.Y * d.Y)
+            End If
+            If length > 0 Then p.Add(k * d.Y / length, -k * d.X / length)
+            Return p
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Traced by a point at distance delta * r from the centre of a circle of radius
+    ''' r = revolutions / cusps rolling outside a circle of radius 1; delta = 1 gives the cusps.
+    ''' The curve closes after the rolling circle goes round revolutions times.
+    ''' </summary>
+    Public Class Epicycloid
+        Inherits ParametricCurve
+        Private m_R, m_D As Double
+
+        Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double)
+            m_R = revolutions / cusps
+            m_D = delta * m_R
+            Period = 2 * Math.PI * revolutions
+        End Sub
+
+        Public Overridable Function OuterRadius() As Double
+            Return 1 + m_R + m_D
+        End Function
+
+        Protected Overrides Function Position(ByVal t As Double) As PointR
+            Dim u As Double = (1 + m_R) / m_R * t
+            Return New PointR((1 + m_R) * Math.Cos(t) - m_D * Math.Cos(u), (1 + m_R) * Math.Sin(t) - m_D * Math.Sin(u))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' As Epicycloid, with the circle rolling inside the circle of radius 1.
+    ''' </summary>
+    Public Class Hypocycloid
+        Inherits ParametricCurve
+        Private m_R, m_D As Double
+
+        Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double)
+            m_R = revolutions / cusps
+            m_D = delta * m_R
+            Period = 2 * Math.PI * revolutions
+        End Sub
+
+        Public Overridable Function OuterRadius() As Double
+            Return Math.Abs(1 - m_R) + m_D
+        End Function
+
+        Protected Overrides Function Position(ByVal t As Double) As PointR
+            Dim u As Double = (1 - m_R) / m_R * t
+            Return New PointR((1 - m_R) * Math.Cos(t) + m_D * Math.Cos(u), (1 - m_R) * Math.Sin(t) - m_D * Math.Sin(u))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' r = radius * cos(numerator / denominator * t); closes after pi * denominator when
+    ''' numerator * denominator is odd, else after 2 pi * denominator.
+    ''' </summary>
+    Public Class Rose
+        Inherits ParametricCurve
+        Private m_K, m_Radius As Double
+
+        Public Sub New(ByVal numerator As Integer, ByVal denominator As Integer, ByVal radius As Double)
+            m_K = numerator / denominator
+            m_Radius = radius
+            Period = Math.PI * denominator
+            If (numerator * denominator) Mod 2 = 0 Then Period *= 2
+        End Sub
+
+        Protected Overrides Function Position(ByVal t As Double) As PointR
+            Dim r As Double = m_Radius * Math.Cos(m_K * t)
+            Return New PointR(r * Math.Cos(t), r * Math.Sin(t))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' x = ax * cos(fx * t + phase), y = ay * sin(fy * t), phase in radians.
+    ''' </summary>
+    Public Class Oscillator
+        Inherits ParametricCurve
+        Private m_Amplitude, m_Frequency As PointR
+        Private m_Phase As Double
+
+        Public Sub New(ByVal ax As Double, ByVal ay As Double, ByVal fx As Double, ByVal fy As Double, ByVal phase As Double)
+            Me.New(New PointR(ax, ay), New PointR(fx, fy), phase)
+        End Sub
+
+        Public Sub New(ByVal amplitude As PointR, ByVal frequency As PointR, ByVal phase As Double)
+            m_Amplitude = amplitude
+            m_Frequency = frequency
+            m_Phase = phase
+        End Sub
+
+        Protected Overrides Function Position(ByVal t As Double) As PointR
+            Return New PointR(m_Amplitude.X * Math.Cos(m_Frequency.X * t + m_Phase), m_Amplitude.Y * Math.Sin(m_Frequency.Y * t))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' r = a + tanh(b * sin(teeth * t)) / b: a circle of radius a with teeth of height about 1 / b.
+    ''' </summary>
+    Public Class Gear
+        Inherits ParametricCurve
+        Private m_Teeth As Integer
+        Private m_A, m_B As Double
+
+        Public Sub New(ByVal teeth As Integer, ByVal a As Double, ByVal b As Double)
+            m_Teeth = teeth
+            m_A = a
+            m_B = b
+        End Sub
+
+        Protected Overrides Function Position(ByVal t As Double) As PointR
+            Dim r As Double = m_A + Math.Tanh(m_B * Math.Sin(m_Teeth * t)) / m_B
+            Return New PointR(r * Math.Cos(t), r * Math.Sin(t))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The curve moved k along its normal (see ParametricCurve.ParallelPoint).
+    ''' </summary>
+    Public Class EpicycloidParallel
+        Inherits Epicycloid
+        Private m_K As Double
+
+        Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double, ByVal k As Double)
+            MyBase.New(cusps, revolutions, delta)
+            m_K = k
+        End Sub
+
+        Public Overrides Function OuterRadius() As Double
+            Return MyBase.OuterRadius() + Math.Abs(m_K)
+        End Function
+
+        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
+            Return ParallelPoint(t, m_K)
+        End Function
+    End Class
+
+    Public Class HypocycloidParallel
+        Inherits Hypocycloid
+        Private m_K As Double
+
+        Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double, ByVal k As Double)
+            MyBase.New(cusps, revolutions, delta)
+            m_K = k
+        End Sub
+
+        Public Overrides Function OuterRadius() As Double
+            Return MyBase.OuterRadius() + Math.Abs(m_K)
+        End Function
+
+        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
+            Return ParallelPoint(t, m_K)
+        End Function
+    End Class
+
+    Public Class RoseParallel
+        Inherits Rose
+        Private m_K As Double
+
+        Public Sub New(ByVal numerator As Integer, ByVal denominator As Integer, ByVal radius As Double, ByVal k As Double)
+            MyBase.New(numerator, denominator, radius)
+            m_K = k
+        End Sub
+
+        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
+            Return ParallelPoint(t, m_K)
+        End Function
+    End Class
+
+    Public Class OscillatorParallel
+        Inherits Oscillator
+        Private m_K As Double
+
+        Public Sub New(ByVal ax As Double, ByVal ay As Double, ByVal fx As Double, ByVal fy As Double, ByVal phase As Double, ByVal k As Double)
+            MyBase.New(ax, ay, fx, fy, phase)
+            m_K = k
+        End Sub
+
+        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
+            Return ParallelPoint(t, m_K)
+        End Function
+    End Class
+
+End Namespace
