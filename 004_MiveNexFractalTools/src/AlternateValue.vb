@@ -72,6 +72,20 @@ Public Class AlternateValue
         xtw.WriteEndElement()
     End Sub
 
+    Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+        If xtr.IsElement(ElementName) Then
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+            HelpPath = xtr.LoadAttribute("HelpPath", Default_HelpPath)
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            ' Leaves the reader on the closing AlternateValue element.
+            xtr.Read()
+        Else
+            Throw New Exception("bad file format")
+        End If
+    End Sub
+
     '****************************************************************************************************************
     '****************************************************************************************************************
     ' Copy

@@ -393,6 +393,65 @@ Namespace MiveNex.FractalTools
             xtw.WriteEndElement()
         End Sub
 
+        Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+            If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+
+            OpacityFactor = xtr.LoadAttribute("OpacityFactor", Default_OpacityFactor)
+            ClearMSetPoints = xtr.LoadAttribute("ClearMSetPoints", Default_ClearMSetPoints)
+
+            ColorSpace = CType(xtr.LoadAttribute("ColorSpace", GetType(ColorSpaceMap), Default_ColorSpace), ColorSpaceMap)
+            HueAdjustment = xtr.LoadAttribute("HueAdjustment", Default_HueAdjustment)
+            SaturationAdjustment = xtr.LoadAttribute("SaturationAdjustment", Default_SaturationAdjustment)
+            LightnessAdjustment = xtr.LoadAttribute("LightnessAdjustment", Default_LightnessAdjustment)
+            ContrastAdjustment = xtr.LoadAttribute("ContrastAdjustment", Default_ContrastAdjustment)
+            ContrastAdjustmentCenter = xtr.LoadAttribute("ContrastAdjustmentCenter", Default_ContrastAdjustmentCenter)
+
+            BrightnessCorrection = xtr.LoadAttribute("BrightnessCorrection", Default_BrightnessCorrection)
+            ContrastCorrection = xtr.LoadAttribute("ContrastCorrection", Default_ContrastCorrection)
+            ContrastCenter = xtr.LoadAttribute("ContrastCenter", Default_ContrastCenter)
+            ContrastLuminance = xtr.LoadAttribute("ContrastLuminance", Default_ContrastLuminance)
+            GammaCorrection = xtr.LoadAttribute("GammaCorrection", Default_GammaCorrection)
+
+            ' Settings Save leaves out while their feature is off go back to their defaults.
+            ApplyDepth = xtr.LoadAttribute("ApplyDepth", Default_ApplyDepth)
+            DepthMapping = CType(xtr.LoadAttribute("DepthMapping", GetType(DepthMap), Default_DepthMapping), DepthMap)
+            DepthPower = xtr.LoadAttribute("DepthPower", Default_DepthPower)
+            DepthFactor = xtr.LoadAttribute("DepthFactor", Default_DepthFactor)
+            HighlightDepth = xtr.LoadAttribute("HighlightDepth", Default_HighlightDepth)
+            InvertDepth = xtr.LoadAttribute("InvertDepth", Default_InvertDepth)
+
+            Apply3D = xtr.LoadAttribute("Apply3D", Default_Apply3D)
+            Map3D = CType(xtr.LoadAttribute("Map3D", GetType(Map3DType), Default_Map3D), Map3DType)
+            LightIntensity = xtr.LoadAttribute("LightIntensity", Default_LightIntensity)
+            AmbientLight = xtr.LoadAttribute("AmbientLight", Default_AmbientLight)
+            SpecularK = xtr.LoadAttribute("SpecularK", Default_SpecularK)
+            SpecularN = xtr.LoadAttribute("SpecularN", Default_SpecularN)
+            Power = xtr.LoadAttribute("Power", Default_Power)
+            Factor = xtr.LoadAttribute("Factor", Default_Factor)
+            Offset = xtr.LoadAttribute("Offset", Default_Offset)
+            BounceValue = xtr.LoadAttribute("BounceValue", Default_BounceValue)
+            BounceCenter = xtr.LoadAttribute("BounceCenter", Default_BounceCenter)
+            SmoothBounce = xtr.LoadAttribute("SmoothBounce", Default_SmoothBounce)
+            InvertValue = xtr.LoadAttribute("InvertValue", Default_InvertValue)
+            Curvature = xtr.LoadAttribute("Curvature", Default_Curvature)
+            ApplyDepth3D = xtr.LoadAttribute("ApplyDepth3D", Default_ApplyDepth3D)
+            DepthPower3D = xtr.LoadAttribute("DepthPower3D", Default_DepthPower3D)
+            DepthFactor3D = xtr.LoadAttribute("DepthFactor3D", Default_DepthFactor3D)
+
+            ' Children in the order Save writes them; the last Read leaves the reader on the
+            ' closing ClassicController element.
+            xtr.Read()
+            GradientArray.Load(xtr)
+            xtr.Read()
+            TextureArray.Load(xtr)
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            xtr.Read()
+        End Sub
+
         ''' <summary>
         ''' Id is copied too, so a copy shares its source's identity. Derived state is not copied,
         ''' so call Solidify before rendering the copy. copyProperties only affects the
@@ -892,7 +951,7 @@ PixelIsTransparent:
             Return ProcessingInstructions.OwnerType.ClassicController
         End Function
         Private Function IProcessingInstructionsOwner_Name() As String Implements IProcessingInstructionsOwner.Name
-            Return OwnerType.ToString & " '" & Title & "'"
+            Return IProcessingInstructionsOwner_Type().ToString & " '" & Title & "'"
         End Function
         Private Function IProcessingInstructionsOwner_Data() As Object Implements IProcessingInstructionsOwner.Data
             Return Me

@@ -44,6 +44,21 @@ Partial Public Class ClassicMasterController
 
     End Sub
 
+    Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+
+        If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+
+        Id = New Guid(xtr.GetAttribute("Id"))
+        Title = xtr.GetAttribute("Title")
+
+        xtr.Read()
+        Instructions.Load(xtr, includePropertyValueOverrides)
+
+        ' Leaves the reader on the closing ClassicMasterController element.
+        xtr.Read()
+
+    End Sub
+
     Public Sub Copy(ByVal source As ClassicMasterController,
                     Optional ByVal copyProperties As Boolean = True)
 
@@ -150,7 +165,7 @@ Partial Public Class ClassicMasterController
     End Function
 
     Private Function Name() As String Implements IProcessingInstructionsOwner.Name
-        Return OwnerType.ToString & " '" & Title & "'"
+        Return [Type]().ToString & " '" & Title & "'"
     End Function
 
     Private Function Data() As Object Implements IProcessingInstructionsOwner.Data

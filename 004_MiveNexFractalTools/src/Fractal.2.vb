@@ -19,12 +19,6 @@ Namespace MiveNex.FractalTools
 
         Private m_PropertyEditors As ArrayList = New ArrayList()
 
-#Region " Default Values "
-
-        Private Const Default_RootDetectionMaxRoots As Int32 = 1024
-
-#End Region
-
 #End Region
 
 #Region " Public Member Variables "
@@ -83,7 +77,7 @@ Namespace MiveNex.FractalTools
         Public OverSampling As OverSamplingMode = OverSamplingMode.None
         Public AntiAliasingMethod As AntiAliasingFilter.MethodType = AntiAliasingFilter.MethodType.Average4
         Public FilterImage As Boolean = False
-        Public FilterWeight As ImageGaussianFilter.WeightType = ImageGaussianFilter.WeightType.Uniform
+        Public FilterWeight As ImageGaussianFilter.WeightType = ImageGaussianFilter.WeightType.Weight5x5
         Public FilterPower As Single = 1.0F
 
         ' image layer stuff
@@ -98,9 +92,9 @@ Namespace MiveNex.FractalTools
         ' emboss stuff
         Public EmbossImage As Boolean = False
         Public EmbossMonochrome As Boolean = False
-        Public EmbossGrayscale As ImageRGB.GrayscaleMethod = ImageRGB.GrayscaleMethod.LuminanceNtsc1953
+        Public EmbossGrayscale As ImageRGB.GrayscaleMethod = ImageRGB.GrayscaleMethod.Luminance
         Public EmbossDirection As ImageEmbossingFilter.DirectionType = ImageEmbossingFilter.DirectionType.SouthWest
-        Public EmbossWeight As ImageEmbossingFilter.WeightType = ImageEmbossingFilter.WeightType.Gaussian
+        Public EmbossWeight As ImageEmbossingFilter.WeightType = ImageEmbossingFilter.WeightType.Normal
         Public EmbossPower As Single = 1.0F
         Public EmbossColor As ImageRGB = ImageRGB.FromHexString(Default_EmbossColor)
 
@@ -243,7 +237,7 @@ Namespace MiveNex.FractalTools
             OverSampling = CType(xtr.LoadAttribute("OverSampling", GetType(OverSamplingMode), OverSamplingMode.None), OverSamplingMode)
             AntiAliasingMethod = CType(xtr.LoadAttribute("AntiAliasingMethod", GetType(AntiAliasingFilter.MethodType), AntiAliasingFilter.MethodType.Average4), AntiAliasingFilter.MethodType)
             FilterImage = xtr.LoadAttribute("FilterImage", False)
-            FilterWeight = CType(xtr.LoadAttribute("FilterWeight", GetType(ImageGaussianFilter.WeightType), ImageGaussianFilter.WeightType.Uniform), ImageGaussianFilter.WeightType)
+            FilterWeight = CType(xtr.LoadAttribute("FilterWeight", GetType(ImageGaussianFilter.WeightType), ImageGaussianFilter.WeightType.Weight5x5), ImageGaussianFilter.WeightType)
             FilterPower = xtr.LoadAttribute("FilterPower", 1.0F)
 
             BackgroundVisible = xtr.LoadAttribute("BackgroundVisible", False)
@@ -255,9 +249,9 @@ Namespace MiveNex.FractalTools
 
             EmbossImage = xtr.LoadAttribute("EmbossImage", False)
             EmbossMonochrome = xtr.LoadAttribute("EmbossMonochrome", False)
-            EmbossGrayscale = CType(xtr.LoadAttribute("EmbossGrayscale", GetType(ImageRGB.GrayscaleMethod), ImageRGB.GrayscaleMethod.LuminanceNtsc1953), ImageRGB.GrayscaleMethod)
+            EmbossGrayscale = CType(xtr.LoadAttribute("EmbossGrayscale", GetType(ImageRGB.GrayscaleMethod), ImageRGB.GrayscaleMethod.Luminance), ImageRGB.GrayscaleMethod)
             EmbossDirection = CType(xtr.LoadAttribute("EmbossDirection", GetType(ImageEmbossingFilter.DirectionType), ImageEmbossingFilter.DirectionType.SouthWest), ImageEmbossingFilter.DirectionType)
-            EmbossWeight = CType(xtr.LoadAttribute("EmbossWeight", GetType(ImageEmbossingFilter.WeightType), ImageEmbossingFilter.WeightType.Gaussian), ImageEmbossingFilter.WeightType)
+            EmbossWeight = CType(xtr.LoadAttribute("EmbossWeight", GetType(ImageEmbossingFilter.WeightType), ImageEmbossingFilter.WeightType.Normal), ImageEmbossingFilter.WeightType)
             EmbossPower = xtr.LoadAttribute("EmbossPower", 1.0F)
             EmbossColor = ImageRGB.FromHexString(xtr.LoadAttribute("EmbossColor", Default_EmbossColor))
 

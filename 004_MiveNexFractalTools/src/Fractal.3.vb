@@ -10,14 +10,6 @@ Imports MiveNex.Utilities
 Namespace MiveNex.FractalTools
 Partial Public Class Fractal
 
-    ''' <summary>
-    ''' Public so other code can use the same bailout and epsilon values that Save writes against.
-    ''' </summary>
-    Public Const Default_MagnitudeBailout As Double = 256
-
-    Private Const Default_RootDetectionEpsilon As Single = 0.1
-    Private Const Default_RootDetectionThreshold As Single = 0.001
-
 #Region " Load/Save "
 
     ''' <summary>
@@ -35,10 +27,10 @@ Partial Public Class Fractal
             xtw.SaveAttribute("Type", Type.ToString, FractalType.Classic.ToString)
             xtw.SaveAttribute("OverSampling", OverSampling.ToString, OverSamplingMode.None.ToString)
 
-            xtw.SaveAttribute("AntiAliasingMethod", AntiAliasingMethod.ToString, AntiAliasingFilter.MethodType.None.ToString)
+            xtw.SaveAttribute("AntiAliasingMethod", AntiAliasingMethod.ToString, AntiAliasingFilter.MethodType.Average4.ToString)
 
             xtw.SaveAttribute("FilterImage", FilterImage, False)
-            xtw.SaveAttribute("FilterWeight", FilterWeight.ToString, ImageGaussianFilter.WeightType.Standard.ToString)
+            xtw.SaveAttribute("FilterWeight", FilterWeight.ToString, ImageGaussianFilter.WeightType.Weight5x5.ToString)
             xtw.SaveAttribute("FilterPower", FilterPower, 1.0F)
 
             xtw.SaveAttribute("BackgroundVisible", BackgroundVisible, False)
@@ -51,9 +43,9 @@ Partial Public Class Fractal
 
             xtw.SaveAttribute("EmbossImage", EmbossImage, False)
             xtw.SaveAttribute("EmbossMonochrome", EmbossMonochrome, False)
-            xtw.SaveAttribute("EmbossGrayscale", EmbossGrayscale.ToString, ImageRGB.GrayscaleMethod.Ntsc.ToString)
-            xtw.SaveAttribute("EmbossDirection", EmbossDirection.ToString, ImageEmbossingFilter.DirectionType.East.ToString)
-            xtw.SaveAttribute("EmbossWeight", EmbossWeight.ToString, ImageEmbossingFilter.WeightType.Soften.ToString)
+            xtw.SaveAttribute("EmbossGrayscale", EmbossGrayscale.ToString, ImageRGB.GrayscaleMethod.Luminance.ToString)
+            xtw.SaveAttribute("EmbossDirection", EmbossDirection.ToString, ImageEmbossingFilter.DirectionType.Southwest.ToString)
+            xtw.SaveAttribute("EmbossWeight", EmbossWeight.ToString, ImageEmbossingFilter.WeightType.Normal.ToString)
             xtw.SaveAttribute("EmbossPower", EmbossPower, 1.0F)
             xtw.SaveAttribute("EmbossColor", EmbossColor.ToHexString(False), Default_EmbossColor)
 

@@ -10,9 +10,8 @@ Namespace MiveNex.FractalTools
 Partial Public Class Fractal
 
     ''' <summary>
-    ''' TwoPi is 2 * pi, and DegreeToRadian is pi / 180, so 90 degrees times it gives pi / 2.
+    ''' DegreeToRadian is pi / 180, so 90 degrees times it gives pi / 2.
     ''' </summary>
-    Private Const TwoPi As Double = 6.283185307179586
     Private Const DegreeToRadian As Double = 0.017453292519943295
     Private Const DefaultViewportSize As Double = 4.0
     Private Const DefaultImageWidth As Integer = 600
@@ -60,16 +59,16 @@ Partial Public Class Fractal
     Private Const Default_SolidGuessing As SolidGuessingMode = SolidGuessingMode.Box4x4
     Private Const Default_AverageGuessedSamples As Boolean = True
     Private Const Default_OverSampling As OverSamplingMode = OverSamplingMode.None
-    Private Const Default_AntiAliasingMethod As AntiAliasingFilter.MethodType = AntiAliasingFilter.MethodType.Average
+    Private Const Default_AntiAliasingMethod As AntiAliasingFilter.MethodType = AntiAliasingFilter.MethodType.Average4
     Private Const Default_FilterImage As Boolean = False
-    Private Const Default_FilterWeight As ImageGaussianFilter.WeightType = ImageGaussianFilter.WeightType.Normal
+    Private Const Default_FilterWeight As ImageGaussianFilter.WeightType = ImageGaussianFilter.WeightType.Weight5x5
     Private Const Default_FilterPower As Single = 1.0F
     Private Const Default_BackgroundVisible As Boolean = False
     Private Const Default_BackColor As String = "000000FF"
     Private Const Default_EmbossImage As Boolean = False
     Private Const Default_EmbossMonochrome As Boolean = False
-    Private Const Default_EmbossGrayscale As ImageRGB.GrayscaleMethod = ImageRGB.GrayscaleMethod.Average
-    Private Const Default_EmbossDirection As ImageEmbossingFilter.DirectionType = ImageEmbossingFilter.DirectionType.TopLeft
+    Private Const Default_EmbossGrayscale As ImageRGB.GrayscaleMethod = ImageRGB.GrayscaleMethod.Luminance
+    Private Const Default_EmbossDirection As ImageEmbossingFilter.DirectionType = ImageEmbossingFilter.DirectionType.Southwest
     Private Const Default_EmbossWeight As ImageEmbossingFilter.WeightType = ImageEmbossingFilter.WeightType.Normal
     Private Const Default_EmbossPower As Single = 1.0F
     Private Const Default_EmbossColor As String = "808080"
@@ -83,6 +82,18 @@ Partial Public Class Fractal
     Private Shared NextFractalId As Integer
     Private Shared wm_BlackBrush As System.Drawing.SolidBrush
     Private Shared wm_WhiteBrush As System.Drawing.SolidBrush
+
+    ''' <summary>
+    ''' The default view is centred on the origin, DefaultViewportSize units high over the default
+    ''' image size.
+    ''' </summary>
+    Shared Sub New()
+        Default_ViewCenter = New PointR(0.0, 0.0)
+        Default_PixelSize = DefaultPixelSize
+        Default_Pixels = New PointI(DefaultImageWidth, DefaultImageHeight)
+        wm_BlackBrush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+        wm_WhiteBrush = New System.Drawing.SolidBrush(System.Drawing.Color.White)
+    End Sub
 
     Public FractalId As Integer
     Public Path As String

@@ -95,6 +95,26 @@ Namespace MiveNex.FractalTools
 
     End Sub
 
+    Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+
+      If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+
+      Me.Id = New Guid(xtr.GetAttribute("Id"))
+      Me.Title = xtr.GetAttribute("Title")
+      Me.Type = CType(xtr.LoadAttribute("Type", GetType(EquationType), Default_Type), EquationType)
+      Me.IsJulia = xtr.LoadAttribute("IsJulia", Default_IsJulia)
+      Me.JuliaC.Reset(xtr.LoadAttribute("JuliaC", Default_JuliaC))
+      Me.InitialZ.Reset(xtr.LoadAttribute("InitialZ", Default_InitialZ))
+      Me.MaxPower = xtr.LoadAttribute("MaxPower", Default_MaxPower)
+      Me.PowerFactor = xtr.LoadAttribute("PowerFactor", Default_PowerFactor)
+      xtr.Read()
+      Me.Instructions.Load(xtr, includePropertyValueOverrides)
+
+      ' Leaves the reader on the closing FractalEquation element.
+      xtr.Read()
+
+    End Sub
+
     Public Overrides Function ToString() As String
 
       Return Me.Title

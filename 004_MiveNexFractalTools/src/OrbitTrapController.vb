@@ -401,6 +401,64 @@ Namespace MiveNex.FractalTools
             xtw.WriteEndElement()
         End Sub
 
+        Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+
+            If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+
+            OpacityFactor = xtr.LoadAttribute("OpacityFactor", Default_OpacityFactor)
+            OpacityMin = xtr.LoadAttribute("OpacityMin", Default_OpacityMin)
+            OpacityMax = xtr.LoadAttribute("OpacityMax", Default_OpacityMax)
+            OpacityDecay = xtr.LoadAttribute("OpacityDecay", Default_OpacityDecay)
+
+            ColorSpace = CType(xtr.LoadAttribute("ColorSpace", GetType(ColorSpaceMap), Default_ColorSpace), ColorSpaceMap)
+            HueAdjustment = xtr.LoadAttribute("HueAdjustment", Default_HueAdjustment)
+            SaturationAdjustment = xtr.LoadAttribute("SaturationAdjustment", Default_SaturationAdjustment)
+            LightnessAdjustment = xtr.LoadAttribute("LightnessAdjustment", Default_LightnessAdjustment)
+
+            ContrastAdjustment = xtr.LoadAttribute("ContrastAdjustment", Default_ContrastAdjustment)
+            ContrastAdjustmentCenter = xtr.LoadAttribute("ContrastAdjustmentCenter", Default_ContrastAdjustmentCenter)
+            BrightnessCorrection = xtr.LoadAttribute("BrightnessCorrection", Default_BrightnessCorrection)
+            ContrastCorrection = xtr.LoadAttribute("ContrastCorrection", Default_ContrastCorrection)
+            ContrastCenter = xtr.LoadAttribute("ContrastCenter", Default_ContrastCenter)
+            ContrastLuminance = xtr.LoadAttribute("ContrastLuminance", Default_ContrastLuminance)
+            GammaCorrection = xtr.LoadAttribute("GammaCorrection", Default_GammaCorrection)
+
+            ' Settings Save leaves out while their feature is off go back to their defaults.
+            ApplyDepth = xtr.LoadAttribute("ApplyDepth", Default_ApplyDepth)
+            DepthPower = xtr.LoadAttribute("DepthPower", Default_DepthPower)
+            DepthFactor = xtr.LoadAttribute("DepthFactor", Default_DepthFactor)
+            HighlightDepth = xtr.LoadAttribute("HighlightDepth", Default_HighlightDepth)
+
+            Apply3D = xtr.LoadAttribute("Apply3D", Default_Apply3D)
+            Map3D = CType(xtr.LoadAttribute("Map3D", GetType(Map3DType), Default_Map3D), Map3DType)
+            LightIntensity = xtr.LoadAttribute("LightIntensity", Default_LightIntensity)
+            AmbientLight = xtr.LoadAttribute("AmbientLight", Default_AmbientLight)
+            SpecularK = xtr.LoadAttribute("SpecularK", Default_SpecularK)
+            SpecularN = xtr.LoadAttribute("SpecularN", Default_SpecularN)
+            Curvature = xtr.LoadAttribute("Curvature", Default_Curvature)
+            Style3D = CType(xtr.LoadAttribute("Style3D", GetType(Style3DType), Default_Style3D), Style3DType)
+            Shadow = xtr.LoadAttribute("Shadow", Default_Shadow)
+            ShadowCycles = xtr.LoadAttribute("ShadowCycles", Default_ShadowCycles)
+            Peak = CType(xtr.LoadAttribute("Peak", GetType(OrbitTrapArray.PeakType), Default_Peak), OrbitTrapArray.PeakType)
+            PeakArgS = xtr.LoadAttribute("PeakArgS", Default_PeakArgS)
+            PeakArgN = xtr.LoadAttribute("PeakArgN", Default_PeakArgN)
+            ApplyDepth3D = xtr.LoadAttribute("ApplyDepth3D", Default_ApplyDepth3D)
+            DepthPower3D = xtr.LoadAttribute("DepthPower3D", Default_DepthPower3D)
+            DepthFactor3D = xtr.LoadAttribute("DepthFactor3D", Default_DepthFactor3D)
+
+            ' Children in the order Save writes them; the last Read leaves the reader on the
+            ' closing OrbitTrapController element.
+            xtr.Read()
+            GradientArray.Load(xtr)
+            xtr.Read()
+            TextureArray.Load(xtr)
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            xtr.Read()
+        End Sub
+
 #End Region
 
 
@@ -1195,7 +1253,7 @@ Namespace MiveNex.FractalTools
 
         Private Function name() As String Implements IProcessingInstructionsOwner.Name
 
-            Return OwnerType().ToString & " '" & Title & "'"
+            Return type().ToString & " '" & Title & "'"
         End Function
 
 

@@ -84,6 +84,16 @@ Namespace MiveNex.FractalTools
 
         End Sub
 
+        Friend Sub Load(ByVal xtr As XMLTools.XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+            If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            ' Leaves the reader on the closing OrbitTrap element.
+            xtr.Read()
+        End Sub
+
         Public Sub Load(ByVal xtr As XMLTools.XmlTextReaderEx) Implements IOrbitTrap.Load
             Load(xtr, True)
         End Sub

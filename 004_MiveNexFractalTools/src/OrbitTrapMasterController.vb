@@ -150,6 +150,16 @@ Namespace MiveNex.FractalTools
             xtw.WriteEndElement()
         End Sub
 
+        Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+            If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            ' Leaves the reader on the closing OrbitTrapMasterController element.
+            xtr.Read()
+        End Sub
+
         Public Sub Copy(ByVal source As OrbitTrapMasterController, Optional ByVal copyProperties As Boolean = True)
             Id = source.Id
             Title = source.Title

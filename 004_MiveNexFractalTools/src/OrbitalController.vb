@@ -168,6 +168,52 @@ Namespace MiveNex.FractalTools
             xtw.WriteEndElement()
         End Sub
 
+        Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+            If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+            Id = New Guid(xtr.GetAttribute("Id"))
+            Title = xtr.GetAttribute("Title")
+            ApplyOpacity = xtr.LoadAttribute("ApplyOpacity", Default_ApplyOpacity)
+            BlendColors = xtr.LoadAttribute("BlendColors", Default_BlendColors)
+            OpacityMapping = CType(xtr.LoadAttribute("OpacityMapping", GetType(OpacityMap), Default_OpacityMapping), OpacityMap)
+            InvertOpacity = xtr.LoadAttribute("InvertOpacity", Default_InvertOpacity)
+            OpacityFactor = xtr.LoadAttribute("OpacityFactor", Default_OpacityFactor)
+            Dim count As Integer = xtr.LoadAttribute("AttractorOpacityAdjustmentCount", Default_AttractorOpacityAdjustmentCount)
+            ResetAttractorOpacityAdjustment(AttractorOpacityAdjustmentFromString(xtr.LoadAttribute("AttractorOpacityAdjustment", Default_AttractorOpacityAdjustment), count), count)
+            ' Settings Save leaves out while their feature is off go back to their defaults.
+            AdjustDepth = xtr.LoadAttribute("AdjustDepth", Default_AdjustDepth)
+            ScaleDepth = xtr.LoadAttribute("ScaleDepth", Default_ScaleDepth)
+            MinDepth = xtr.LoadAttribute("MinDepth", Default_MinDepth)
+            MaxDepth = xtr.LoadAttribute("MaxDepth", Default_MaxDepth)
+            DepthTransferProcessor.Load(xtr)
+            AdjustLightness = xtr.LoadAttribute("AdjustLightness", Default_AdjustLightness)
+            ScaleLightness = xtr.LoadAttribute("ScaleLightness", Default_ScaleLightness)
+            MinLightness = xtr.LoadAttribute("MinLightness", Default_MinLightness)
+            MaxLightness = xtr.LoadAttribute("MaxLightness", Default_MaxLightness)
+            LightnessTransferProcessor.Load(xtr)
+            ' Save writes this enum through the Integer overload, so it is read back as a number.
+            DepthLightnessBlend = CType(xtr.LoadAttribute("DepthLightnessBlend", CInt(Default_DepthLightnessBlend)), DepthLightnessBlendType)
+            ColorSpace = CType(xtr.LoadAttribute("ColorSpace", GetType(ColorSpaceMap), Default_ColorSpace), ColorSpaceMap)
+            HueAdjustment = xtr.LoadAttribute("HueAdjustment", Default_HueAdjustment)
+            SaturationAdjustment = xtr.LoadAttribute("SaturationAdjustment", Default_SaturationAdjustment)
+            LightnessAdjustment = xtr.LoadAttribute("LightnessAdjustment", Default_LightnessAdjustment)
+            ContrastAdjustment = xtr.LoadAttribute("ContrastAdjustment", Default_ContrastAdjustment)
+            ContrastAdjustmentCenter = xtr.LoadAttribute("ContrastAdjustmentCenter", Default_ContrastAdjustmentCenter)
+            BrightnessCorrection = xtr.LoadAttribute("BrightnessCorrection", Default_BrightnessCorrection)
+            ContrastCorrection = xtr.LoadAttribute("ContrastCorrection", Default_ContrastCorrection)
+            ContrastCenter = xtr.LoadAttribute("ContrastCenter", Default_ContrastCenter)
+            ContrastLuminance = xtr.LoadAttribute("ContrastLuminance", Default_ContrastLuminance)
+            GammaCorrection = xtr.LoadAttribute("GammaCorrection", Default_GammaCorrection)
+            ' Children in the order Save writes them; the last Read leaves the reader on the
+            ' closing OrbitalController element.
+            xtr.Read()
+            GradientArray.Load(xtr)
+            xtr.Read()
+            TextureArray.Load(xtr)
+            xtr.Read()
+            Instructions.Load(xtr, includePropertyValueOverrides)
+            xtr.Read()
+        End Sub
+
         Public Sub Copy(ByVal source As OrbitalController, Optional ByVal copyProperties As Boolean = True)
             Id = source.Id
             Title = source.Title

@@ -5,10 +5,10 @@ Imports Microsoft.VisualBasic
 Imports MiveNex.Utilities.XMLTools
 Imports MiveNex.Utilities.CommonTools
 
-Imports MiveNex.ComplexExpr
-Imports MiveNex.ComplexExpr.ComplexSymbolTable
-Imports MiveNex.ComplexExpr.ComplexExprMacros
-Imports MiveNex.ComplexExpr.CompilerTools
+Imports MiveNex.FractalTools.ComplexExpr
+Imports MiveNex.FractalTools.ComplexExpr.ComplexSymbolTable
+Imports MiveNex.FractalTools.ComplexExpr.ComplexExprMacros
+Imports MiveNex.FractalTools.CompilerTools
 
 
 Namespace MiveNex.FractalTools
@@ -52,6 +52,19 @@ Public Class OrbitalEquation
 
 		Instructions.Save(xtw, includePropertyValueOverrides)
 		xtw.WriteEndElement()
+	End Sub
+
+	Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+		If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+		Id = New System.Guid(xtr.GetAttribute("Id"))
+		Title = xtr.GetAttribute("Title")
+		ZInitMin.Reset(xtr.LoadAttribute("ZInitMin", Default_ZInitMin))
+		SingleAttractor = xtr.LoadAttribute("SingleAttractor", Default_SingleAttractor)
+
+		xtr.Read()
+		Instructions.Load(xtr, includePropertyValueOverrides)
+		' Leaves the reader on the closing OrbitalEquation element.
+		xtr.Read()
 	End Sub
 
 	Public Overrides Function ToString() As String

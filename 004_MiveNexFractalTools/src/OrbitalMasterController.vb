@@ -100,6 +100,16 @@ Partial Public Class OrbitalMasterController
     xtw.WriteEndElement()
   End Sub
 
+  Friend Sub Load(ByVal xtr As XMLTools.XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+    If Not xtr.IsElement(ElementName) Then Throw New Exception("bad file format")
+    Id = New Guid(xtr.GetAttribute("Id"))
+    Title = xtr.GetAttribute("Title")
+    xtr.Read()
+    Instructions.Load(xtr, includePropertyValueOverrides)
+    ' Leaves the reader on the closing OrbitalMasterController element.
+    xtr.Read()
+  End Sub
+
   ''' <summary>
   ''' The Id is copied too, so a copy has the same identity as its source. Callers that need a
   ''' distinct object reset the Id, as CreateObject and ResetObjectId do.
@@ -212,7 +222,7 @@ Partial Public Class OrbitalMasterController
   End Function
 
   Private Function Name() As String Implements IProcessingInstructionsOwner.Name
-    Return String.Concat(OwnerType().ToString, " '", Title, "'")
+    Return String.Concat([Type]().ToString, " '", Title, "'")
   End Function
 
   Private Function Data() As Object Implements IProcessingInstructionsOwner.Data

@@ -113,6 +113,16 @@ Partial Public Class Transformation
         xtw.WriteEndElement()
     End Sub
 
+    Friend Sub Load(ByVal xtr As XmlTextReaderEx, ByVal includePropertyValueOverrides As Boolean)
+        If Not xtr.IsElement(ElementName(Type)) Then Throw New Exception("bad file format")
+        Id = New Guid(xtr.GetAttribute("Id"))
+        Title = xtr.GetAttribute("Title")
+        xtr.Read()
+        Instructions.Load(xtr, includePropertyValueOverrides)
+        ' Leaves the reader on the closing transformation element.
+        xtr.Read()
+    End Sub
+
     Public Sub Copy( _
             ByVal source As Transformation, _
             Optional ByVal copyProperties As Boolean = True)
@@ -342,7 +352,7 @@ Partial Public Class Transformation
     End Function
 
     Private Function IProcessingInstructionsOwner_Name() As String Implements IProcessingInstructionsOwner.Name
-        Return OwnerType().ToString & " '" & Title & "'"
+        Return OwnerType(Type).ToString & " '" & Title & "'"
     End Function
 
     Private Function IProcessingInstructionsOwner_Data() As Object Implements IProcessingInstructionsOwner.Data
