@@ -9,4 +9,6 @@ Public Interface ILSystemDisplay
 
     Sub ChangeColor(ByVal colorIndex As Integer)
 
+    ReadOnly Property XYSpace() As XYSpace
+
 End Interface

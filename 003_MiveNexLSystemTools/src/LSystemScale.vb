@@ -15,6 +15,14 @@ Public Class LSystemScale
     Public MinColor As Integer = Integer.MaxValue
     Public MaxColor As Integer = Integer.MinValue
 
+    Private m_XYSpace As New XYSpace
+
+    Public ReadOnly Property XYSpace() As XYSpace Implements ILSystemDisplay.XYSpace
+        Get
+            Return m_XYSpace
+        End Get
+    End Property
+
     Public Sub ChangeColor(ByVal colorIndex As Integer) Implements ILSystemDisplay.ChangeColor
         If colorIndex < MinColor Then MinColor = colorIndex
         If colorIndex > MaxColor Then MaxColor = colorIndex
