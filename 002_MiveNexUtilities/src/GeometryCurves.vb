@@ -25,8 +25,8 @@ Namespace Global.MiveNex.Geometry
 
         ''' <summary>
         ''' The point at distance k from the curve along its normal, to the right of the direction
-        ''' of travel (outside for a counterclockwise curve). Where the curve stops (a cusp) the
-        ''' direction just after t is used.
+        ''' of travel (outside for a counterclockwise curve). Where the curve stops (a cusp) it
+        ''' leaves along its second derivative, which then gives the direction.
         ''' </summary>
         Protected Function ParallelPoint(ByVal t As Double, ByVal k As Double) As PointR
             Const h As Double = 0.000001
@@ -35,8 +35,9 @@ Namespace Global.MiveNex.Geometry
             d.Subtract(Position(t - h))
             Dim length As Double = Math.Sqrt(d.X * d.X + d.Y * d.Y)
             If length < h * 0.001 Then
-                d = Position(t + h)
-                d.Subtract(p)
+                d = Position(t + 1000 * h)
+                d.Add(Position(t - 1000 * h))
+                d.Add(-2 * p.X, -2 * p.Y)
                 length = Math.Sqrt(d.X * d.X + d.Y * d.Y)
             End If
             If length > 0 Then p.Add(k * d.Y / length, -k * d.X / length)
