@@ -243,11 +243,11 @@ Public Class Classic
             Return Classic.ElementName
         End Function
 
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
 
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "proppage\class.htm"
         End Function
 
@@ -255,7 +255,7 @@ Public Class Classic
         ''' <summary>
         ''' Frees the editor's control when the node releases it.
         ''' </summary>
-        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor)
+        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
             editor.Control().Dispose()
         End Sub
 

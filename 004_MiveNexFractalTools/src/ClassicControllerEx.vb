@@ -180,7 +180,7 @@ Public Class ClassicControllerEx
         ' Cloned so that adding ViewportMagnification does not alter the shared default list.
         Dim RequiredExternalOperandList As ArrayList = CompilerTools.DefaultLiteralArray.Clone
 
-        Dim lit As ComplexExpr.Literal = ComplexExpr.CreateLiteral("ViewportMagnification", m_Fractal.ViewportMagnification)
+        Dim lit As ComplexExpr.ComplexSymbol = ComplexExpr.CreateLiteral("ViewportMagnification", m_Fractal.ViewportMagnification)
 
         RequiredExternalOperandList.Add(lit)
 

@@ -107,7 +107,7 @@ Public Class CompositeOrbitTrap
 	''' This trap scores nothing by itself and leaves p unchanged. Results come only through the
 	''' overload below, which lets the member traps fill trapped.
 	''' </summary>
-	Public Sub Apply(ByVal z As MiveNex.Geometry.ComplexNumber, ByRef p As SamplePoint) Implements IOrbitTrap.Apply
+	Public Sub Apply(ByVal z As ComplexNumber, ByRef p As SamplePoint) Implements IOrbitTrap.Apply
 	End Sub
 
 	''' <summary>

@@ -163,10 +163,10 @@ Namespace MiveNex.FractalTools
 			Private Function Label() As String Implements IPropertiesEditorNode.Label
 				Return m_Trap.LongTrapName
 			End Function
-			Public Function IsInstructionsEditor() As Boolean
+			Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
 				Return False
 			End Function
-			Public Function HelpPath() As String
+			Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
 				Return "proppage\otmepi.htm"
 			End Function
 

@@ -248,6 +248,26 @@ Partial Public Class Fractal
         RaiseEvent FractalViewChanged(Me, New EventArgs)
     End Sub
 
+    ''' <summary>
+    ''' View > Home: the default center, angle and magnification for the current image size.
+    ''' </summary>
+    Public Sub ZoomReset()
+        ViewCenter = Default_ViewCenter
+        ViewAngle = Default_ViewAngle
+        Magnification = DefaultMagnification
+    End Sub
+
+    ''' <summary>
+    ''' origin is the point of cell (0, 0) of a count grid of cells size wide. Column i adds deltaX
+    ''' and row j subtracts deltaY, as in ImagePointToFractalPoint.
+    ''' </summary>
+    Private Sub GetViewport(ByVal size As Double, ByVal count As PointI, ByRef origin As PointR, ByRef deltaX As PointR, ByRef deltaY As PointR)
+        Dim C As Double = Math.Cos(ViewAngle), S As Double = Math.Sin(ViewAngle)
+        deltaX = New PointR(size * C, -size * S)
+        deltaY = New PointR(size * S, size * C)
+        origin = New PointR(ViewCenter.X - deltaX.X * (count.X \ 2) + deltaY.X * (count.Y \ 2), ViewCenter.Y - deltaX.Y * (count.X \ 2) + deltaY.Y * (count.Y \ 2))
+    End Sub
+
     Public Event FractalViewChanged As FractalViewChangedEventHandler
 
 #End Region

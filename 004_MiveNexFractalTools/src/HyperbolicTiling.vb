@@ -1062,6 +1062,18 @@ NextTry:
         Return True
     End Function
 
+    ''' <summary>
+    ''' The disc isometry z -> (z + a) / (conj(a) z + 1), which moves the origin to a.
+    ''' </summary>
+    Private Function Translation(ByVal a As ComplexNumber) As MobiusTransform
+        Dim result As MobiusTransform
+
+        result.A = ComplexConstants.ComplexOne : result.B = a
+        result.C = ComplexNumber.Conj(a) : result.D = ComplexConstants.ComplexOne
+
+        Return result
+    End Function
+
     Private Function Rotation(ByVal angle As Double) As MobiusTransform
         Dim result As MobiusTransform
 

@@ -192,18 +192,18 @@ Namespace MiveNex.FractalTools
       End Function
 
       Private Function CreateEditor(ByVal container As IPropertiesEditorContainer) As IPropertiesEditor Implements IPropertiesEditorNode.CreateEditor
-        Return New Editors.IsogonalPolygonOrbitTrapEditor(Label, m_Trap)
+        Return New IsogonalPolygonOrbitTrapEditor(Label, m_Trap)
       End Function
 
       Private Function Label() As String Implements IPropertiesEditorNode.Label
         Return m_Trap.LongTrapName
       End Function
 
-      Public Function IsInstructionsEditor() As Boolean
+      Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
         Return False
       End Function
 
-      Public Function HelpPath() As String
+      Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
         Return "proppage\otmiso.htm"
       End Function
 

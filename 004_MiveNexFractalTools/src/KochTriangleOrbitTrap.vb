@@ -145,10 +145,10 @@ Namespace MiveNex.FractalTools
 			Private Function Label() As String Implements IPropertiesEditorNode.Label
                 Return m_Trap.LongTrapName
 			End Function
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
                 Return False
             End Function
-            Public Function HelpPath() As String
+            Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
                 Return "proppage\otmkt.htm"
             End Function
             Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements MiveNex.Utilities.IPropertiesEditorNode.ReleaseEditor

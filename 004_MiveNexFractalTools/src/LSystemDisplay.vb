@@ -31,7 +31,7 @@ Public Class LSystemDisplay
     End Property
 
     Public Sub Reset(ByVal image As Image, ByVal fractal As Fractal, _
-       ByVal minColor As Integer, ByVal maxColor As Integer, ByVal lineWidth As Integer) Implements ILSystemDisplay.Reset
+       ByVal minColor As Integer, ByVal maxColor As Integer, ByVal lineWidth As Integer)
 
         m_Fractal = fractal
         m_LSystemProperties = m_Fractal.LSystemProperties
@@ -70,7 +70,7 @@ Public Class LSystemDisplay
 
     End Sub
 
-    Public Sub Dispose() Implements ILSystemDisplay.Dispose
+    Public Sub Dispose()
 
         If Not m_Image Is Nothing Then
             m_Graphics.Dispose()

@@ -86,6 +86,18 @@ Public Structure MobiusTransform
     End Function
 
     ''' <summary>
+    ''' The adjugate (D, -B; -C, A), the map that InverseTransform applies.
+    ''' </summary>
+    Public Function Inverse() As MobiusTransform
+        Dim m As MobiusTransform
+        m.A = D
+        m.B = ComplexNumber.Negate(B)
+        m.C = ComplexNumber.Negate(C)
+        m.D = A
+        Return m
+    End Function
+
+    ''' <summary>
     ''' Shortcut for ForwardTransform of zero, which is B / D.
     ''' </summary>
     Public Function ForwardTransform0() As ComplexNumber

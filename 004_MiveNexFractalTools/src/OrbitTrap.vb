@@ -557,6 +557,42 @@ Public Class OrbitTrap
 
 #Region " Public Methods "
 
+   ''' <summary>
+   ''' Like Classic.Solidify, each step prepares only what its stage reads. The sorting directives
+   ''' reorder m_TrapIdx, so only they reset it for every point.
+   ''' </summary>
+   Public Sub Solidify(ByVal f As Fractal, ByVal step0 As Fractal.ProcessingStep)
+      Select Case step0
+         Case Fractal.ProcessingStep.GenerateSamples
+            m_Fractal = f
+            OrbitTrapArray.Solidify(m_Fractal, False, False)
+            TrappedArrayCount = OrbitTrapArray.TrappedArrayCount
+            ReDim m_TrapIdx(TrappedArrayCount - 1)
+            For i As Integer = 0 To TrappedArrayCount - 1
+               m_TrapIdx(i) = i
+            Next
+            m_TrapIdxVolatile = (Directive <> TrapDirective.TrapFirstPoint AndAlso
+               Directive <> TrapDirective.TrapLastPoint)
+            m_MatchTrapIndex = (MatchCriteria = MatchCriteriaMap.TrapPointWithSmallestIndex OrElse
+               MatchCriteria = MatchCriteriaMap.TrapPointWithLargestIndex)
+            m_MatchSmallestValue = (MatchCriteria = MatchCriteriaMap.TrapPointWithSmallestIndex OrElse
+               MatchCriteria = MatchCriteriaMap.TrapPointWithSmallestDelta)
+            If Directive = TrapDirective.TrapPointsUsingDwellPattern Then InitializePattern()
+         Case Fractal.ProcessingStep.NormalizeData
+            TrapCountNormalizer.Solidify(m_Fractal)
+            TrapDeltaNormalizer.Solidify(m_Fractal)
+            TrapIndexNormalizer.Solidify(m_Fractal)
+         Case Fractal.ProcessingStep.MapToImage
+            ControllerArray.Solidify(m_Fractal)
+            MasterController.Solidify(m_Fractal)
+            If MasterController.IsDefaultController() Then
+               Controller0 = ControllerArray.Controller(0)
+            Else
+               Controller0 = Nothing
+            End If
+      End Select
+   End Sub
+
    Public Function OrbitTransformationRequired() As Boolean
       Return OrbitTrapArray.SourcePoint =
          FractalTools.OrbitTrapArray.PointType.OrbitTransformationPoint

@@ -188,6 +188,22 @@ Public Class PenroseKiteOrbitTrap
 		End If
 	End Sub
 
+	''' -------------------------------------------------------------------------------------------
+	''' <summary>
+	''' The kite with long edges 1: vertex 0 is the 72 degree tip and vertex 2 the 144 degree
+	''' corner, both on the x axis about the origin; vertices 1 and 3 are the side corners.
+	''' </summary>
+	''' -------------------------------------------------------------------------------------------
+	Private Function BaseKite() As PointR()
+		Dim kite(3) As PointR
+		Dim a As Double = Math.PI / 5
+		kite(0) = New PointR(-0.5, 0.0)
+		kite(1) = New PointR(Math.Cos(a) - 0.5, Math.Sin(a))
+		kite(2) = New PointR(0.5, 0.0)
+		kite(3) = New PointR(Math.Cos(a) - 0.5, -Math.Sin(a))
+		Return kite
+	End Function
+
 	Friend Class PenroseKiteOrbitTrapEditorNode
 		Implements IPropertiesEditorNode
 
@@ -209,11 +225,11 @@ Public Class PenroseKiteOrbitTrap
 			Return m_Trap.LongTrapName
 		End Function
 
-		Public Function IsInstructionsEditor() As Boolean
+		Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
 			Return False
 		End Function
 
-		Public Function HelpPath() As String
+		Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
 			Return "proppage\otmpk.htm"
 		End Function
 

@@ -157,7 +157,7 @@ Public Class RectangleOrbitTrap
             Return m_Trap.LongTrapName
         End Function
 
-        Function IsInstructionsEditor() As Boolean
+        Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
 

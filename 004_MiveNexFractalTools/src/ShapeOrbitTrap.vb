@@ -282,15 +282,15 @@ Namespace MiveNex.FractalTools
                 Return m_Trap.LongTrapName
             End Function
 
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements Utilities.IPropertiesEditorNode.IsInstructionsEditor
                 Return False
             End Function
 
-            Public Function HelpPath() As String
+            Public Function HelpPath() As String Implements Utilities.IPropertiesEditorNode.HelpPath
                 Return "proppage\otmshp.htm"
             End Function
 
-            Public Sub ReleaseEditor(ByVal editor As Utilities.IPropertiesEditor)
+            Public Sub ReleaseEditor(ByVal editor As Utilities.IPropertiesEditor) Implements Utilities.IPropertiesEditorNode.ReleaseEditor
                 ' Disposes the control of the editor that CreateEditor returned.
                 editor.Control.Dispose()
             End Sub

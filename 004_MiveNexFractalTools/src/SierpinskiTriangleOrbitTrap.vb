@@ -145,14 +145,14 @@ Public Class SierpinskiTriangleOrbitTrap
             Return m_Trap.LongTrapName
         End Function
 
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements Utilities.IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements Utilities.IPropertiesEditorNode.HelpPath
             Return "proppage\otmst.htm"
         End Function
 
-        Public Sub ReleaseEditor(ByVal editor As Utilities.IPropertiesEditor)
+        Public Sub ReleaseEditor(ByVal editor As Utilities.IPropertiesEditor) Implements Utilities.IPropertiesEditorNode.ReleaseEditor
             editor.Control.Dispose()
         End Sub
 

@@ -160,11 +160,11 @@ Namespace MiveNex.FractalTools
                 Return m_Trap.LongTrapName
             End Function
 
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
                 Return False
             End Function
 
-            Public Function HelpPath() As String
+            Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
                 Return "proppage\otmspi.htm"
             End Function
 

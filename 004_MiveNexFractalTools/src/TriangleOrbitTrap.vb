@@ -162,13 +162,13 @@ Public Class TriangleOrbitTrap
         Private Function Label() As String Implements IPropertiesEditorNode.Label
             Return m_Trap.LongTrapName
         End Function
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "proppage\otmtri.htm"
         End Function
-        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor)
+        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
             ' The node disposes the editor control it created.
             editor.Control.Dispose()
         End Sub
