@@ -376,6 +376,18 @@ Partial Public Class RichTextBoxEx
 
     '
     '***************************************************************************************
+    '  Find - Selects the match, as the find dialog expects; Mono's RichTextBox only returns it.
+    '***************************************************************************************
+    '
+    Public Shadows Function Find(ByVal str As String, ByVal start As Integer, ByVal [end] As Integer, _
+        ByVal options As RichTextBoxFinds) As Integer
+        Dim pos As Integer = MyBase.Find(str, start, [end], options)
+        If pos >= 0 Then [Select](pos, str.Length)
+        Return pos
+    End Function
+
+    '
+    '***************************************************************************************
     '  ShowFindDialog - Create and show the find dialog.
     '***************************************************************************************
     '
