@@ -65,6 +65,7 @@ Public Class ListBoxEx
         Public Enum UpdateType
             Insert
             Delete
+            AddItems = Insert
         End Enum
     End Class
 
