@@ -652,6 +652,9 @@ SkipPlotCode:
                 lineWidth = CInt(imageHeight * LSystemProperties.LineWidth)
             End If
 
+            ' depthCount and segmentCount hold the colour range. Without colour commands it stays
+            ' empty (minimum above maximum), and every segment has colour 0.
+            If depthCount > segmentCount Then depthCount = 0 : segmentCount = 0
             display.Reset(image, Me, depthCount, segmentCount, lineWidth)
             Return True
         End If
