@@ -425,28 +425,33 @@ Namespace MiveNex.FractalTools
             ContrastLuminance = xtr.LoadAttribute("ContrastLuminance", Default_ContrastLuminance)
             GammaCorrection = xtr.LoadAttribute("GammaCorrection", Default_GammaCorrection)
 
-            ' Settings Save leaves out while their feature is off go back to their defaults.
+            ' As in Save, the depth and 3D settings are read only while their feature is on; the
+            ' others keep their current values.
             ApplyDepth = xtr.LoadAttribute("ApplyDepth", Default_ApplyDepth)
-            DepthPower = xtr.LoadAttribute("DepthPower", Default_DepthPower)
-            DepthFactor = xtr.LoadAttribute("DepthFactor", Default_DepthFactor)
-            HighlightDepth = xtr.LoadAttribute("HighlightDepth", Default_HighlightDepth)
+            If ApplyDepth Then
+                DepthPower = xtr.LoadAttribute("DepthPower", Default_DepthPower)
+                DepthFactor = xtr.LoadAttribute("DepthFactor", Default_DepthFactor)
+                HighlightDepth = xtr.LoadAttribute("HighlightDepth", Default_HighlightDepth)
+            End If
 
             Apply3D = xtr.LoadAttribute("Apply3D", Default_Apply3D)
-            Map3D = CType(xtr.LoadAttribute("Map3D", GetType(Map3DType), Default_Map3D), Map3DType)
-            LightIntensity = xtr.LoadAttribute("LightIntensity", Default_LightIntensity)
-            AmbientLight = xtr.LoadAttribute("AmbientLight", Default_AmbientLight)
-            SpecularK = xtr.LoadAttribute("SpecularK", Default_SpecularK)
-            SpecularN = xtr.LoadAttribute("SpecularN", Default_SpecularN)
-            Curvature = xtr.LoadAttribute("Curvature", Default_Curvature)
-            Style3D = CType(xtr.LoadAttribute("Style3D", GetType(Style3DType), Default_Style3D), Style3DType)
-            Shadow = xtr.LoadAttribute("Shadow", Default_Shadow)
-            ShadowCycles = xtr.LoadAttribute("ShadowCycles", Default_ShadowCycles)
-            Peak = CType(xtr.LoadAttribute("Peak", GetType(OrbitTrapArray.PeakType), Default_Peak), OrbitTrapArray.PeakType)
-            PeakArgS = xtr.LoadAttribute("PeakArgS", Default_PeakArgS)
-            PeakArgN = xtr.LoadAttribute("PeakArgN", Default_PeakArgN)
-            ApplyDepth3D = xtr.LoadAttribute("ApplyDepth3D", Default_ApplyDepth3D)
-            DepthPower3D = xtr.LoadAttribute("DepthPower3D", Default_DepthPower3D)
-            DepthFactor3D = xtr.LoadAttribute("DepthFactor3D", Default_DepthFactor3D)
+            If Apply3D Then
+                Map3D = CType(xtr.LoadAttribute("Map3D", GetType(Map3DType), Default_Map3D), Map3DType)
+                LightIntensity = xtr.LoadAttribute("LightIntensity", Default_LightIntensity)
+                AmbientLight = xtr.LoadAttribute("AmbientLight", Default_AmbientLight)
+                SpecularK = xtr.LoadAttribute("SpecularK", Default_SpecularK)
+                SpecularN = xtr.LoadAttribute("SpecularN", Default_SpecularN)
+                Curvature = xtr.LoadAttribute("Curvature", Default_Curvature)
+                Style3D = CType(xtr.LoadAttribute("Style3D", GetType(Style3DType), Default_Style3D), Style3DType)
+                Shadow = xtr.LoadAttribute("Shadow", Default_Shadow)
+                ShadowCycles = xtr.LoadAttribute("ShadowCycles", Default_ShadowCycles)
+                Peak = CType(xtr.LoadAttribute("Peak", GetType(OrbitTrapArray.PeakType), Default_Peak), OrbitTrapArray.PeakType)
+                PeakArgS = xtr.LoadAttribute("PeakArgS", Default_PeakArgS)
+                PeakArgN = xtr.LoadAttribute("PeakArgN", Default_PeakArgN)
+                ApplyDepth3D = xtr.LoadAttribute("ApplyDepth3D", Default_ApplyDepth3D)
+                DepthPower3D = xtr.LoadAttribute("DepthPower3D", Default_DepthPower3D)
+                DepthFactor3D = xtr.LoadAttribute("DepthFactor3D", Default_DepthFactor3D)
+            End If
 
             ' Children in the order Save writes them; the last Read leaves the reader on the
             ' closing OrbitTrapController element.

@@ -179,17 +179,22 @@ Namespace MiveNex.FractalTools
             OpacityFactor = xtr.LoadAttribute("OpacityFactor", Default_OpacityFactor)
             Dim count As Integer = xtr.LoadAttribute("AttractorOpacityAdjustmentCount", Default_AttractorOpacityAdjustmentCount)
             ResetAttractorOpacityAdjustment(AttractorOpacityAdjustmentFromString(xtr.LoadAttribute("AttractorOpacityAdjustment", Default_AttractorOpacityAdjustment), count), count)
-            ' Settings Save leaves out while their feature is off go back to their defaults.
+            ' As in Save, the depth and lightness settings are read only while their adjustment is
+            ' on; the others keep their current values.
             AdjustDepth = xtr.LoadAttribute("AdjustDepth", Default_AdjustDepth)
-            ScaleDepth = xtr.LoadAttribute("ScaleDepth", Default_ScaleDepth)
-            MinDepth = xtr.LoadAttribute("MinDepth", Default_MinDepth)
-            MaxDepth = xtr.LoadAttribute("MaxDepth", Default_MaxDepth)
-            DepthTransferProcessor.Load(xtr)
+            If AdjustDepth Then
+                ScaleDepth = xtr.LoadAttribute("ScaleDepth", Default_ScaleDepth)
+                MinDepth = xtr.LoadAttribute("MinDepth", Default_MinDepth)
+                MaxDepth = xtr.LoadAttribute("MaxDepth", Default_MaxDepth)
+                DepthTransferProcessor.Load(xtr)
+            End If
             AdjustLightness = xtr.LoadAttribute("AdjustLightness", Default_AdjustLightness)
-            ScaleLightness = xtr.LoadAttribute("ScaleLightness", Default_ScaleLightness)
-            MinLightness = xtr.LoadAttribute("MinLightness", Default_MinLightness)
-            MaxLightness = xtr.LoadAttribute("MaxLightness", Default_MaxLightness)
-            LightnessTransferProcessor.Load(xtr)
+            If AdjustLightness Then
+                ScaleLightness = xtr.LoadAttribute("ScaleLightness", Default_ScaleLightness)
+                MinLightness = xtr.LoadAttribute("MinLightness", Default_MinLightness)
+                MaxLightness = xtr.LoadAttribute("MaxLightness", Default_MaxLightness)
+                LightnessTransferProcessor.Load(xtr)
+            End If
             ' Save writes this enum through the Integer overload, so it is read back as a number.
             DepthLightnessBlend = CType(xtr.LoadAttribute("DepthLightnessBlend", CInt(Default_DepthLightnessBlend)), DepthLightnessBlendType)
             ColorSpace = CType(xtr.LoadAttribute("ColorSpace", GetType(ColorSpaceMap), Default_ColorSpace), ColorSpaceMap)
