@@ -298,13 +298,16 @@ Namespace Global.MiveNex.Geometry
 
         ''' <summary>
         ''' Data x1 maps to screen sx1 and x2 to sx2, and likewise for y; the screen offset is
-        ''' cleared. Reversed screen limits mirror that axis.
+        ''' cleared. Reversed screen limits mirror that axis, and an empty data range (a flat
+        ''' drawing) maps to sx1 or sy1.
         ''' </summary>
         Public Sub Reset(ByVal x1 As Double, ByVal x2 As Double, ByVal y1 As Double, ByVal y2 As Double, _
             ByVal sx1 As Double, ByVal sx2 As Double, ByVal sy1 As Double, ByVal sy2 As Double)
-            m_XScale = (sx2 - sx1) / (x2 - x1)
+            m_XScale = 0
+            m_YScale = 0
+            If x2 <> x1 Then m_XScale = (sx2 - sx1) / (x2 - x1)
             m_XOffset = sx1 - x1 * m_XScale
-            m_YScale = (sy2 - sy1) / (y2 - y1)
+            If y2 <> y1 Then m_YScale = (sy2 - sy1) / (y2 - y1)
             m_YOffset = sy1 - y1 * m_YScale
             m_XScreenOffset = 0
             m_YScreenOffset = 0

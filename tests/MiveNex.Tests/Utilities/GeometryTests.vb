@@ -60,6 +60,8 @@ Public Class GeometryTests
     s.ResetScreenOffset(3, 4)
     Near(103, 4, s.DataPointToScreenPoint(New PointR(10, 5)))
     Assert.Equal(54, s.YScreen(0), 9)
+    s.Reset(0, 10, 2, 2, 0, 100, 7, 7)
+    Near(50, 7, s.DataPointToScreenPoint(New PointR(5, 2)))
   End Sub
 
   Public Shared ReadOnly Property Curves As IEnumerable(Of Object())
