@@ -1,10 +1,10 @@
 Namespace Global.MiveNex.Geometry
 
     ''' <summary>
-    ''' A closed plane curve whose parameter t runs over one Period.
+    ''' A closed plane curve whose parameter t runs over one period (2 pi unless the curve sets it).
     ''' </summary>
     Public MustInherit Class ParametricCurve
-        Protected Period As Double = 2 * Math.PI
+        Protected m_Period As Double = 2 * Math.PI
 
         Protected MustOverride Function Position(ByVal t As Double) As PointR
 
@@ -18,7 +18,7 @@ Namespace Global.MiveNex.Geometry
         Public Function GenerateCurve(ByVal count As Integer) As PointR()
             Dim p(count - 1) As PointR
             For i As Integer = 0 To count - 1
-                p(i) = CurvePoint(i * Period / (count - 1))
+                p(i) = CurvePoint(i * m_Period / (count - 1))
             Next
             Return p
         End Function
@@ -57,7 +57,7 @@ Namespace Global.MiveNex.Geometry
         Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double)
             m_R = revolutions / cusps
             m_D = delta * m_R
-            Period = 2 * Math.PI * revolutions
+            m_Period = 2 * Math.PI * revolutions
         End Sub
 
         Public Overridable Function OuterRadius() As Double
@@ -80,7 +80,7 @@ Namespace Global.MiveNex.Geometry
         Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double)
             m_R = revolutions / cusps
             m_D = delta * m_R
-            Period = 2 * Math.PI * revolutions
+            m_Period = 2 * Math.PI * revolutions
         End Sub
 
         Public Overridable Function OuterRadius() As Double
@@ -104,8 +104,8 @@ Namespace Global.MiveNex.Geometry
         Public Sub New(ByVal numerator As Integer, ByVal denominator As Integer, ByVal radius As Double)
             m_K = numerator / denominator
             m_Radius = radius
-            Period = Math.PI * denominator
-            If (numerator * denominator) Mod 2 = 0 Then Period *= 2
+            m_Period = Math.PI * denominator
+            If (numerator * denominator) Mod 2 = 0 Then m_Period *= 2
         End Sub
 
         Protected Overrides Function Position(ByVal t As Double) As PointR
