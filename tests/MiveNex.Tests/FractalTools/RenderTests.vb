@@ -1,0 +1,95 @@
+Imports System.Drawing
+Imports System.IO
+Imports MiveNex.Geometry
+Imports MiveNex.ImageTools
+Imports MiveNex.Utilities
+Imports MiveNex.FractalTools
+Imports Xunit
+
+''' <summary>
+''' Renders through Fractal.GenerateFractalImage as the program does, on small images, in a Home
+''' folder holding the example data files; the user is unregistered.
+''' </summary>
+<Collection("FractalTools")>
+Public Class RenderTests
+
+  Private Class Task
+    Implements ITaskController
+    Public Sub Start(ByVal task As String) Implements ITaskController.Start
+    End Sub
+    Public Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
+    End Sub
+    Public Sub Yield() Implements ITaskController.Yield
+    End Sub
+    Public Sub Finish() Implements ITaskController.Finish
+    End Sub
+  End Class
+
+  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexRender" & Guid.NewGuid().ToString("N"))
+
+  Private Shared Function NewFractal(ByVal type As Fractal.FractalType, ByVal x As Integer, ByVal y As Integer) As Fractal
+    ProductInfo.ResetProductHome(Home)
+    ProductInfo.CreateProductHome()
+    Fractal.SetupDataFiles()
+    Dim f As New Fractal
+    f.Type = type
+    f.Resize(New PointI(x, y))
+    Return f
+  End Function
+
+  Private Shared Function Render(ByVal f As Fractal) As Bitmap
+    f.GenerateFractalImage(New Task, Nothing, False)
+    Assert.True(f.IsValid, DebugOutput.Text())
+    Return CType(f.FractalImage(), Bitmap)
+  End Function
+
+  Private Shared Function Marked(ByVal b As Bitmap, ByVal back As Color, ByVal x0 As Integer, ByVal x1 As Integer, ByVal y0 As Integer, ByVal y1 As Integer) As Boolean
+    For y As Integer = y0 To y1
+      For x As Integer = x0 To x1
+        If b.GetPixel(x, y) <> back Then Return True
+      Next
+    Next
+    Return False
+  End Function
+
+  <Fact>
+  Public Sub ZoomInCentresOnTheClickedPointAndHomeResets()
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Classic, 100, 80)
+    f.ViewAngle = 0.3
+    Dim p As PointR = f.ImagePointToFractalPoint(70, 20)
+    Dim size As Double = f.PixelSize
+    f.ZoomIn(New PointI(70, 20), 0, 0.5)
+    Assert.Equal(p.X, f.ViewCenter.X, 9)
+    Assert.Equal(p.Y, f.ViewCenter.Y, 9)
+    Assert.Equal(size / 2, f.PixelSize, 12)
+    f.ZoomOut(New PointI(50, 40), 0, 0.5)
+    Assert.Equal(size, f.PixelSize, 12)
+    f.ZoomReset()
+    Assert.Equal(0.0, f.ViewCenter.X)
+    Assert.Equal(0.0, f.ViewAngle)
+    Assert.Equal(1.0, f.Magnification, 9)
+  End Sub
+
+  Private Shared Function LSystemImage(ByVal rotation As LSystemProperties.RotationType) As Bitmap
+    Dim f As Fractal = NewFractal(Fractal.FractalType.LSystem, 100, 80)
+    f.BackColor = ImageRGB.FromHexString("808080FF")
+    f.LSystemProperties.Rotation = rotation
+    Dim b As Bitmap = Render(f)
+    Assert.True(f.IsMarked)
+    Return b
+  End Function
+
+  <Fact>
+  Public Sub LSystemDrawsItsStrokesUnderTheWatermark()
+    ' The first example is a Koch curve: at order 2 a bumped stroke across the middle, upright
+    ' when turned by a quarter. The watermark crosses the middle, so only the ends are looked at.
+    Dim flat As Bitmap = LSystemImage(LSystemProperties.RotationType.Angle0)
+    Dim upright As Bitmap = LSystemImage(LSystemProperties.RotationType.Angle90)
+    Dim back As Color = Color.FromArgb(128, 128, 128)
+    Assert.True(Marked(flat, back, 10, 14, 20, 58))
+    Assert.False(Marked(upright, back, 10, 14, 20, 58))
+    Assert.True(Marked(upright, back, 30, 70, 10, 14))
+    Assert.False(Marked(flat, back, 30, 70, 10, 14))
+  End Sub
+
+End Class
