@@ -167,7 +167,7 @@ Public Class FractalDataInformation
     ''' </summary>
     ''' 
     Private Sub UpdateEnabled()
-        ' A Classic or Orbital fractal whose normalizer array is Nothing, and the Other type, fall
+        ' A Classic or Orbital fractal whose normalizer array is Nothing, and the LSystem type, fall
         ' through to the disable-all block below. Any other type returns and leaves the controls
         ' as they were.
         Select Case m_Fractal.Type
@@ -227,7 +227,7 @@ Public Class FractalDataInformation
 
                 End If
 
-            Case Fractal.FractalType.Other
+            Case Fractal.FractalType.LSystem
 
             Case Else
                 Return
@@ -369,10 +369,10 @@ Public Class FractalDataInformation
             cboRegion.Items.Clear()
             Select Case normalizer.Method
 
-                Case SampleDataNormalizer.NormalizationMethod.InsideOutside
+                Case SampleDataNormalizer.NormalizationMethod.InsideAndOutsideSeparately
                     cboRegion.Items.AddRange(SampleDataNormalizer.RegionDescriptorsInsideOutside)
 
-                Case SampleDataNormalizer.NormalizationMethod.All
+                Case SampleDataNormalizer.NormalizationMethod.InsideAndOutsideTogether
                     cboRegion.Items.AddRange(SampleDataNormalizer.RegionDescriptorsAll)
 
             End Select
@@ -419,7 +419,7 @@ Public Class FractalDataInformation
             Case Fractal.FractalType.Orbital
                 UpdateOrbitalHistogram()
 
-            Case Fractal.FractalType.Other
+            Case Fractal.FractalType.LSystem
                 ' Cannot accommodate data
                 ClearHistogram()
 
@@ -523,7 +523,7 @@ Public Class FractalDataInformation
                 histogram.Reset(m_OrbitalNormalizer, function_, TransferFunction.PercentToPower(function_, sdrPower.Value, 0.25), minValue, maxValue)
                 lblRange.Text = CType(histogram.MinValue, Single).ToString & " to " & CType(histogram.MaxValue, Single).ToString
 
-            Case Fractal.FractalType.Other
+            Case Fractal.FractalType.LSystem
 
                 ' Initialize display
                 histogram.Reset()

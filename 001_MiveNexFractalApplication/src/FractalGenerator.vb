@@ -666,7 +666,7 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
         Try
             result = CType(oversampling, Fractal.OverSamplingMode)
         Catch ex As System.Exception
-            result = Fractal.OverSamplingMode.Normal
+            result = Fractal.OverSamplingMode.None
         End Try
         Return result
     End Function
@@ -910,6 +910,25 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
         End If
     End Sub
 
+    ''' <summary>
+    ''' Traces the orbit of one point on a one-pixel partial copy of the fractal and repaints, so
+    ''' DrawOrbit draws it over the image.
+    ''' </summary>
+    Private Sub ShowOrbit(ByVal point As PointR)
+        If StartUp.IsGeneratorReady Then
+            Dim f As Fractal = m_Current.Clone
+            f.Pixels = New PointI(1, 1)
+            f.OverSampling = Fractal.OverSamplingMode.None
+            f.ViewCenter = point
+            f.InitializePartialFractal(m_Current)
+            f.GenerateOrbit(Me)
+            m_Orbit = f.Orbit
+            m_OrbitCount = f.OrbitCount
+            f.Release()
+            picFractal.Invalidate()
+        End If
+    End Sub
+
     Private Sub ResetZoom()
         If StartUp.IsGeneratorReady() Then
             UpdateGeneratorState(GeneratorState.Idle)
@@ -1139,26 +1158,26 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
     End Sub
 
     ''' <summary>
-    ''' Zooming is offered only for Mandelbrot and Julia types.
+    ''' Zooming is offered only for Classic and Orbital types.
     ''' </summary>
     Private Function ZoomOk() As Boolean
-        If m_Current.Type <> Fractal.FractalType.Mandelbrot AndAlso m_Current.Type <> Fractal.FractalType.Julia Then
+        If m_Current.Type <> Fractal.FractalType.Classic AndAlso m_Current.Type <> Fractal.FractalType.Orbital Then
             Return False
         End If
         Return True
     End Function
 
     Private Function PreviewJuliaOk() As Boolean
-        ' Julia preview needs a Mandelbrot-type fractal whose equation is not already a Julia
+        ' Julia preview needs a Classic fractal whose equation is not already a Julia
         ' equation.
-        If (m_Current.Type <> Fractal.FractalType.Mandelbrot) OrElse (m_Current.FractalEquation.IsJulia) Then
+        If (m_Current.Type <> Fractal.FractalType.Classic) OrElse (m_Current.FractalEquation.IsJulia) Then
             Return False
         End If
         Return True
     End Function
 
     Private Function ShowOrbitOk() As Boolean
-        Return (m_Current.Type = Fractal.FractalType.Mandelbrot)
+        Return (m_Current.Type = Fractal.FractalType.Classic)
     End Function
 
     Private Sub PopulateOpenMenu()
@@ -1227,7 +1246,7 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                     If CommonTools.StringMatch(path, FractalTools.ComplexExpr.ComplexExprMacros.MyMacros.Path) Then
                         macros = FractalTools.ComplexExpr.ComplexExprMacros.MyMacros
                     Else
-                        macros = New FractalTools.ComplexExpr.ComplexExprMacros(path, FractalTools.ComplexExpr.ComplexExprMacros.MacroType.Other)
+                        macros = New FractalTools.ComplexExpr.ComplexExprMacros(path, FractalTools.ComplexExpr.ComplexExprMacros.MacroType.LocalMacros)
                         macros.LoadXML(Nothing)
                     End If
                     StartUp.OpenNewMacroEditor(macros)
@@ -1350,13 +1369,13 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                     End If
                     accessor = New FractalTools.OrbitTrapInstructions.ObjectAccessor(objects)
                     StartUp.OpenNewObjectBrowser(accessor)
-                Case FractalTools.TransformationArray.ElementName(FractalTools.Transformation.TransformationType.Chaos)
+                Case FractalTools.TransformationArray.ElementName(FractalTools.Transformation.TransformationType.Basic)
                     Dim accessor As FractalTools.Transformation.ObjectAccessor
                     Dim objects As FractalTools.TransformationArray
                     If CommonTools.StringMatch(path, FractalTools.TransformationArray.MyTransformations.Path) Then
                         objects = FractalTools.TransformationArray.MyTransformations
                     Else
-                        objects = New FractalTools.TransformationArray(FractalTools.Transformation.TransformationType.Chaos, path)
+                        objects = New FractalTools.TransformationArray(FractalTools.Transformation.TransformationType.Basic, path)
                         objects.LoadXML(Nothing)
                     End If
                     accessor = New FractalTools.Transformation.ObjectAccessor(objects)
@@ -1376,6 +1395,51 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                     CommonTools.ShowError("This file was not created by the MiveNex.")
             End Select
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Renders factor x factor cells, each a partial fractal the size of the current image, and
+    ''' saves them as one image factor times as wide and high.
+    ''' </summary>
+    Private Sub GenerateScaledImage(ByVal path As String, ByVal encoder As ImageCodecInfo, ByVal factor As Integer)
+        Dim restoreState As GeneratorState = m_GeneratorState
+        Dim big As Fractal = m_Current.Clone
+        Dim image As Bitmap = Nothing
+        UpdateGeneratorState(GeneratorState.Idle)
+        UpdateGeneratorState(GeneratorState.Busy)
+        ValidateState()
+        Try
+            StartUp.LockGenerator()
+            Dim size As PointI = m_Current.Pixels
+            big.Resize(New PointI(size.X * factor, size.Y * factor))
+            image = New Bitmap(size.X * factor, size.Y * factor, PixelFormat.Format32bppArgb)
+            Dim gr As Graphics = Graphics.FromImage(image)
+            For j As Integer = 0 To factor - 1
+                For i As Integer = 0 To factor - 1
+                    ResetTastPrefix(String.Format("Cell {0} of {1}", j * factor + i + 1, factor * factor))
+                    Dim cell As Fractal = m_Current.Clone
+                    cell.PixelSize = big.PixelSize
+                    cell.ViewCenter = big.ImagePointToFractalPoint(i * size.X + size.X \ 2, j * size.Y + size.Y \ 2)
+                    cell.InitializePartialFractal(m_Current)
+                    cell.GenerateFractalImage(Me, Nothing, True)
+                    If Not cell.IsValid Then Throw New TaskCancelledException("A cell of the scaled image could not be generated.")
+                    gr.DrawImage(cell.FractalImage, New Rectangle(i * size.X, j * size.Y, size.X, size.Y))
+                    cell.Release()
+                    ForceCG()
+                Next
+            Next
+            gr.Dispose()
+            SaveImage(path, encoder, image, (m_Current.BackColor.Alpha <> 255))
+        Catch ex As System.Exception
+            CommonTools.ShowError(String.Format("An error occurred while generating the scaled image ({0}).", ex.Message))
+        End Try
+        StartUp.UnlockGenerator()
+        If image IsNot Nothing Then image.Dispose()
+        big.Release()
+        ResetTastPrefix()
+        ResetStatusBar()
+        ResetState(restoreState)
+        NotifyOnCompletion()
     End Sub
 
     Private Sub GenerateImageSet(ByVal folder As String, ByVal encoder As ImageCodecInfo, ByVal sizeConstraint As ImageSizeConstraint, ByVal imageSize As Integer, ByVal overrideOversampling As Boolean, ByVal oversampling As Fractal.OverSamplingMode)
@@ -1602,6 +1666,17 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                 m_Current.AddSamplePointInfo(e.X, e.Y)
                 CopyToClipboard(point)
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' In Idle a double click zooms in 2x about the clicked point.
+    ''' </summary>
+    Private Sub picFractal_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If m_GeneratorState = GeneratorState.Idle AndAlso ZoomOk() Then
+            m_ImagePoint = New PointI(e.X, e.Y)
+            UpdateGeneratorState(GeneratorState.ZoomingIn2x)
+            Go()
+        End If
     End Sub
 
     Private Sub picFractal_DrawOverlay(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picFractal.DrawOverlay

@@ -62,9 +62,9 @@ Partial Public Class FractalInformation
     ''' </summary>
     Private Sub InfoChanged(ByVal sender As Object, ByVal e As FractalTools.Fractal.InfoChangedEventArgs) Handles m_Fractal.InfoChanged
         Select Case (e.Type)
-            Case (FractalTools.Fractal.InfoChangedEventArgs.ChangeType.Text)
+            Case (FractalTools.Fractal.InfoChangedEventArgs.ChangeType.TextAdded)
                 AppendText(e.Text)
-            Case (FractalTools.Fractal.InfoChangedEventArgs.ChangeType.Clear)
+            Case (FractalTools.Fractal.InfoChangedEventArgs.ChangeType.TextCleared)
                 ClearText()
         End Select
     End Sub

@@ -79,6 +79,7 @@ Partial Public Class FractalPreview : Implements ITaskController
       InitializeSize(f)
       m_Type = PreviewType.Julia
       m_Magnification = 1.0#
+      m_ScaleFactor = 1.0#
       ' The form keeps the passed fractal itself, not a copy. Its Julia settings are changed in
       ' place, and ReleaseFractals later calls Release on it.
       m_Julia = f
@@ -94,6 +95,7 @@ Partial Public Class FractalPreview : Implements ITaskController
       InitializeSize(f)
       m_Type = PreviewType.Fractal
       m_Magnification = f.Magnification
+      m_ScaleFactor = 1.0#
       ' The form keeps f and releases it on the next Show call or on close.
       m_Fractal = f
       Select Case m_Fractal.Type
@@ -159,7 +161,7 @@ Partial Public Class FractalPreview : Implements ITaskController
     m_IsOpen = True
   End Sub
 
-  Private Sub Loading(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub Loading(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ResizeWindow()
   End Sub
 
@@ -508,7 +510,7 @@ Partial Public Class FractalPreview : Implements ITaskController
 
 #Region " ITaskControl Implementation "
 
-  Public Sub Yield() Implements ITaskControl.Yield 'ITaskControl
+  Public Sub Yield() Implements ITaskController.Yield 'ITaskController
     CheckForCancel()
   End Sub
 

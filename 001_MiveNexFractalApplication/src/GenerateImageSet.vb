@@ -12,7 +12,7 @@ Public Class GenerateImageSet
     Public SizeConstraint As FractalGenerator.ImageSizeConstraint = FractalGenerator.ImageSizeConstraint.None
     Public ImageSize As Integer = 600
     Public OverrideOversampling As Boolean = False
-    Public Oversampling As Fractal.OverSamplingMode = Fractal.OverSamplingMode.Auto
+    Public Oversampling As Fractal.OverSamplingMode = Fractal.OverSamplingMode.None
 
     Public ShutdownOnCompletion As Boolean = False
 

@@ -30,8 +30,8 @@ Public Class MacroEditor
         ' from being counted as an edit, so compiled macros stay valid.
         m_Frozen = True
         m_Macros = macros
-        ' Only BuiltIn macros are read-only. Script and Normal macros can both be edited.
-        m_ReadOnly = (macros.Type = ComplexExprMacros.MacroType.BuiltIn)
+        ' Only built-in macros are read-only. Local and My macros can both be edited.
+        m_ReadOnly = (macros.Type = ComplexExprMacros.MacroType.BuiltInMacros)
         txtInstructions.Text = macros.Source
         txtInstructions.ReadOnly = m_ReadOnly
         If m_ReadOnly Then
@@ -57,9 +57,9 @@ Public Class MacroEditor
 #Region " Changes "
 
     Private Sub UpdateCaption()
-        ' Only Normal macros can show "[not compiled]". BuiltIn and Script macros always show the
+        ' Only My macros can show "[not compiled]". Built-in and local macros always show the
         ' plain title.
-        If m_Macros.IsValid OrElse m_Macros.Type <> ComplexExprMacros.MacroType.Normal Then
+        If m_Macros.IsValid OrElse m_Macros.Type <> ComplexExprMacros.MacroType.MyMacros Then
             Text = m_Title
         Else
             Text = m_Title & " [not compiled]"
@@ -104,9 +104,9 @@ Public Class MacroEditor
         MenuDecreaseIndent.Enabled = Not m_ReadOnly AndAlso txtInstructions.CanUnindent()
         MenuCommentBlock.Enabled = Not m_ReadOnly AndAlso txtInstructions.CanComment()
         MenuUncommentBlock.Enabled = Not m_ReadOnly AndAlso txtInstructions.CanUncomment()
-        ' Compile is offered only for Normal macros that are not yet valid, matching the check in
+        ' Compile is offered only for My macros that are not yet valid, matching the check in
         ' HandleCommand_Compile.
-        MenuCompile.Enabled = (m_Macros.Type = ComplexExprMacros.MacroType.Normal) AndAlso Not m_Macros.IsValid
+        MenuCompile.Enabled = (m_Macros.Type = ComplexExprMacros.MacroType.MyMacros) AndAlso Not m_Macros.IsValid
         ' Export and the print commands work on any macros, including read-only ones.
         MenuExport.Enabled = True
         MenuPageSetup.Enabled = True
@@ -242,7 +242,7 @@ Public Class MacroEditor
     End Sub
 
     Private Sub HandleCommand_Compile()
-        If m_Macros.Type = ComplexExprMacros.MacroType.Normal Then
+        If m_Macros.Type = ComplexExprMacros.MacroType.MyMacros Then
             ' Saving first makes the compiler see the current text, not the last saved copy.
             UpdateData()
             CompileMacros(m_Macros)
@@ -271,9 +271,9 @@ Public Class MacroEditor
             If GlobalState.SaveFile(Mode, FileName, "") Then
                 FileName = GlobalState.FullPathToMyFile(FileName)
                 m_Frozen = True
-                ' The export is written as a new Script macro object. The macros being edited keep
+                ' The export is written as a new local macro object. The macros being edited keep
                 ' their type, text and compiled state.
-                Dim New_Macros As New ComplexExprMacros(FileName, ComplexExprMacros.MacroType.Script, Text)
+                Dim New_Macros As New ComplexExprMacros(FileName, ComplexExprMacros.MacroType.LocalMacros, Text)
                 New_Macros.Save()
                 m_Frozen = False
             End If

@@ -10,6 +10,7 @@ Public Class ObjectBrowser
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        m_MinimumSizeCodeView = New Size(panel.ClientSize.Width - 2 * Pad, panel.ClientSize.Height - 2 * Pad)
         Reset(accessor)
 
     End Sub
@@ -20,6 +21,16 @@ Public Class ObjectBrowser
     ''' Margin in pixels on every side of the hosted control; sizes subtract 2 * Pad per dimension.
     ''' </summary>
     Private Const Pad As Integer = 8
+    ''' <summary>
+    ''' The control characters that Ctrl+X, C, V, Z and Y produce in KeyPress.
+    ''' </summary>
+    Private Enum KeyEnum
+        ctrlC = 3
+        ctrlV = 22
+        ctrlX = 24
+        ctrlY = 25
+        ctrlZ = 26
+    End Enum
     ''' <summary>
     ''' Shared by all browser windows; in code view it is the base size before stretching to the
     ''' panel.

@@ -6,7 +6,7 @@ Imports System.Text
 Imports System.Threading
 Imports System.Xml
 Imports MiveNex.FractalTools
-Imports MiveNex.FractalTools.ComplexExpr
+Imports ComplexExprMacros = MiveNex.FractalTools.ComplexExpr.ComplexExprMacros
 Imports MiveNex.ImageTools
 Imports MiveNex.Utilities
 
