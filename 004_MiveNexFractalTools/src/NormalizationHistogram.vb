@@ -12,9 +12,19 @@ Partial Public Class NormalizationHistogram
 
 #Region " Initialization "
 
+    Public Sub New()
+        InitializeComponent()
+        InitializeControl()
+    End Sub
+
+    ''' <summary>
+    ''' Grey bars on black under the white curve.
+    ''' </summary>
     Public Sub InitializeControl()
         BorderStyle = BorderStyle.Fixed3D
         SizeMode = PictureBoxSizeMode.Normal
+        m_BarColor = New ImageRGB(128, 128, 128, 255)
+        m_BackColor = New ImageRGB(0, 0, 0, 255)
     End Sub
 
 #End Region 'Initialization
@@ -297,14 +307,24 @@ Partial Public Class NormalizationHistogram
 
 #Region " Control overrides "
 
-    Private Sub My_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub My_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         If m_Initialized Then
             DrawPoints(e.Graphics)
             ShowPointData(e.Graphics)
         End If
     End Sub
 
-    Private Sub My_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    ''' <summary>
+    ''' One bucket per column: the image and curve follow the control's size.
+    ''' </summary>
+    Private Sub My_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        m_ImageSize = New PointI(Width, Height)
+        ReDim m_Image(m_ImageSize.Y - 1, m_ImageSize.X - 1)
+        ReDim m_Points(m_ImageSize.X - 1)
+        Draw()
+    End Sub
+
+    Private Sub My_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         If m_Initialized Then
             ' e.X = 0 gives 0 and the last column gives 1, matching the index computed in
             ' ShowPointData.
