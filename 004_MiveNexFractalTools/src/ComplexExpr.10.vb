@@ -208,6 +208,69 @@ Namespace MiveNex.FractalTools
 
         End Function
 
+        ''' <summary>
+        ''' Reads a call to a built-in special function at pos. Returns Nothing without an error when
+        ''' no special function name followed by '(' is found.
+        ''' </summary>
+        Private Function ProcessSpecial(ByVal s As String, ByRef pos As Integer, ByRef errorFound As Boolean, ByRef errorText As String) As ComplexExprTreeNode
+            Dim index As Integer = LookupSpecialFunction(s, pos)
+            If index = NoMatch Then Return Nothing
+            Dim argIndexBeg As Integer = pos + ComplexExprNode.SpecialFunctionTypeDescriptors(index).Length
+            Dim argIndexEnd As Integer = MatchingCloseParenthesisIndex(s, argIndexBeg)
+            Return ProcessSpecialFunction(CType(index, ComplexExprNode.SpecialFunctionType), argIndexBeg, argIndexEnd, s, pos, errorFound, errorText)
+        End Function
+
+        ''' <summary>
+        ''' Reads an operator at pos. The node is left unresolved for ProcessParts. A minus sign at
+        ''' the start, or right after another operator or '~', is the unary minus.
+        ''' </summary>
+        Private Function ProcessOperator(ByVal s As String, ByRef pos As Integer, ByRef errorFound As Boolean, ByRef errorText As String) As ComplexExprTreeNode
+            Dim t As ComplexExprTreeNode
+            If IsLogicalNot(s, pos) Then
+                t = New ComplexExprTreeNode(ComplexExprNode.NodeType.Operator1, -1, 0)
+                t.Node.Info.Operator1 = ComplexExprNode.Operator1Type.LogicalNot
+                pos += 1
+                Return t
+            End If
+            If IsMinusSign(s, pos) AndAlso (pos = 0 OrElse IsOperator2Before(s, pos) OrElse IsLogicalNot(s, pos - 1)) Then
+                t = New ComplexExprTreeNode(ComplexExprNode.NodeType.Operator1, -1, 0)
+                t.Node.Info.Operator1 = ComplexExprNode.Operator1Type.UnaryMinus
+                pos += 1
+                Return t
+            End If
+            Dim index As Integer = Operator2Index(s, pos)
+            If index = NoMatch Then Return Nothing
+            t = New ComplexExprTreeNode(ComplexExprNode.NodeType.Operator2, -1, 0)
+            t.Node.Info.Operator2 = CType(index, ComplexExprNode.Operator2Type)
+            pos += ComplexExprNode.Operator2TypeDescriptors(index).Length
+            Return t
+        End Function
+
+        ''' <summary>
+        ''' Reads an unsigned real or imaginary number at pos, such as 2, 1.5e-3 or .5i, as a
+        ''' literal. The imaginary forms are tried first, so "2i" is not read as 2.
+        ''' </summary>
+        Private Function ProcessNumber(ByVal s As String, ByRef pos As Integer, ByRef errorFound As Boolean, ByRef errorText As String) As ComplexExprTreeNode
+            Dim patterns() As System.Text.RegularExpressions.Regex = {reImagNum1, reImagNum2, reImagNum3, reImagNum4, _
+                reRealNum1, reRealNum2, reRealNum3, reRealNum4}
+            For i As Integer = 0 To patterns.Length - 1
+                Dim m As System.Text.RegularExpressions.Match = patterns(i).Match(s, pos)
+                If m.Success Then
+                    Dim z As ComplexNumber
+                    If i < 4 Then
+                        z.I = Double.Parse(m.Value.Substring(0, m.Length - 1), Globalization.CultureInfo.InvariantCulture)
+                    Else
+                        z.R = Double.Parse(m.Value, Globalization.CultureInfo.InvariantCulture)
+                    End If
+                    Dim t As ComplexExprTreeNode = ComplexExprTreeNode.CreateLiteral(z)
+                    t.Resolved = True
+                    pos += m.Length
+                    Return t
+                End If
+            Next
+            Return Nothing
+        End Function
+
         Private Function LookupSymbol(ByVal s As String, ByRef pos As Integer, ByRef arrayContext As Boolean, ByRef arrayIndex As String, ByRef objectReferenceContext As Integer, ByRef complexReferenceContext As ComplexExprNode.ComplexContext) As ComplexSymbol
             Dim isGlobal As Boolean = IsGlobalName(s, pos)
             ' When this context has no global table, '$' names never resolve.

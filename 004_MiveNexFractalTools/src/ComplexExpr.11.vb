@@ -111,20 +111,20 @@ Partial Public Class ComplexExpr
       'Check for a macro function...
       index = LookupMacroIndex(functionName, ComplexExprMacros.BuiltInMacros())
       If index <> NoMatch Then
-        With ComplexExprMacros.BuiltInMacros.Macros
+        With ComplexExprMacros.BuiltInMacros.Macros(index)
           fproxy.Type = ProxyType.Macro
-          fproxy.Macro = .Array(index)
-          fproxy.ArgumentCount = .Array(index).ArgumentCount
+          fproxy.Macro = ComplexExprMacros.BuiltInMacros.Macros(index)
+          fproxy.ArgumentCount = .ArgumentCount
           fproxy.Index = index
           Return fproxy
         End With
       End If
       index = LookupMacroIndex(functionName, ComplexExprMacros.MyMacros())
       If index <> NoMatch Then
-        With ComplexExprMacros.MyMacros.Macros
+        With ComplexExprMacros.MyMacros.Macros(index)
           fproxy.Type = ProxyType.Macro
-          fproxy.Macro = .Array(index)
-          fproxy.ArgumentCount = .Array(index).ArgumentCount
+          fproxy.Macro = ComplexExprMacros.MyMacros.Macros(index)
+          fproxy.ArgumentCount = .ArgumentCount
           fproxy.Index = index
           Return fproxy
         End With

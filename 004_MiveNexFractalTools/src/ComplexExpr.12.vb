@@ -974,12 +974,6 @@ Partial Public Class ComplexExpr
     Partial Public Class ComplexExprMacros
         Implements IComplexExprOwner
 
-#Region "MacroType Enumeration"
-        Public Enum MacroType
-            BuiltIn
-            File
-        End Enum
-#End Region
 #Region "Constructors/Initializers"
         Public Sub New(ByVal path As String, ByVal type As MacroType)
             Me.Path = path

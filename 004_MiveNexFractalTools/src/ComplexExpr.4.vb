@@ -15,13 +15,6 @@ Namespace MiveNex.FractalTools
 
 #End Region
 
-#Region " Mathematical Constant "
-
-    Private Const m_2Pi As Double = 2 * Math.PI
-    Private Const m_RgbEps As Single = 1 / 512
-
-#End Region
-
 #Region " Get Evaluation Result Properties "
 
     ' Get the first result on the process stack

@@ -841,5 +841,59 @@ LResolveTwoChild:
 
     End Function
 
+    ''' <summary>
+    ''' Optimizes the children first. An operator or function whose operands are all literals is
+    ''' then run on its own and replaced by a literal holding the result, so the value is the one
+    ''' the program would compute. A two-operand node with one literal operand keeps that literal
+    ''' in the node (OptimizationCode) instead of loading it. Other nodes keep their form. A node
+    ''' that fails when run is kept, so its error still happens at run time.
+    ''' </summary>
+    Private Function Optimize(ByVal tree As ComplexExprTreeNode) As ComplexExprTreeNode
+        If Not m_Optimize OrElse tree.Optimized Then Return tree
+        tree.Optimized = True
+        Dim n As Integer
+        Dim literalCount As Integer = 0
+        For n = 0 To tree.NumberOfChildren - 1
+            tree.Child(n) = Optimize(tree.Child(n))
+            If tree.Child(n).IsLiteral() Then literalCount += 1
+        Next
+
+        Select Case tree.Node.Type
+            Case ComplexExprNode.NodeType.Operator1, ComplexExprNode.NodeType.Operator2, _
+                ComplexExprNode.NodeType.Function1, ComplexExprNode.NodeType.Function2, _
+                ComplexExprNode.NodeType.Function3
+            Case Else
+                Return tree
+        End Select
+
+        If literalCount = tree.NumberOfChildren Then
+            ' Run on a stack of its own.
+            Dim nodeArray As New ArrayList
+            tree.Load(nodeArray)
+            Dim folder As New ComplexExpr()
+            folder.m_ProcessStack = New ComplexNumber(tree.NumberOfChildren) {}
+            folder.ResetNodes(nodeArray)
+            Try
+                folder.Evaluate()
+            Catch ex As Exception
+                Return tree
+            End Try
+            Return ComplexExprTreeNode.CreateLiteral(folder.EvaluateResult())
+        End If
+
+        If literalCount = 1 AndAlso tree.NumberOfChildren = 2 Then
+            If tree.Child(0).IsLiteral() Then
+                tree.Node.OptimizationCode = ComplexExprNode.OptimizationCodeTypes.Z1IsLiteral
+                tree.Node.Literal = tree.Child(0).Node.Literal
+                tree.ResetChildren(tree.Child(1))
+            Else
+                tree.Node.OptimizationCode = ComplexExprNode.OptimizationCodeTypes.Z2IsLiteral
+                tree.Node.Literal = tree.Child(1).Node.Literal
+                tree.ResetChildren(tree.Child(0))
+            End If
+        End If
+        Return tree
+    End Function
+
 End Class
 End Namespace

@@ -48,6 +48,14 @@ Partial Public Class ComplexExpr
     Private Const RealNum3 As String = "(\G\.\d+[eE][+-]?\d+)"
     Private Const RealNum4 As String = "(\G\.\d+)"
 
+    ''' <summary>
+    ''' Result types of nodes and macros. An object type is its index, 0 or more.
+    ''' </summary>
+    Public Enum ElementType
+        Void = VoidType
+        ComplexScalar = ComplexType
+    End Enum
+
 #End Region
 
 
@@ -142,6 +150,23 @@ Partial Public Class ComplexExpr
         symbol.IsLiteral = True
         symbol.IsArray = False
         Return symbol
+
+    End Function
+
+    Public Shared Function CreateLiteral(ByVal name As String, _
+        ByVal r As Double) As ComplexSymbol
+
+        Return CreateLiteral(name, New ComplexNumber(r, 0))
+
+    End Function
+
+    ''' <summary>
+    ''' Booleans are stored as 1 or 0 in the real part, like the True and False literals.
+    ''' </summary>
+    Public Shared Function CreateLiteral(ByVal name As String, _
+        ByVal b As Boolean) As ComplexSymbol
+
+        Return CreateLiteral(name, New ComplexNumber(If(b, 1, 0), 0))
 
     End Function
 

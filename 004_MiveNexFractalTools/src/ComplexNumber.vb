@@ -165,5 +165,13 @@ Namespace MiveNex.FractalTools
 
 			Return p
 		End Function
+
+		Public Shared Operator -(ByVal z As ComplexNumber) As ComplexNumber
+			Return Negate(z)
+		End Operator
+
+		Public Shared Operator *(ByVal z1 As ComplexNumber, ByVal z2 As ComplexNumber) As ComplexNumber
+			Return Multiply(z1, z2)
+		End Operator
 	End Structure
 End Namespace

@@ -61,5 +61,12 @@ Partial Public Class ComplexValue
 		Return m_IsValid
 	End Function
 
+	''' <summary>
+	''' An expression that does not compile leaves Data as it was and IsValid False.
+	''' </summary>
+	Private Sub Evaluate()
+		m_IsValid = m_ComplexExpr.Evaluate(Expr, Data)
+	End Sub
+
 End Class
 End Namespace

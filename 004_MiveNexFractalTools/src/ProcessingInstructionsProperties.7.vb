@@ -339,7 +339,7 @@ Partial Public Class ProcessingInstructionsProperties
             Dim index As Integer
             Dim symbName As String
             Dim cs As ComplexExpr.ComplexSymbol
-            heads = Me.DataTbl.HeaderFields()
+            heads = Me.DataTbl.HeaderFields
             For index = 0 To heads.Count - 1
                 head = CType(heads(index), DataTable.HeaderField)
                 ' Each header field becomes a symbol such as "Pts.scale" for table Pts and field
@@ -435,11 +435,11 @@ Partial Public Class ProcessingInstructionsProperties
             Return m_PageName
         End Function 'Label
 
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements Utilities.IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function 'IsInstructionsEditor
 
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements Utilities.IPropertiesEditorNode.HelpPath
             Dim path As String
             path = m_ProcessingInstructionsProperties.Owner.HelpPath()
             ' An owner help path that is Nothing or empty falls back to the default page.
