@@ -200,8 +200,8 @@ Public Class OrbitTrapArrayEditor
         chkBlendAbs.Enabled = x
 
         ' R is enabled only when blending is on and the blend type falls between Sum and
-        ' DistFromAverage inclusive, so this depends on the BlendType enum order.
-        x = x AndAlso m_OrbitTrapArray.BlendProcessor.Blend >= OrbitTrapValueBlend.BlendType.Sum AndAlso m_OrbitTrapArray.BlendProcessor.Blend <= OrbitTrapValueBlend.BlendType.DistFromAverage
+        ' GeneralizedMean10 (the last that reads R) inclusive, so this depends on the BlendType enum order.
+        x = x AndAlso m_OrbitTrapArray.BlendProcessor.Blend >= OrbitTrapValueBlend.BlendType.Sum AndAlso m_OrbitTrapArray.BlendProcessor.Blend <= OrbitTrapValueBlend.BlendType.GeneralizedMean10
         lblArgR.Enabled = x
         lblArgRDetails.Enabled = x
         txtArgR.Enabled = x
