@@ -127,7 +127,7 @@ Namespace MiveNex.FractalTools
             End If
 
             IsMarked = False
-            Controller = controller
+            Me.Controller = controller
             ' Snapshot taken before anything changes. It is used to roll back on failure and is
             ' always released in Finally.
             Dim saveFractal As Fractal = Clone()
@@ -220,7 +220,7 @@ Namespace MiveNex.FractalTools
                     workingFractal.Release()
                 End If
                 saveFractal.Release()
-                Controller = Nothing
+                Me.Controller = Nothing
                 ' This runs in Finally, so the cleared bitmap left by a failed run is finalized as
                 ' well.
                 If m_FractalImage IsNot Nothing Then

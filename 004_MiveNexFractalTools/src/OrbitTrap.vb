@@ -566,7 +566,10 @@ Public Class OrbitTrap
          Case Fractal.ProcessingStep.GenerateSamples
             m_Fractal = f
             OrbitTrapArray.Solidify(m_Fractal, False, False)
-            TrappedArrayCount = OrbitTrapArray.TrappedArrayCount
+            ' Every trapping dwell of an orbit, OTMinDwell to OTMaxDwell by OTModDwell, can add
+            ' the array's entries to the same pixel.
+            TrappedArrayCount = OrbitTrapArray.TrappedArrayCount *
+               ((m_Fractal.OTMaxDwell - m_Fractal.OTMinDwell) \ m_Fractal.OTModDwell + 1)
             ReDim m_TrapIdx(TrappedArrayCount - 1)
             For i As Integer = 0 To TrappedArrayCount - 1
                m_TrapIdx(i) = i
