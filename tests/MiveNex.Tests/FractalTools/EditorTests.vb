@@ -223,13 +223,13 @@ Public Class EditorTests
     Dim pic As PictureBox = Find(Of PictureBox)(ctl, "pic")
     Dim bmp As New Drawing.Bitmap(pic.Width, pic.Height)
     pic.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
-    Dim x As Integer = 1 + 96
-    Dim y As Integer = 1 + CInt(193 * (1 - atMiddle))
-    Dim dark As Boolean = False
-    For dy As Integer = -2 To 2
-      If bmp.GetPixel(x, y + dy).GetBrightness() < 0.5 Then dark = True
+    ' The darkest pixel of the middle column (inside the one-pixel border) lies on the curve.
+    Dim x As Integer = 1 + 96, best As Integer = 1
+    For y As Integer = 2 To 194
+      If bmp.GetPixel(x, y).GetBrightness() < bmp.GetPixel(x, best).GetBrightness() Then best = y
     Next
-    Assert.True(dark)
+    Dim expected As Integer = 1 + CInt(193 * (1 - atMiddle))
+    Assert.InRange(best, expected - 2, expected + 2)
   End Sub
 
 End Class
