@@ -32,8 +32,14 @@ def image_stream(count):  # BinaryFormatter form of an ImageListStreamer with co
             + s('Data') + b'\x07\x02' + struct.pack('<i', 2) + b'\x09' + struct.pack('<i', 3)
             + b'\x0f' + struct.pack('<ii', 3, len(data)) + b'\x02' + data + b'\x0b')
 
-def icon(cur=False):  # 32x32 transparent icon or cursor (1 bit), hot spot in the middle for a cursor
-    dib = struct.pack('<IiiHHIIiiII', 40, 32, 64, 1, 1, 0, 256, 0, 0, 0, 0) + b'\0\0\0\0\xff\xff\xff\0' + b'\0' * 128 + b'\xff' * 128
+def icon(cur=False):  # 32x32 1-bit icon, transparent; a cursor is a thin cross with its hot spot in the middle
+    xor = b'\0' * 128
+    mask = bytearray(b'\xff' * 128)
+    if cur:
+        for i in range(8, 25):
+            mask[15 * 4 + i // 8] &= ~(0x80 >> i % 8)
+            mask[(31 - i) * 4 + 2] &= 0x7f
+    dib = struct.pack('<IiiHHIIiiII', 40, 32, 64, 1, 1, 0, 256, 0, 0, 0, 0) + b'\0\0\0\0\xff\xff\xff\0' + xor + bytes(mask)
     return struct.pack('<HHH', 0, 2 if cur else 1, 1) + struct.pack('<BBBBHHII', 32, 32, 2, 0, 16 if cur else 1, 16 if cur else 1, len(dib), 22) + dib
 
 def png():  # 1x1 transparent PNG
@@ -69,3 +75,24 @@ def write(path, data):
 
 P2, P5, P4, P1 = '002_MiveNexUtilities/src/', '005_MiveNexImageTools/src/', '004_MiveNexFractalTools/src/', '001_MiveNexFractalApplication/src/'
 resx(P2 + 'RecordSelector.resx', ('list', 'ilsButton.ImageStream', 6))
+for c in ('ColorBrowser', 1, 'ilsButtons'), ('GradientEditor', 13, 'ilsToolbar'):
+    resx(P5 + c[0] + '.resx', ('list', c[2] + '.ImageStream', c[1]))
+for c, n in (('ClassicControllerArrayEditor', 9), ('ClassicEditor', 9), ('GradientListControl', 12), ('OrbitTrapArrayEditor', 9),
+             ('OrbitTrapControllerArrayEditor', 9), ('OrbitalControllerArrayEditor', 9), ('TextureListControl', 11), ('TransformationArrayEditor', 9)):
+    resx(P4 + c + '.resx', ('list', 'ilsToolbar.ImageStream', n))
+for c, n in ('FractalGenerator', 20), ('FractalPreview', 8):
+    resx(P1 + c + '.resx', ('list', 'ilsToolbar.ImageStream', n), ('image', 'picFractal.BackgroundImage'), ('icon', '$this.Icon'))
+resx(P1 + 'FractalPropertiesEditor.resx', ('list', 'ilsTreeview.ImageStream', 2), ('list', 'ilsToolbar.ImageStream', 6), ('icon', '$this.Icon'))
+for c, n in ('GradientBrowser', 13), ('MacroEditor', 14), ('ObjectBrowser', 18):
+    resx(P1 + c + '.resx', ('list', 'ilsToolbar.ImageStream', n), ('icon', '$this.Icon'))
+for c in 'FractalDebug', 'FractalInformation', 'FractalDataInformation', 'RegisterProduct':
+    resx(P1 + c + '.resx', ('icon', '$this.Icon'))
+resx(P1 + 'AboutDialog.resx', ('image', '$this.BackgroundImage'))
+resx(P1 + 'GenerateImageSet.resx')
+resx(P1 + 'GenerateScaledImage.resx')
+resx(P1 + 'My/Resources/Resources.resx', ('file', 'CHIMES', 'CHIMES.wav'))
+write(P1 + 'My/Resources/CHIMES.wav', wav())
+for c in 'HourglassArrow', 'cross_rm':
+    write(P1 + c + '.cur', icon(True))
+for i in range(1, 5):
+    write(P5 + 'Rotate%d.cur' % i, icon(True))
