@@ -65,6 +65,18 @@ Public Class ComplexExprTests
     Assert.Equal(Math.Floor(z.I), z.I)
   End Sub
 
+  <Fact>
+  Public Sub BuiltInObjectsAndFunctions()
+    ComplexExprMacros.BuiltInMacros()
+    Assert.Equal(4, ComplexExpr.CreateComplexSymbol("Color color").ArrayData.Length)
+    Dim program As String = String.Join(vbLf, _
+      "Complex t[3] = 2, 2, 2", "SymmetryTransformationInfo p[2]", "Affine a[2]", _
+      "a[1].a = 2", "a[1].d = 3", "a[1].e = 1", _
+      "Affine.GenerateSymmetryTransformationPoints(p[], a[], 2, 1 + 1i)", _
+      "z = p[1].z + Geometry.MidPoint(1, 3i) * Math.GenerateIndex(t[]) + Object.Size(Color)")
+    Near(8, 6, Run(program))
+  End Sub
+
   <Theory>
   <InlineData("z = (1 + 2", "z=(1+2", "Missing closing parenthesis")>
   <InlineData("a = 1" & vbLf & "z = a +* 2", "z=a+*2", "Unable to parse")>
