@@ -29,6 +29,7 @@ Public Class EditorTests
     ProductInfo.ResetProductHome(Home)
     ProductInfo.CreateProductHome()
     Fractal.SetupDataFiles()
+    ComplexExpr.Key()
   End Sub
 
   ''' <summary>
@@ -97,6 +98,51 @@ Public Class EditorTests
       Next
     End If
   End Sub
+
+  Private Shared Function SaveText(ByVal f As Fractal) As String
+    Dim sb As New Text.StringBuilder
+    Dim xtw As New XMLTools.XmlTextWriterEx(sb)
+    f.Save(xtw)
+    xtw.Close()
+    Return sb.ToString()
+  End Function
+
+  ''' <summary>
+  ''' In every editor of the tree, the first enabled number box is changed; after UpdateData the
+  ''' saved fractal differs.
+  ''' </summary>
+  <Theory>
+  <InlineData(Fractal.FractalType.Classic)>
+  <InlineData(Fractal.FractalType.Orbital)>
+  <InlineData(Fractal.FractalType.LSystem)>
+  Public Sub EveryEditorWritesItsEditsBack(ByVal type As Fractal.FractalType)
+    Prepare()
+    Dim f As Fractal = NewFractal(type)
+    Dim opened As New List(Of IPropertiesEditor), failed As New List(Of String)
+    OpenAll(f.Editors(), New Container, opened, failed)
+    For Each ed As IPropertiesEditor In opened
+      Dim box As NumericTextBox = Boxes(ed.Control()).FirstOrDefault(Function(b) b.Enabled)
+      If box Is Nothing Then Continue For
+      Dim before As String = SaveText(f)
+      Dim v As Single = box.Value
+      For Each c As Single In {v + 1, v - 1, (v + box.MinValue) / 2, (v + box.MaxValue) / 2}
+        box.Value = c
+        If box.Value <> v Then Exit For
+      Next
+      ed.UpdateData()
+      If SaveText(f) = before Then failed.Add(TypeName(ed) & "." & box.Name)
+    Next
+    Assert.True(failed.Count = 0, String.Join(vbLf, failed))
+  End Sub
+
+  Private Shared Iterator Function Boxes(ByVal c As Control) As IEnumerable(Of NumericTextBox)
+    For Each child As Control In c.Controls
+      If TypeOf child Is NumericTextBox Then Yield DirectCast(child, NumericTextBox)
+      For Each b As NumericTextBox In Boxes(child)
+        Yield b
+      Next
+    Next
+  End Function
 
   Private Shared Function Accessor(ByVal kind As String) As IObjectAccessor
     Select Case kind
