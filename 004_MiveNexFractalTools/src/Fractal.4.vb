@@ -70,7 +70,9 @@ Partial Public Class Fractal
 
         Dim i As Integer
         For i = 0 To FractalDescriptors.Length - 1
-            If eq.MatchingInstructions(FractalDescriptors(i)) Then
+            ' A title missing from the built-in list leaves Nothing in its slot, which matches
+            ' nothing.
+            If FractalDescriptors(i) IsNot Nothing AndAlso eq.MatchingInstructions(FractalDescriptors(i)) Then
                 Exit For
             End If
         Next
