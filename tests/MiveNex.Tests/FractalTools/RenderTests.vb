@@ -31,6 +31,7 @@ Public Class RenderTests
     ProductInfo.ResetProductHome(Home)
     ProductInfo.CreateProductHome()
     Fractal.SetupDataFiles()
+    ComplexExpr.ComplexExprMacros.BuiltInMacros()
     Dim f As New Fractal
     f.Type = type
     f.Resize(New PointI(x, y))
@@ -90,6 +91,64 @@ Public Class RenderTests
     Assert.False(Marked(upright, back, 10, 14, 20, 58))
     Assert.True(Marked(upright, back, 30, 70, 10, 14))
     Assert.False(Marked(flat, back, 30, 70, 10, 14))
+  End Sub
+
+  ''' <summary>
+  ''' 100 x 80 pixels of 0.05 with the origin at pixel (26, 26), away from the watermark.
+  ''' </summary>
+  Private Shared Function OffCentre(ByVal type As Fractal.FractalType) As Fractal
+    Dim f As Fractal = NewFractal(type, 100, 80)
+    f.ViewCenter = New PointR(1.2, -0.7)
+    f.BackColor = ImageRGB.FromHexString("808080FF")
+    Return f
+  End Function
+
+  <Theory>
+  <InlineData(False)>
+  <InlineData(True)>
+  Public Sub ClassicColoursTheSetApartFromTheEscapingPoints(ByVal julia As Boolean)
+    ' Mandelbrot: the main cardioid holds 0, -0.25 and -0.1+0.2i; the Julia set of c = 0 is the
+    ' unit disc. -0.9-0.9i escapes from both.
+    Dim f As Fractal = OffCentre(Fractal.FractalType.Classic)
+    f.FractalEquation.IsJulia = julia
+    Dim b As Bitmap = Render(f)
+    Dim inside As Color = b.GetPixel(26, 26)
+    Assert.Equal(inside, b.GetPixel(21, 26))
+    Assert.Equal(inside, b.GetPixel(24, 22))
+    Assert.NotEqual(inside, b.GetPixel(8, 44))
+  End Sub
+
+  <Fact>
+  Public Sub OrbitalDrawsTheSierpinskiTriangleWithItsHole()
+    ' The default orbital equation plays the chaos game on the triangle with corners i and
+    ' ±0.866-0.5i: points gather near its corners and never fall in the middle third.
+    Dim f As Fractal = OffCentre(Fractal.FractalType.Orbital)
+    f.MaxCount = 20
+    Dim b As Bitmap = Render(f)
+    Dim back As Color = Color.FromArgb(128, 128, 128)
+    Assert.True(Marked(b, back, 24, 28, 6, 10))
+    Assert.False(Marked(b, back, 23, 29, 23, 29))
+  End Sub
+
+  <Theory>
+  <InlineData(0)> <InlineData(1)> <InlineData(2)> <InlineData(3)> <InlineData(4)> <InlineData(5)> <InlineData(6)>
+  <InlineData(7)> <InlineData(8)> <InlineData(9)> <InlineData(10)> <InlineData(11)> <InlineData(12)> <InlineData(13)>
+  <InlineData(14)> <InlineData(15)> <InlineData(16)> <InlineData(17)> <InlineData(18)> <InlineData(19)> <InlineData(20)>
+  Public Sub EachTrapKindColoursTheMandelbrotSet(ByVal kind As Integer)
+    Dim plain As Bitmap = Render(NewFractal(Fractal.FractalType.Classic, 60, 48))
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)
+    f.OrbitTrapProcessing = Fractal.ProcessingMode.ActivateControllers
+    f.OrbitTrapMaxDwell = 100
+    f.OrbitTrap.OrbitTrapArray.Clear()
+    f.OrbitTrap.OrbitTrapArray.Add(New OrbitTrapArray.OrbitTrapItem(OrbitTrapArray.TrapDescriptors()(kind).Clone()))
+    Dim b As Bitmap = Render(f)
+    Dim differ As Boolean = False
+    For y As Integer = 0 To 47
+      For x As Integer = 0 To 59
+        If b.GetPixel(x, y) <> plain.GetPixel(x, y) Then differ = True
+      Next
+    Next
+    Assert.True(differ)
   End Sub
 
 End Class
