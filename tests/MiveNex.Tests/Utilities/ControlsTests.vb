@@ -148,3 +148,20 @@ Public Class NameDialogTests
     Assert.Equal("Old", d.Title)
   End Sub
 End Class
+
+<Collection("WinForms")>
+Public Class RecordSelectorTests
+  <Fact>
+  Public Sub ShowsTheRecordAndEnablesMoves()
+    Dim r As New RecordSelector
+    Dim c As Func(Of String, Control) = Function(n) r.Controls.Find(n, True)(0)
+    Assert.Equal(6, CType(c("cmdDelete"), Button).ImageList.Images.Count)
+    r.UpdateCurrentRecord(2)
+    Assert.Equal("2", c("txtRecordNumber").Text)
+    Assert.True(c("cmdMovePrev").Enabled AndAlso c("cmdDelete").Enabled)
+    Assert.False(c("cmdMoveNext").Enabled)   ' no total is ever set, so nothing follows
+    r.UpdateCurrentRecord(-1)
+    Assert.Equal("", c("txtRecordNumber").Text)
+    Assert.False(c("cmdDelete").Enabled OrElse c("cmdMoveFirst").Enabled)
+  End Sub
+End Class
