@@ -109,29 +109,39 @@ Public Class GlobalStateTests
   Public Sub SaveAndLoadKeepSettings()
     Dim home As String = TestHome.Folder
     Dim gs As New GlobalState
-    GlobalState.ImageQuality = 55
-    GlobalState.AutoSave = True
-    GlobalState.GFI_Count = 77
-    GlobalState.GFI_Amplitude = 0.25
-    GlobalState.GFI_ImagePath = "/img/a.png"
-    GlobalState.TextureFolder = home
-    gs.Save()
-    Dim xml As String = IO.File.ReadAllText(Path.Combine(home, "My Global State.xml"))
-    Assert.DoesNotContain("GFI_PhaseShift", xml)  ' defaults are not written
-    GlobalState.ImageQuality = 1
-    GlobalState.AutoSave = False
-    GlobalState.GFI_Count = 2
-    GlobalState.GFI_Amplitude = 1
-    GlobalState.GFI_ImagePath = ""
-    GlobalState.GFI_PhaseShift = 5
-    GlobalState.TextureFolder = ""
-    gs.LoadXML()
-    Assert.Equal(55, GlobalState.ImageQuality)
-    Assert.True(GlobalState.AutoSave)
-    Assert.Equal(77, GlobalState.GFI_Count)
-    Assert.Equal(0.25F, GlobalState.GFI_Amplitude)
-    Assert.Equal("/img/a.png", GlobalState.GFI_ImagePath)
-    Assert.Equal(90, GlobalState.GFI_PhaseShift)
-    Assert.Equal(home, GlobalState.TextureFolder)
+    Dim scale As Integer = GlobalState.PreviewWindowScale, texture As String = GlobalState.TextureFolder
+    Try
+      GlobalState.PreviewWindowScale = 55
+      GlobalState.GFI_UniformSpacing = True
+      GlobalState.GFI_Count = 77
+      GlobalState.GFI_Amplitude = 0.25
+      GlobalState.GFI_ImagePath = "/img/a.png"
+      GlobalState.TextureFolder = home
+      gs.Save()
+      Dim xml As String = IO.File.ReadAllText(Path.Combine(home, "My Global State.xml"))
+      Assert.DoesNotContain("GFI_PhaseShift", xml)  ' defaults are not written
+      GlobalState.PreviewWindowScale = 1
+      GlobalState.GFI_UniformSpacing = False
+      GlobalState.GFI_Count = 2
+      GlobalState.GFI_Amplitude = 1
+      GlobalState.GFI_ImagePath = ""
+      GlobalState.GFI_PhaseShift = 5
+      GlobalState.TextureFolder = ""
+      gs.LoadXML()
+      Assert.Equal(55, GlobalState.PreviewWindowScale)
+      Assert.True(GlobalState.GFI_UniformSpacing)
+      Assert.Equal(77, GlobalState.GFI_Count)
+      Assert.Equal(0.25F, GlobalState.GFI_Amplitude)
+      Assert.Equal("/img/a.png", GlobalState.GFI_ImagePath)
+      Assert.Equal(90, GlobalState.GFI_PhaseShift)
+      Assert.Equal(home, GlobalState.TextureFolder)
+    Finally
+      GlobalState.PreviewWindowScale = scale
+      GlobalState.TextureFolder = texture
+      GlobalState.GFI_UniformSpacing = False
+      GlobalState.GFI_Count = 50
+      GlobalState.GFI_Amplitude = 0.8
+      GlobalState.GFI_ImagePath = ""
+    End Try
   End Sub
 End Class
