@@ -151,4 +151,22 @@ Public Class RenderTests
     Assert.True(differ)
   End Sub
 
+  <Fact>
+  Public Sub PointInformationAndOrbitFollowTheEquation()
+    Dim m As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)
+    Render(m)
+    m.AddSamplePointInfo(30, 24)
+    Assert.Contains("Location in complex plane = (0, 0)", m.Info())
+    Assert.Contains("Dwell = " & (m.ClassicMaxDwell + 1), m.Info())
+    ' Show Orbit: a one-pixel partial copy traces z -> z^2 + c from 0.
+    Dim f As Fractal = m.Clone
+    f.Pixels = New PointI(1, 1)
+    f.ViewCenter = New PointR(0.3, 0.5)
+    f.InitializePartialFractal(m)
+    f.GenerateOrbit(New Task)
+    Assert.Equal(0.3, f.Orbit(1).Point.R, 12)
+    Assert.Equal(0.14, f.Orbit(2).Point.R, 12)
+    Assert.Equal(0.8, f.Orbit(2).Point.I, 12)
+  End Sub
+
 End Class
