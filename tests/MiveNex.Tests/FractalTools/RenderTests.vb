@@ -25,6 +25,15 @@ Public Class RenderTests
     End Sub
   End Class
 
+  ''' <summary>Cancel Display: the task stops at its first progress report.</summary>
+  Private Class CancelledTask
+    Inherits Task
+    Implements ITaskController
+    Public Overloads Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
+      Throw New TaskCancelledException("cancelled")
+    End Sub
+  End Class
+
   Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexRender" & Guid.NewGuid().ToString("N"))
 
   Private Shared Function NewFractal(ByVal type As Fractal.FractalType, ByVal x As Integer, ByVal y As Integer) As Fractal
@@ -167,6 +176,32 @@ Public Class RenderTests
     Assert.Equal(0.3, f.Orbit(1).Point.R, 12)
     Assert.Equal(0.14, f.Orbit(2).Point.R, 12)
     Assert.Equal(0.8, f.Orbit(2).Point.I, 12)
+  End Sub
+
+  <Fact>
+  Public Sub CancelledRenderKeepsTheSettingsAndLeavesABlankImage()
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)
+    f.GenerateFractalImage(New CancelledTask, Nothing, False)
+    Assert.False(f.IsValid)
+    Assert.Equal(60, f.FractalImage().Width)
+    Assert.Equal(Fractal.FractalType.Classic, f.Type)
+  End Sub
+
+  <Fact>
+  Public Sub PostFiltersKeepThePixelSize()
+    ' Oversampled samples are anti-aliased back to the pixel size, then embossed, sharpened and
+    ' framed by a wider border.
+    Dim plain As Bitmap = Render(NewFractal(Fractal.FractalType.Classic, 60, 48))
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)
+    f.OverSampling = Fractal.OverSamplingMode.Sample2x2
+    f.EmbossImage = True
+    f.FilterImage = True
+    f.BorderWidth = 6
+    Dim b As Bitmap = Render(f)
+    Assert.Equal(60, b.Width)
+    Assert.Equal(48, b.Height)
+    Assert.Equal(b.GetPixel(1, 1), b.GetPixel(5, 30))
+    Assert.NotEqual(plain.GetPixel(5, 30), b.GetPixel(5, 30))
   End Sub
 
 End Class
