@@ -144,6 +144,14 @@ Public Class ComplexExprTests
     Assert.Equal(plain.I, mixed.I, 12)
   End Sub
 
+  <Theory>
+  <InlineData("x = 5|if(x < 3){|z = 1|}elseif(x < 6){|z = 2|}else{|z = 3|}", 2)>
+  <InlineData("x = 3|switch(x){|case 1|z = 10|case 2, 3|z = 20|case else|z = 30|}", 20)>
+  <InlineData("z = 0|for(k = 0, k < 10, k += 1){|if(k % 2 = 0){|continue|}|z += k|}", 25)>
+  Public Sub ControlFlow(ByVal program As String, ByVal expected As Double)
+    Near(expected, 0, Run(program.Replace("|", vbLf)))
+  End Sub
+
   <Fact>
   Public Sub LoopsAndArrays()
     Dim program As String = String.Join(vbLf, _
