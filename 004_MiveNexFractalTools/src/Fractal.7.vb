@@ -61,6 +61,8 @@ Namespace MiveNex.FractalTools
         Public Sub GenerateOrbit(ByVal controller As ITaskController)
             If (Type = FractalType.Classic) Then
                 Try
+                    ' Traps that draw while they solidify (L-system) report to the fractal's controller.
+                    Me.Controller = controller
                     SolidifyClassicFractal(ProcessingStep.GenerateSamples)
                     ComputeOrbitTrapImageOnTheFly = False
                     GenerateSamples(controller)
