@@ -27,6 +27,19 @@ Public Class ComplexExprTests
     Return expr.Symbol(name).Data
   End Function
 
+  ''' <summary>The messages shown while action runs; other tests may clear the shared text meanwhile.</summary>
+  Private Shared Function Shown(ByVal action As Action) As String
+    Dim sb As New Text.StringBuilder
+    Dim h As DebugOutput.TextChangedEventHandler = Sub(sender, e) sb.Append(e.Text)
+    AddHandler DebugOutput.Hook.TextChanged, h
+    Try
+      action()
+    Finally
+      RemoveHandler DebugOutput.Hook.TextChanged, h
+    End Try
+    Return sb.ToString()
+  End Function
+
   Private Shared Sub Near(ByVal r As Double, ByVal i As Double, ByVal z As ComplexNumber)
     Assert.Equal(r, z.R, 9)
     Assert.Equal(i, z.I, 9)
@@ -83,13 +96,11 @@ Public Class ComplexExprTests
   <InlineData("z = Sqrt(1, 2)", "z=Sqrt(1,2)", "Too many arguments")>
   <InlineData("while(1 < 2){" & vbLf & "z = 1", "z=1", "Unexpected end of program")>
   Public Sub ErrorGetsMessageAndStatement(ByVal program As String, ByVal statement As String, ByVal message As String)
-    DebugOutput.Clear()
     Dim symbols As New ComplexSymbolTable()
     symbols.Add(CompilerTools.DefaultLiteralArray())
     Dim expr As New ComplexExpr()
-    Assert.False(expr.Compile(program, Nothing, symbols, Nothing, Nothing, False))
+    Dim text As String = Shown(Sub() Assert.False(expr.Compile(program, Nothing, symbols, Nothing, Nothing, False)))
     Assert.False(expr.IsValid)
-    Dim text As String = DebugOutput.Text()
     Assert.Contains("   " & statement & vbCrLf, text)
     Assert.Contains(message, text)
   End Sub
@@ -193,13 +204,15 @@ Public Class ComplexExprTests
   <InlineData("constants {" & vbLf & "1a = 2" & vbLf & "}", "invalid identifier")>
   <InlineData("option K {" & vbLf & "type = integer" & vbLf & "default = 3" & vbLf & "}" & vbLf & "constants {" & vbLf & "K = 1" & vbLf & "}", "Constant")>
   Public Sub BadSpecsAreRefused(ByVal spec As String, ByVal message As String)
-    DebugOutput.Clear()
     Dim props As New ProcessingInstructionsProperties(New Owner())
-    props.Compile(spec)
-    Dim ok As Boolean = props.IsValid AndAlso _
-      props.Solidify(CType(CompilerTools.DefaultLiteralArray().Clone(), ArrayList), New ArrayList())
+    Dim ok As Boolean
+    Dim text As String = Shown(Sub()
+                                 props.Compile(spec)
+                                 ok = props.IsValid AndAlso _
+                                   props.Solidify(CType(CompilerTools.DefaultLiteralArray().Clone(), ArrayList), New ArrayList())
+                               End Sub)
     Assert.False(ok)
-    Assert.Contains(message, DebugOutput.Text())
+    Assert.Contains(message, text)
   End Sub
 
 End Class
