@@ -204,4 +204,19 @@ Public Class RenderTests
     Assert.NotEqual(plain.GetPixel(5, 30), b.GetPixel(5, 30))
   End Sub
 
+  <Fact>
+  Public Sub DataInformationHistogramCountsEverySample()
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)
+    Render(f)
+    Dim h As New NormalizationHistogram
+    h.Size = New Size(200, 80)
+    h.Reset(f.ActiveNormalizers()(0), SampleDataNormalizer.Region.Outside, TransferFunction.TransferFunctionType.Linear, 1.0F, Double.MinValue, Double.MaxValue, False)
+    Assert.True(h.MinValue < h.MaxValue)
+    Assert.Equal(200, h.Image.Width)
+    ' The curve is cumulative: it starts above 0 and reaches every sample at the last column.
+    Assert.True(h.PointAtX(0).Y > 0)
+    Assert.Equal(1.0, h.PointAtX(199).Y, 9)
+    Assert.Equal(Color.FromArgb(128, 128, 128), CType(h.Image, Bitmap).GetPixel(0, 79))
+  End Sub
+
 End Class
