@@ -69,33 +69,32 @@ Namespace MiveNex.FractalTools
       Static descriptors() As String
 
       If descriptors Is Nothing Then
-        ProcessingDirectiveDescriptors = New String(21) {}
-        ProcessingDirectiveDescriptors(0) = "Shape 1"
-        ProcessingDirectiveDescriptors(1) = "Minimum"
-        ProcessingDirectiveDescriptors(2) = "Maximum"
-        ProcessingDirectiveDescriptors(3) = "Sum"
-        ProcessingDirectiveDescriptors(4) = "Difference"
-        ProcessingDirectiveDescriptors(5) = "Product"
-        ProcessingDirectiveDescriptors(6) = "Quotient"
-        ProcessingDirectiveDescriptors(7) = "Power"
+        descriptors = New String(21) {}
+        descriptors(0) = "Shape 1"
+        descriptors(1) = "Minimum"
+        descriptors(2) = "Maximum"
+        descriptors(3) = "Sum"
+        descriptors(4) = "Difference"
+        descriptors(5) = "Product"
+        descriptors(6) = "Quotient"
+        descriptors(7) = "Power"
 
-        ProcessingDirectiveDescriptors(8) = "Arithmetic Mean"
-        ProcessingDirectiveDescriptors(9) = "Geometric Mean"
-        ProcessingDirectiveDescriptors(10) = "Harmonic Mean"
-        ProcessingDirectiveDescriptors(11) = "Quadratic Mean"
+        descriptors(8) = "Arithmetic Mean"
+        descriptors(9) = "Geometric Mean"
+        descriptors(10) = "Harmonic Mean"
+        descriptors(11) = "Quadratic Mean"
 
-        ProcessingDirectiveDescriptors(12) = "Angle Blend 2"
-        ProcessingDirectiveDescriptors(13) = "Angle Blend 4"
-        ProcessingDirectiveDescriptors(14) = "Angle Blend 6"
-        ProcessingDirectiveDescriptors(15) = "Angle Blend 8"
-        ProcessingDirectiveDescriptors(16) = "Angle Blend 12"
+        descriptors(12) = "Angle Blend 2"
+        descriptors(13) = "Angle Blend 4"
+        descriptors(14) = "Angle Blend 6"
+        descriptors(15) = "Angle Blend 8"
+        descriptors(16) = "Angle Blend 12"
 
-        ProcessingDirectiveDescriptors(17) = "Dwell Blend 2"
-        ProcessingDirectiveDescriptors(18) = "Dwell Blend 4"
-        ProcessingDirectiveDescriptors(19) = "Dwell Blend 6"
-        ProcessingDirectiveDescriptors(20) = "Dwell Blend 8"
-        ProcessingDirectiveDescriptors(21) = "Dwell Blend 12"
-        descriptors = ProcessingDirectiveDescriptors
+        descriptors(17) = "Dwell Blend 2"
+        descriptors(18) = "Dwell Blend 4"
+        descriptors(19) = "Dwell Blend 6"
+        descriptors(20) = "Dwell Blend 8"
+        descriptors(21) = "Dwell Blend 12"
       End If
       Return descriptors
     End Function ' ProcessingDirectiveDescriptors definition
