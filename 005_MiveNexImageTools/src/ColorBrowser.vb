@@ -738,6 +738,31 @@ Public Class ColorBrowser
 
     End Sub
 
+    ' Start dragging for color wheel control
+    Private Sub picWheel_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button = MouseButtons.Left Then
+
+            ' Initialize drag
+            m_DraggingWheelBox = True
+            m_WheelBoxPosition = New PointI(e.X, e.Y)
+
+            ' Update position (and the current color)
+            UpdateColorFromSelector()
+
+        End If
+    End Sub
+
+    ' Possibly update color wheel control
+    Private Sub picWheel_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If m_DraggingWheelBox AndAlso Not m_WheelBoxPosition.Equals(New PointI(e.X, e.Y)) Then
+
+            ' Update position (and the current color)
+            m_WheelBoxPosition = New PointI(e.X, e.Y)
+            UpdateColorFromSelector()
+
+        End If
+    End Sub
+
     ' Handle mouse-up events in the wheel control
     Private Sub picWheel_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles picWheel.MouseUp
         If m_DraggingWheelBox Then

@@ -71,6 +71,48 @@ Public Class GradientBox
 
 #Region " Private Methods - Gradient Control "
 
+    Public Sub New()
+        InitializeComponent()
+        InitializeControl()
+    End Sub
+
+    ''' <summary>
+    ''' Binds the box to one curve of gradient: channel colorIndex of the colour controller, or the
+    ''' opacity controller when isOpacity.
+    ''' </summary>
+    Public Sub Initialize(ByVal gradient As Gradient, ByVal colorIndex As Int32, ByVal isOpacity As Boolean)
+        m_Gradient = gradient
+        m_ColorIndex = colorIndex
+        m_IsOpacity = isOpacity
+        If isOpacity Then
+            m_Controller = gradient.OpacityController
+            m_ControlPointColor = New ImageRGB(128, 128, 128)
+        Else
+            m_Controller = gradient.ColorController
+            m_ControlPointColor = New ImageRGB(CByte(If(colorIndex = 0, 255, 0)), CByte(If(colorIndex = 1, 255, 0)), CByte(If(colorIndex = 2, 255, 0)))
+        End If
+        m_White = New ImageRGB(255, 255, 255)
+        m_Black = New ImageRGB(0, 0, 0)
+        InitializeImage()
+    End Sub
+
+    ''' <summary>
+    ''' Sizes the overlay image and the map to the client area: x runs 0..1 left to right and y
+    ''' 1..0 top to bottom.
+    ''' </summary>
+    Private Sub InitializeImage()
+        m_ImageSize = New PointI(Me.ClientSize.Width, Me.ClientSize.Height)
+        m_Image = ImageRGB.CreateImage(m_ImageSize)
+        m_ImageLength = m_Image.Length
+        m_ImageMap = New ImageMap(m_ImageSize, 0, 1, 1, 0)
+        m_ImageBounds = New RectangleI(0, 0, m_ImageSize.X - 1, m_ImageSize.Y - 1)
+    End Sub
+
+    ' The editor resizes the gradient to the boxes' client size whenever it lays them out.
+    Private Sub GradientBox_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        If m_Gradient IsNot Nothing Then InitializeImage()
+    End Sub
+
     Private Sub InitializeControl()
         Me.BorderStyle = BorderStyle.Fixed3D
         Me.BackColor = Color.White
@@ -412,7 +454,7 @@ Public Class GradientBox
         Return r
     End Function
 
-    Private Sub GradientBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub GradientBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
 
         Dim index As Int32, p As GradientPoint, point As PointI
 
@@ -490,7 +532,7 @@ Public Class GradientBox
         End If
     End Sub
 
-    Private Sub GradientBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub GradientBox_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
 
         Dim point As PointI, rectangle As RectangleI
 
@@ -526,7 +568,7 @@ Public Class GradientBox
 
     End Sub
 
-    Private Sub GradientBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub GradientBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
 
         Dim rectangle As RectangleI, index As Int32
         Dim pointI As PointI, p As GradientPoint, point As PointF, xi As Int32, yi As Int32

@@ -179,6 +179,15 @@ Public Class GradientPoint
     End Get
   End Property
 
+  ''' <summary>
+  ''' An opacity point keeps its opacity in channel 0 (OpacityIndex).
+  ''' </summary>
+  Public ReadOnly Property Opacity() As Single
+    Get
+      Return Y(OpacityIndex)
+    End Get
+  End Property
+
   Public Property Color() As System.Drawing.Color
     Get
       Return m_Color.Color

@@ -258,6 +258,18 @@ Partial Public Class ImageConvolutionFilter
         End Select
     End Sub
 
+    ''' <summary>
+    ''' The kernel must be square with an odd side; it is copied, and the bias is black.
+    ''' </summary>
+    Public Sub Reset(ByVal kernel(,) As Single)
+        Dim k As New ImageProcessingKernel(kernel)
+        m_Kernel = k.Weight
+        m_KernelSize = k.Size
+        m_Offset = k.Offset
+        m_Zero = New ImageRGB(0, 0, 0)
+        m_Initialized = True
+    End Sub
+
     Public Sub Reset(ByVal kernel(,) As Single, ByVal zero As ImageRGB)
         ' Because zero is assigned after Reset(kernel), it overrides anything that call sets.
         Reset(kernel)

@@ -176,6 +176,7 @@ Public Class ImageEmbossingFilter
    ' Shifts each gray level so the flat response 128 maps to the tint's lightness. Lightness 0.75
    ' gives delta 63 (191.25 - 128 rounded), so entry 128 becomes 191/255, about 0.749, and entries
    ' from 192 up clip to 1.
+   ReDim m_DeltaLUT(255)
    For t As Integer = 0 To 255
     Dim lum As Integer = t + delta
     If lum < 0 Then lum = 0

@@ -638,6 +638,34 @@ Public Structure ImageRGB
 
 #End Region
 
+#Region "SAMPLING"
+
+    ''' <summary>
+    ''' The colour at (x, y) in image coordinates scaled to 0..1 on both axes, so (0, 0) is the first
+    ''' pixel and (1, 1) the last. Points outside are clamped to the edge. With interpolate the four
+    ''' nearest pixels are blended, otherwise the nearest pixel is taken.
+    ''' </summary>
+    Public Shared Function ColorAtPoint(ByVal image As ImageRGB(,), ByVal x As Double, ByVal y As Double, ByVal interpolate As Boolean) As ImageRGB
+        Dim xMax As Integer = image.GetUpperBound(1)
+        Dim yMax As Integer = image.GetUpperBound(0)
+        x = Math.Min(Math.Max(x, 0.0), 1.0) * xMax
+        y = Math.Min(Math.Max(y, 0.0), 1.0) * yMax
+        If Not interpolate Then Return image(CInt(y), CInt(x))
+        Dim x0 As Integer = CInt(Math.Floor(x)), y0 As Integer = CInt(Math.Floor(y))
+        Dim x1 As Integer = Math.Min(x0 + 1, xMax), y1 As Integer = Math.Min(y0 + 1, yMax)
+        Dim fx As Double = x - x0, fy As Double = y - y0
+        Dim c00 As ImageRGB = image(y0, x0), c01 As ImageRGB = image(y0, x1)
+        Dim c10 As ImageRGB = image(y1, x0), c11 As ImageRGB = image(y1, x1)
+        Dim w00 As Double = (1 - fx) * (1 - fy), w01 As Double = fx * (1 - fy)
+        Dim w10 As Double = (1 - fx) * fy, w11 As Double = fx * fy
+        Return New ImageRGB(CByte(w00 * c00.Red + w01 * c01.Red + w10 * c10.Red + w11 * c11.Red), _
+                            CByte(w00 * c00.Green + w01 * c01.Green + w10 * c10.Green + w11 * c11.Green), _
+                            CByte(w00 * c00.Blue + w01 * c01.Blue + w10 * c10.Blue + w11 * c11.Blue), _
+                            CByte(w00 * c00.Alpha + w01 * c01.Alpha + w10 * c10.Alpha + w11 * c11.Alpha))
+    End Function
+
+#End Region
+
 #Region "ImageRGB[,] SERIALIZATION"
 
     Public Shared Function ImageDataString(ByVal image As ImageRGB(,)) As String

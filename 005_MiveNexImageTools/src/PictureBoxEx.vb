@@ -261,6 +261,19 @@ Partial Public Class PictureBoxEx
     End Get
   End Property
 
+  ''' <summary>
+  ''' Shows the zoom box centered on the image at half its size, unrotated.
+  ''' </summary>
+  Public Sub ShowZoomBox()
+    ClearOverlay()
+    m_ZoomBoxCenter = New PointI(Me.Size.Width \ 2, Me.Size.Height \ 2)
+    m_ZoomBoxScale = 0.5
+    m_ZoomBoxAngle = 0
+    m_ZoomBoxAction = ZoomBoxAction.Idle
+    m_ZoomBoxVisible = True
+    Me.Invalidate()
+  End Sub
+
   Public Sub HideZoomBox()
     If (m_ZoomBoxVisible) Then
       m_ZoomBoxVisible = False
@@ -272,6 +285,23 @@ Partial Public Class PictureBoxEx
 #End Region
 
 #Region " Zoom Box Drawing "
+  ''' <summary>
+  ''' Recomputes the cached sine and cosine, the box size (the control size times the scale) and
+  ''' the eight handle points, numbered clockwise from the upper left corner in the box's frame.
+  ''' </summary>
+  Private Sub UpdateZoomBoxData()
+    m_ZoomBoxCosAngle = Math.Cos(m_ZoomBoxAngle)
+    m_ZoomBoxSinAngle = Math.Sin(m_ZoomBoxAngle)
+    m_ZoomBoxSize = New PointI(CInt(m_ZoomBoxScale * Me.Size.Width), CInt(m_ZoomBoxScale * Me.Size.Height))
+    Dim dx() As Integer = {-1, 0, 1, 1, 1, 0, -1, -1}
+    Dim dy() As Integer = {-1, -1, -1, 0, 1, 1, 1, 0}
+    Dim i As Integer
+    For i = 0 To m_ZoomBoxHandleDimension - 1
+      Dim p As New PointI(m_ZoomBoxCenter.X + dx(i) * m_ZoomBoxSize.X \ 2, m_ZoomBoxCenter.Y + dy(i) * m_ZoomBoxSize.Y \ 2)
+      m_ZoomBoxHandlePoint(i) = Me.RotatePointAboutZoomBoxCenter(p, False)
+    Next i
+  End Sub
+
   Private Sub DrawZoomBox(ByVal gr As Graphics)
 
     ' update zoom box state--make sure trig functions are not
