@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.IO
 Imports MiveNex.Geometry
 Imports MiveNex.ImageTools
 Imports MiveNex.Utilities
@@ -34,11 +33,8 @@ Public Class RenderTests
     End Sub
   End Class
 
-  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexRender" & Guid.NewGuid().ToString("N"))
-
   Private Shared Function NewFractal(ByVal type As Fractal.FractalType, ByVal x As Integer, ByVal y As Integer) As Fractal
-    ProductInfo.ResetProductHome(Home)
-    ProductInfo.CreateProductHome()
+    Assert.NotNull(TestHome.Folder)
     Fractal.SetupDataFiles()
     ComplexExpr.ComplexExprMacros.BuiltInMacros()
     Dim f As New Fractal
@@ -83,6 +79,7 @@ Public Class RenderTests
   Private Shared Function LSystemImage(ByVal rotation As LSystemProperties.RotationType) As Bitmap
     Dim f As Fractal = NewFractal(Fractal.FractalType.LSystem, 100, 80)
     f.BackColor = ImageRGB.FromHexString("808080FF")
+    f.LSystem = New LSystemTools.LSystem("Koch", "Angle 6" & vbCrLf & "Axiom F" & vbCrLf & "F=F+F--F+F")
     f.LSystemProperties.Rotation = rotation
     Dim b As Bitmap = Render(f)
     Assert.True(f.IsMarked)
@@ -91,8 +88,8 @@ Public Class RenderTests
 
   <Fact>
   Public Sub LSystemDrawsItsStrokesUnderTheWatermark()
-    ' The first example is a Koch curve: at order 2 a bumped stroke across the middle, upright
-    ' when turned by a quarter. The watermark crosses the middle, so only the ends are looked at.
+    ' A Koch curve at order 2 is a bumped stroke across the middle, upright when turned by a
+    ' quarter. The watermark crosses the middle, so only the ends are looked at.
     Dim flat As Bitmap = LSystemImage(LSystemProperties.RotationType.Angle0)
     Dim upright As Bitmap = LSystemImage(LSystemProperties.RotationType.Angle90)
     Dim back As Color = Color.FromArgb(128, 128, 128)
