@@ -234,13 +234,13 @@ Public Class AlternateValue
         Private Function Label() As String Implements IPropertiesEditorNode.Label
             Return m_AlternateValue.Title
         End Function
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return True
         End Function
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "program\altval.htm"
         End Function
-        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor)
+        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
         End Sub
 
         Private m_Fractal As Fractal

@@ -213,13 +213,13 @@ Public Class ClassicControllerArray
         End Function
 
 
-        public Function IsInstructionsEditor() As Boolean
+        public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
-        public Function HelpPath() As String
+        public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             HelpPath = "proppage\ctrs.htm"
         End Function
-        public sub ReleaseEditor(ByVal editor as IPropertiesEditor)
+        public sub ReleaseEditor(ByVal editor as IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
 
         End sub
     End Class

@@ -228,13 +228,13 @@ Partial Public Class ClassicMasterController
 
         End Function
 
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
 
             Return True
 
         End Function
 
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "program\clsmct.htm"
         End Function
 

@@ -487,13 +487,13 @@ Namespace MiveNex.FractalTools
       Private Function nodeLabel() As String Implements IPropertiesEditorNode.Label
         Return "Fractal Equation: " & Me.m_FractalEquation.Title
       End Function
-      Public Function IsInstructionsEditor() As Boolean
+      Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
         Return True
       End Function
-      Public Function HelpPath() As String
+      Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
         Return "program\maneqn.htm"
       End Function
-      Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor)
+      Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
       End Sub
     End Class
 

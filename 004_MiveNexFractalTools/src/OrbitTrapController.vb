@@ -60,7 +60,7 @@ Namespace MiveNex.FractalTools
                 Return m_Controller.Label()
             End Function
 
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
 
                 Return True
             End Function

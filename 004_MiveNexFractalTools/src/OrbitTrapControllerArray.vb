@@ -235,11 +235,11 @@ Public Class OrbitTrapControllerArray
 			Return "Controllers"
 		End Function
 
-		Public Function IsInstructionsEditor() As Boolean
+		Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
 			Return False
 		End Function
 
-		Public Function HelpPath() As String
+		Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
 			Return "proppage\ctrs.htm"
 		End Function
 

@@ -308,11 +308,11 @@ Namespace MiveNex.FractalTools
                 Return "Master Controller: " + m_Controller.Label()
             End Function
 
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
                 Return True
             End Function
 
-            Public Function HelpPath() As String
+            Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
                 Return "program\otpmct.htm"
             End Function
 

@@ -953,14 +953,14 @@ Namespace MiveNex.FractalTools
             Private Function Label() As String Implements Utilities.IPropertiesEditorNode.Label
                 Return m_Controller.Label
             End Function
-            Public Function IsInstructionsEditor() As Boolean
+            Public Function IsInstructionsEditor() As Boolean Implements Utilities.IPropertiesEditorNode.IsInstructionsEditor
                 Return True
             End Function
 
-            Public Function HelpPath() As String
+            Public Function HelpPath() As String Implements Utilities.IPropertiesEditorNode.HelpPath
                 Return "program\orbctr.htm"
             End Function
-            Public Sub ReleaseEditor(editor As Utilities.IPropertiesEditor)
+            Public Sub ReleaseEditor(editor As Utilities.IPropertiesEditor) Implements Utilities.IPropertiesEditorNode.ReleaseEditor
                 ' nop
             End Sub
 

@@ -226,11 +226,11 @@ Public Class OrbitalControllerArray
             Return "Controllers"
         End Function
 
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
 
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "proppage\ctrs.htm"
         End Function
 

@@ -818,13 +818,13 @@ Public Class OrbitalEquation
 		Private Function Label() As String Implements MiveNex.Utilities.IPropertiesEditorNode.Label
 			Return "Orbital Equation: " & m_OrbitalEquation.Title
 		End Function
-		Public Function IsInstructionsEditor() As Boolean
+		Public Function IsInstructionsEditor() As Boolean Implements MiveNex.Utilities.IPropertiesEditorNode.IsInstructionsEditor
 			Return True
 		End Function
-		Public Function HelpPath() As String
+		Public Function HelpPath() As String Implements MiveNex.Utilities.IPropertiesEditorNode.HelpPath
 			Return "program\orbeqn.htm"
 		End Function
-		Public Sub ReleaseEditor(ByVal editor As MiveNex.Utilities.IPropertiesEditor)
+		Public Sub ReleaseEditor(ByVal editor As MiveNex.Utilities.IPropertiesEditor) Implements MiveNex.Utilities.IPropertiesEditorNode.ReleaseEditor
 		End Sub
 	End Class
 

@@ -49,7 +49,7 @@ Partial Public Class OrbitalMasterController
       Return m_Controller.Instructions.Editors(m_Fractal)
     End Function
 
-    Public Function IsInstructionsEditor() As Boolean
+    Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
       Return True
     End Function
 
@@ -57,7 +57,7 @@ Partial Public Class OrbitalMasterController
       Return "Master Controller: " & m_Controller.Label()
     End Function
 
-    Public Function HelpPath() As String
+    Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
       Return "program\orbmct.htm"
     End Function
 

@@ -359,13 +359,13 @@ Public Class TransformationArray
         Private Function Label() As String Implements IPropertiesEditorNode.Label
             Return m_Label
         End Function
-        Public Function IsInstructionsEditor() As Boolean
+        Public Function IsInstructionsEditor() As Boolean Implements IPropertiesEditorNode.IsInstructionsEditor
             Return False
         End Function
-        Public Function HelpPath() As String
+        Public Function HelpPath() As String Implements IPropertiesEditorNode.HelpPath
             Return "proppage\trnarr.htm"
         End Function
-        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor)
+        Public Sub ReleaseEditor(ByVal editor As IPropertiesEditor) Implements IPropertiesEditorNode.ReleaseEditor
         End Sub
     End Class
 End Class
