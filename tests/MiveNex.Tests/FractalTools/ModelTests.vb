@@ -24,12 +24,9 @@ Public Class ModelTests
     End Sub
   End Class
 
-  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexModel" & Guid.NewGuid().ToString("N"))
-
   Private Shared Sub Prepare()
     ComplexExpr.Key()
-    ProductInfo.ResetProductHome(Home)
-    ProductInfo.CreateProductHome()
+    Assert.NotNull(TestHome.Folder)
     Fractal.SetupDataFiles()
   End Sub
 
