@@ -61,6 +61,7 @@ Public Class CommonToolsTests
   <Fact>
   Public Sub ProductHomeHoldsTheFourFolders()
     Dim home As String = TestHome.Folder
+    ProductInfo.ResetProductHome(home)
     For Each f As String In {ProductInfo.MyFiles, ProductInfo.MyPrograms, ProductInfo.MyBackups, ProductInfo.MyFractalImages}
       Assert.Equal(home, Path.GetDirectoryName(f))
       Assert.True(Directory.Exists(f), f)
