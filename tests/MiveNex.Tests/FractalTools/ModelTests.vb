@@ -114,7 +114,7 @@ Public Class ModelTests
       Dim f As Fractal = FractalUsing(kind, objs(i), i)
       DebugOutput.Clear()
       f.GenerateFractalImage(New Task)
-      If Not f.IsValid OrElse f.FractalImage() Is Nothing Then failed.Add(objs(i).ToString() & ": " & DebugOutput.Text())
+      If Not f.IsValid OrElse f.FractalImage() Is Nothing OrElse DebugOutput.Text().Contains("rror") Then failed.Add(objs(i).ToString() & ": " & DebugOutput.Text())
     Next
     Assert.True(failed.Count = 0, String.Join(vbLf, failed))
   End Sub
