@@ -448,54 +448,45 @@ Public Class FractalDataInformation
                 Dim region As SampleDataNormalizer.Region = CType(m_ClassicNormalizer.IndexToRegion(cboRegion.SelectedIndex), SampleDataNormalizer.Region)
                 Dim excludeZero As Boolean = chkExcludeZero.Checked
 
-                ' Special case for queries of GizSample and the Inside,001 region, which is inaccessible
-                If m_ClassicNormalizer.Member = SampleDataNormalizer.SamplePointMember.GizSample AndAlso region = SampleDataNormalizer.Region.InsideOutside001 Then
-                    ' This region has no data for this member, so an empty histogram is shown
-                    ' instead.
-                    histogram.Reset()
-                    lblRange.Text = "This data is not available."
-                Else
-                    ' Get cutoff values
-                    '
-                    If chkMinCutoffValue.Checked Then
-                        If chkMinCutoffIsPercentile.Checked Then
-                            If m_IsIndex Then
-                                ' Index data uses the overload without region or zero exclusion,
-                                ' matching the controls UpdateEnabled disables for it.
-                                minValue = m_ClassicNormalizer.PercentileValue(txtMinCutoffValue.Value)
-                            Else
-                                minValue = m_ClassicNormalizer.PercentileValue(region, excludeZero, txtMinCutoffValue.Value)
-                            End If
+                ' Get cutoff values
+                '
+                If chkMinCutoffValue.Checked Then
+                    If chkMinCutoffIsPercentile.Checked Then
+                        If m_IsIndex Then
+                            ' Index data uses the overload without region or zero exclusion,
+                            ' matching the controls UpdateEnabled disables for it.
+                            minValue = m_ClassicNormalizer.PercentileValue(txtMinCutoffValue.Value)
                         Else
-                            ' When not a percentile, the box value is used directly as a data
-                            ' value.
-                            minValue = txtMinCutoffValue.Value
+                            minValue = m_ClassicNormalizer.PercentileValue(region, excludeZero, txtMinCutoffValue.Value)
                         End If
+                    Else
+                        ' When not a percentile, the box value is used directly as a data
+                        ' value.
+                        minValue = txtMinCutoffValue.Value
                     End If
-                    If chkMaxCutoffValue.Checked Then
-                        If chkMaxCutoffIsPercentile.Checked Then
-                            If m_IsIndex Then
-                                maxValue = m_ClassicNormalizer.PercentileValue(txtMaxCutoffValue.Value)
-                            Else
-                                maxValue = m_ClassicNormalizer.PercentileValue(region, excludeZero, txtMaxCutoffValue.Value)
-                            End If
-                        Else
-                            maxValue = txtMaxCutoffValue.Value
-                        End If
-                    End If
-
-                    ' Create normalizer
-                    '
-                    Dim function_ As TransferFunction.TransferFunctionType = CType(cboScale.SelectedIndex, TransferFunction.TransferFunctionType)
-                    ' The cboScale index is cast to the enum, so the order of
-                    ' TransferFunctionTypeDescriptors must match TransferFunctionType. The slider
-                    ' runs 0 to 100 and starts at 20.
-                    histogram.Reset(m_ClassicNormalizer, region, function_, TransferFunction.PercentToPower(function_, sdrPower.Value, 0.25), minValue, maxValue, chkExcludeZero.Checked)
-                    ' Shows the range the histogram reports after Reset, not the raw cutoff
-                    ' inputs. CSng shortens the printed digits.
-                    lblRange.Text = CSng(histogram.MinValue).ToString & " to " & CSng(histogram.MaxValue).ToString
-
                 End If
+                If chkMaxCutoffValue.Checked Then
+                    If chkMaxCutoffIsPercentile.Checked Then
+                        If m_IsIndex Then
+                            maxValue = m_ClassicNormalizer.PercentileValue(txtMaxCutoffValue.Value)
+                        Else
+                            maxValue = m_ClassicNormalizer.PercentileValue(region, excludeZero, txtMaxCutoffValue.Value)
+                        End If
+                    Else
+                        maxValue = txtMaxCutoffValue.Value
+                    End If
+                End If
+
+                ' Create normalizer
+                '
+                Dim function_ As TransferFunction.TransferFunctionType = CType(cboScale.SelectedIndex, TransferFunction.TransferFunctionType)
+                ' The cboScale index is cast to the enum, so the order of
+                ' TransferFunctionTypeDescriptors must match TransferFunctionType. The slider
+                ' runs 0 to 100 and starts at 20.
+                histogram.Reset(m_ClassicNormalizer, region, function_, TransferFunction.PercentToPower(function_, sdrPower.Value, 0.25), minValue, maxValue, chkExcludeZero.Checked)
+                ' Shows the range the histogram reports after Reset, not the raw cutoff
+                ' inputs. CSng shortens the printed digits.
+                lblRange.Text = CSng(histogram.MinValue).ToString & " to " & CSng(histogram.MaxValue).ToString
 
             Case Fractal.FractalType.Orbital
 

@@ -58,7 +58,7 @@ Partial Public Class FractalInformation
     End Sub
 
     ''' <summary>
-    ''' Change types other than Text and Clear are ignored.
+    ''' Change types other than TextAdded and TextCleared are ignored.
     ''' </summary>
     Private Sub InfoChanged(ByVal sender As Object, ByVal e As FractalTools.Fractal.InfoChangedEventArgs) Handles m_Fractal.InfoChanged
         Select Case (e.Type)
