@@ -49,7 +49,7 @@ Friend Module StartUp
             Application.EnableVisualStyles()
             InitializeApplication(args)
             ' No main form is passed, so the loop keeps running until Shutdown calls
-            ' Application.Exit after the last generator closes.
+            ' Application.ExitThread after the last generator closes.
             Application.Run()
         Catch ex As InitializationException
             CommonTools.ShowError(ex.Message)
@@ -63,7 +63,7 @@ Friend Module StartUp
 
     ''' <summary>
     ''' Called from the last generator's Closing handler. Browsers and editors close before
-    ''' state is saved, and Exit comes last to end Application.Run.
+    ''' state is saved, and Application.Run ends last, once the generator has finished closing.
     ''' </summary>
     Private Sub Shutdown()
         CloseAllGradientBrowsers()
@@ -71,7 +71,16 @@ Friend Module StartUp
         CloseAllMacroEditors()
         SaveGlobalState()
         BackupMyPrograms()
-        Application.Exit()
+        AddHandler Application.Idle, AddressOf ExitWhenIdle
+    End Sub
+
+    ''' <summary>
+    ''' ExitThread rather than Exit: Exit asks the open windows to close again, and the preview and
+    ''' debug windows refuse and only hide.
+    ''' </summary>
+    Private Sub ExitWhenIdle(ByVal sender As Object, ByVal e As EventArgs)
+        RemoveHandler Application.Idle, AddressOf ExitWhenIdle
+        Application.ExitThread()
     End Sub
 
     Private preview As FractalPreview
