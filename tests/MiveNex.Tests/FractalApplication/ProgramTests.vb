@@ -16,7 +16,7 @@ Imports Xunit
 <Collection("FractalTools")>
 Public Class ProgramTests
 
-  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))
+  Private Shared Home As String
   Private Shared ReadOnly StartUpType As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
   Private Shared m_Generator As FractalGenerator
 
@@ -26,7 +26,8 @@ Public Class ProgramTests
     Try
       Return m.Invoke(target, args)
     Catch ex As TargetInvocationException
-      Throw ex.InnerException
+      Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+      Throw
     End Try
   End Function
 
@@ -51,7 +52,8 @@ Public Class ProgramTests
   ''' ProductInfo back at its Home, which other test classes move.
   ''' </summary>
   Private Shared Function Generator() As FractalGenerator
-    If m_Generator Is Nothing Then
+    If m_Generator Is Nothing OrElse m_Generator.IsDisposed Then
+      Home = Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))
       Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home, "/bogus"}})
       m_Generator = Application.OpenForms.OfType(Of FractalGenerator)().Single()
       Pump(Function() m_Generator.Fractal.IsValid)
@@ -59,6 +61,22 @@ Public Class ProgramTests
     ProductInfo.ResetProductHome(Home)
     Return m_Generator
   End Function
+
+  ''' <summary>
+  ''' Answers the next modal window of the kind (a dialog, or MessageBoxForm) from the message loop:
+  ''' answer gets the form and its text, the message for a message box.
+  ''' </summary>
+  Private Shared Sub WhenShown(ByVal kind As String, ByVal answer As Action(Of Form, String))
+    Dim t As New Timer With {.Interval = 100}
+    AddHandler t.Tick, Sub()
+                         Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso x.DialogResult = DialogResult.None AndAlso x.GetType().Name = kind)
+                         If f Is Nothing Then Return
+                         t.Stop()
+                         Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                         answer(f, If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                       End Sub
+    t.Start()
+  End Sub
 
   <Fact>
   Public Sub MainStartsTheGeneratorWithTheDefaultFractalAndRefusesASecondCopy()
@@ -100,13 +118,116 @@ Public Class ProgramTests
   <Fact>
   Public Sub ScaledImageIsFactorTimesTheSizeAndMarked()
     Dim g As FractalGenerator = Generator()
-    Dim file As String = Path.Combine(Home, "scaled.png")
+    Dim scaled As String = Path.Combine(Home, "scaled.png")
     Dim png As ImageCodecInfo = ImageCodecInfo.GetImageEncoders().First(Function(e) e.FormatID = ImageFormat.Png.Guid)
-    Invoke(g, "GenerateScaledImage", file, png, 2)
-    Using b As New Bitmap(file)
+    Invoke(g, "GenerateScaledImage", scaled, png, 2)
+    Using b As New Bitmap(scaled)
       Assert.Equal(2 * g.Fractal.Pixels.X, b.Width)
       Assert.Equal(2 * g.Fractal.Pixels.Y, b.Height)
     End Using
+  End Sub
+
+  <Theory>
+  <InlineData(Fractal.FractalType.Orbital)>
+  <InlineData(Fractal.FractalType.LSystem)>
+  <InlineData(Fractal.FractalType.Classic)>
+  Public Sub DisplayFractalRendersEachKindMarked(ByVal type As Fractal.FractalType)
+    Dim g As FractalGenerator = Generator()
+    Dim f As New Fractal
+    f.Type = type
+    g.Reset(f, "")
+    Invoke(g, "Go", False)
+    Assert.True(g.Fractal.IsValid, DebugOutput.Text())
+    Assert.True(g.Fractal.IsMarked)
+    Assert.Equal(type, g.Fractal.Type)
+  End Sub
+
+  <Fact>
+  Public Sub PropertiesAreSavedAndOpenedBackIntoTheWindow()
+    Dim g As FractalGenerator = Generator()
+    Dim saved As String = Path.Combine(Home, "saved.xml")
+    g.Fractal.ViewAngle = 0.5
+    g.AutoSave(Path.ChangeExtension(saved, "png"))
+    g.Fractal.ViewAngle = 0
+    Dim said As String = Nothing
+    WhenShown("MessageBoxForm", Sub(f, text)
+                said = text
+                f.DialogResult = DialogResult.Yes
+              End Sub)
+    Invoke(g, "OpenXMLDocument", saved)
+    Assert.StartsWith("This file contains fractal properties.", said)
+    Assert.Equal(0.5, g.Fractal.ViewAngle)
+    File.WriteAllText(saved, "<Other/>")
+    WhenShown("MessageBoxForm", Sub(f, text)
+                said = text
+                f.DialogResult = DialogResult.OK
+              End Sub)
+    Invoke(g, "OpenXMLDocument", saved)
+    Assert.Equal("This file was not created by the MiveNex.", said)
+  End Sub
+
+  <Fact>
+  Public Sub AWrongLicenceKeyIsRefused()
+    Dim g As FractalGenerator = Generator()
+    Dim said As String = Nothing
+    WhenShown("RegisterProduct", Sub(dialog, title)
+                WhenShown("MessageBoxForm", Sub(box, text)
+                            said = text
+                            box.DialogResult = DialogResult.OK
+                            WhenShown("RegisterProduct", Sub(d, t) d.DialogResult = DialogResult.Cancel)
+                          End Sub)
+                CType(dialog.Controls.Find("cmdOk", True).Single(), Button).PerformClick()
+              End Sub)
+    Invoke(g, "HandleCommand_RegisterProduct")
+    Assert.Equal("The licensing information is not valid.", said)
+    Assert.False(New Registration(CType(Invoke(Nothing, "Encryptor"), Encryptor)).IsRegistrationOk)
+  End Sub
+
+  <Fact>
+  Public Sub ViewWindowsOpenWithTheFractal()
+    Dim g As FractalGenerator = Generator()
+    For Each name As String In {"ShowProperties", "ShowDataInformation", "ShowInformation", "ShowDebug"}
+      Invoke(g, name)
+    Next
+    Dim editor As FractalPropertiesEditor = Application.OpenForms.OfType(Of FractalPropertiesEditor)().First()
+    Dim tree As TreeView = CType(editor.Controls.Find("tvw", True).Single(), TreeView)
+    Dim nodes As New List(Of TreeNode)
+    Dim walk As Action(Of TreeNodeCollection) = Sub(c)
+                                                 For Each n As TreeNode In c
+                                                   nodes.Add(n) : walk(n.Nodes)
+                                                 Next
+                                               End Sub
+    walk(tree.Nodes)
+    For Each n As TreeNode In nodes
+      tree.SelectedNode = n
+    Next
+    Assert.True(nodes.Count > 3)
+    Assert.True(Application.OpenForms.OfType(Of FractalInformation)().First().Visible)
+    Assert.True(Application.OpenForms.OfType(Of FractalDataInformation)().First().Visible)
+  End Sub
+
+  <Fact>
+  Public Sub PreviewShowsTheFractalAndTheJulia()
+    Dim g As FractalGenerator = Generator()
+    Invoke(g, "PreviewFractal")
+    Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Single()
+    Pump(Function() CType(Field(preview, "m_Preview"), Fractal).IsValid)
+    Invoke(g, "PreviewJulia", New ComplexNumber(-0.75, 0.1))
+    Assert.True(CType(Field(preview, "m_Preview"), Fractal).FractalEquation.IsJulia)
+  End Sub
+
+  <Fact>
+  Public Sub ClosingTheLastWindowSavesStateAndBacksUpMyPrograms()
+    Dim g As FractalGenerator = Generator()
+    File.WriteAllText(Path.Combine(ProductInfo.MyPrograms, "p.xml"), "<Fractal/>")
+    Invoke(Nothing, "CloseAllGenerators")
+    Invoke(Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
+    Assert.True(g.IsDisposed)
+    ' The ended program's debug window stops listening, so the next test can start a new one.
+    Dim debug As Object = StartUpType.GetField("debugging", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    debug.GetType().GetProperty("m_DebugOutput", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(debug, Nothing)
+    Assert.True(File.Exists(Path.Combine(Home, "My Global State.xml")))
+    Assert.Single(Directory.GetFiles(ProductInfo.MyBackups, "p.xml", SearchOption.AllDirectories))
   End Sub
 
 End Class
