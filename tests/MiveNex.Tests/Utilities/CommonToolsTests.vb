@@ -109,6 +109,7 @@ Public Class GlobalStateTests
   <Fact>
   Public Sub SaveAndLoadKeepSettings()
     Dim home As String = TestHome.Folder
+    ProductInfo.ResetProductHome(home)
     Dim gs As New GlobalState
     Dim scale As Integer = GlobalState.PreviewWindowScale, texture As String = GlobalState.TextureFolder
     Try
