@@ -230,4 +230,63 @@ Public Class ProgramTests
     Assert.Single(Directory.GetFiles(ProductInfo.MyBackups, "p.xml", SearchOption.AllDirectories))
   End Sub
 
+
+  <Fact>
+  Public Sub ObjectBrowsersOpenEachCollectionWithEditorsAndSaveNewObjects()
+    Dim g As FractalGenerator = Generator()
+    For Each kind As String In {"m_BuiltInBrowsers", "m_MyBrowsers"}
+      For Each b As Object In CType(GetType(FractalGenerator).GetField(kind, BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Array)
+        Invoke(b, "BrowseClick", b, EventArgs.Empty)
+        Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Last()
+        Dim list As ListBox = CType(ob.Controls.Find("lstObjs", True).Single(), ListBox)
+        If kind = "m_MyBrowsers" Then Invoke(ob, "HandleCommand_New")
+        For i As Integer = 0 To list.Items.Count - 1
+          list.ClearSelected()
+          list.SelectedIndex = i
+          Invoke(ob, "HandleCommand_CodeView")
+          Invoke(ob, "HandleCommand_CodeView")
+        Next
+        Dim accessor As IObjectAccessor = ob.Accessor()
+        ob.Close()
+        Assert.True(ob.IsDisposed)
+        If kind = "m_MyBrowsers" Then Assert.True(File.Exists(accessor.Path()), accessor.Path())
+      Next
+    Next
+  End Sub
+
+  <Fact>
+  Public Sub GradientBrowserAddsAGradientAndSavesOnClose()
+    Dim g As FractalGenerator = Generator()
+    Invoke(g, "OpenMyGradients", g, EventArgs.Empty)
+    Dim gb As GradientBrowser = Application.OpenForms.OfType(Of GradientBrowser)().Single()
+    Dim before As Integer = gb.Gradients().Count
+    Invoke(gb, "HandleCommand_New")
+    WhenShown("GradientEditor", Sub(f, t) f.DialogResult = DialogResult.OK)
+    Invoke(gb, "HandleCommand_Open")
+    gb.Close()
+    Dim saved As New ImageTools.GradientArray(gb.Gradients().Path)
+    saved.LoadXML(Nothing)
+    Assert.Equal(before + 1, saved.Count)
+    Invoke(g, "OpenBuiltinGradients", g, EventArgs.Empty)
+    Assert.Contains("[read-only]", Application.OpenForms.OfType(Of GradientBrowser)().Single().Text)
+  End Sub
+
+  <Fact>
+  Public Sub MacroEditorCompilesMyMacrosAndShowsErrors()
+    Dim g As FractalGenerator = Generator()
+    Invoke(g, "OpenMyMacros", g, EventArgs.Empty)
+    Dim editor As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single()
+    Dim text As RichTextBox = CType(editor.Controls.Find("txtInstructions", True).Single(), RichTextBox)
+    text.Text = "macro Twice(z) { z = 2*z "
+    Invoke(editor, "HandleCommand_Compile")
+    Assert.False(editor.Macros().IsValid)
+    Assert.Contains("[not compiled]", editor.Text)
+    text.Text = ""
+    Invoke(editor, "HandleCommand_Compile")
+    Assert.True(editor.Macros().IsValid, DebugOutput.Text())
+    editor.Close()
+    Invoke(g, "OpenBuiltinMacros", g, EventArgs.Empty)
+    Assert.Contains("[read-only]", Application.OpenForms.OfType(Of MacroEditor)().Single().Text)
+  End Sub
+
 End Class
