@@ -203,7 +203,7 @@ Public Class GradientDescriptor
             End If
         End If
         For K As Integer = 0 To Count - 1
-            If Not Colors(K).Equals(descriptor.Colors(K)) Then
+            If Colors(K).ToArgb() <> descriptor.Colors(K).ToArgb() Then
                 Return False
             End If
         Next
