@@ -32,13 +32,9 @@ def image_stream(count):  # BinaryFormatter form of an ImageListStreamer with co
             + s('Data') + b'\x07\x02' + struct.pack('<i', 2) + b'\x09' + struct.pack('<i', 3)
             + b'\x0f' + struct.pack('<ii', 3, len(data)) + b'\x02' + data + b'\x0b')
 
-def icon(cur=False):  # 32x32 1-bit icon, transparent; a cursor is a thin cross with its hot spot in the middle
+def icon(cur=False):  # 32x32 1-bit icon or cursor, transparent; a cursor's hot spot is in the middle
     xor = b'\0' * 128
-    mask = bytearray(b'\xff' * 128)
-    if cur:
-        for i in range(8, 25):
-            mask[15 * 4 + i // 8] &= ~(0x80 >> i % 8)
-            mask[(31 - i) * 4 + 2] &= 0x7f
+    mask = b'\xff' * 128
     dib = struct.pack('<IiiHHIIiiII', 40, 32, 64, 1, 1, 0, 256, 0, 0, 0, 0) + b'\0\0\0\0\xff\xff\xff\0' + xor + bytes(mask)
     return struct.pack('<HHH', 0, 2 if cur else 1, 1) + struct.pack('<BBBBHHII', 32, 32, 2, 0, 16 if cur else 1, 16 if cur else 1, len(dib), 22) + dib
 
