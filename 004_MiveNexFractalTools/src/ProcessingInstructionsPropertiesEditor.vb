@@ -714,7 +714,7 @@ Partial Public Class ProcessingInstructionsPropertiesEditor
         ' from that same array.
         Dim cbr As ColorBrowser = New ColorBrowser(cb.Count, cb.Colors)
         If cbr.ShowDialog(Me) = DialogResult.OK Then
-            cb.Reset(cb.Colors, cb.Count)
+            cb.ResetColors(cb.Colors)
 
             OptionChanged(sender, e)
         End If
