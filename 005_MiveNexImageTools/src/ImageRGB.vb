@@ -58,22 +58,23 @@ Public Structure ImageRGB
     ''' <returns>A Bitmap representing the 2-dimensional array of ImageRGB values.</returns>
     ''' <remarks>Supports 32-bit and 24-bit Bitmaps. The returned Bitmap handle should be disposed manually.</remarks>
     ''' <param name="rgb">ImageRGB[,] array</param>
-    ''' <param name="processAlpha">If TRUE, the resulting Bitmap will be 32bpp with alpha = rgb[x, y].Alpha. Otherwise, Bitmap will be 24bpp.</param>
+    ''' <param name="processAlpha">If TRUE, the resulting Bitmap will be 32bpp with alpha = rgb[x, y].Alpha. Otherwise, Bitmap will be 32bpp RGB, opaque.</param>
     Public Shared Function CreateBitmap(ByVal rgb As ImageRGB(,), Optional ByVal processAlpha As Boolean = False) As Bitmap
         Try
             Dim pf As PixelFormat
             If processAlpha Then
                 pf = PixelFormat.Format32bppArgb
             Else
-                pf = PixelFormat.Format24bppRgb
+                ' Not 24bpp: Mono draws a 24bpp bitmap filled through LockBits as blank on screen.
+                pf = PixelFormat.Format32bppRgb
             End If
             ' Width comes from the second dimension and height from the first. A grid built as
             ' (0 To 9, 0 To 19) becomes a 20x10 bitmap.
             Dim bm As Bitmap = New Bitmap(rgb.GetUpperBound(1) + 1, rgb.GetUpperBound(0) + 1, pf)
             Dim cx As Integer = bm.Width
             Dim cy As Integer = bm.Height
-            ' GDI+ keeps pixels in memory as B, G, R for 24bpp and B, G, R, A for 32bpp, which
-            ' is why each row below writes Blue first. Each row starts at a multiple of
+            ' GDI+ keeps pixels in memory as B, G, R, A for 32bpp (the A byte unused for 32bpp
+            ' RGB), which is why each row below writes Blue first. Each row starts at a multiple of
             ' Stride, so any padding bytes at the end of a row stay zero.
             Dim data As BitmapData = bm.LockBits(New Rectangle(0, 0, cx, cy), ImageLockMode.ReadWrite, pf)
             Dim stride As Integer = data.Stride
@@ -104,6 +105,8 @@ Public Structure ImageRGB
                         pureData(nexti) = rgb(y, x).Green
                         nexti += 1
                         pureData(nexti) = rgb(y, x).Red
+                        nexti += 1
+                        pureData(nexti) = 255
                         nexti += 1
                     Next x
                     offset += stride
