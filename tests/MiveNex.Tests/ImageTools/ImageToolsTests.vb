@@ -376,6 +376,24 @@ Public Class ImageToolsFormTests
   End Sub
 
   <Fact>
+  Public Sub EyedropperSamplesTheScreen()
+    Dim d() As Color = {Color.Orange, Color.Blue, Color.Green}
+    Using b As New ColorBrowser(3, d)
+      b.Show()
+      For i As Integer = 1 To 20
+        Application.DoEvents()
+        Threading.Thread.Sleep(10)
+      Next
+      Member(Of Button)(b, "cmdEyedropper").PerformClick()
+      Assert.True(ColorSampler.Active())
+      ' The middle selector box, blue, in the selected colours group.
+      Raise(b, "OnMouseDown", Mouse(45, 509))
+      Assert.False(ColorSampler.Active())
+      Assert.True(Member(Of NumericUpDown)(b, "numBlue").Value > 200 AndAlso Member(Of NumericUpDown)(b, "numRed").Value < 60)
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub ZoomBoxSizesFromItsHandles()
     Using f As New Form, pic As New PictureBoxEx
       pic.SetBounds(0, 0, 200, 100)
