@@ -242,7 +242,7 @@ Partial Public Class ImageConvolutionFilter
                 Reset(New Single(,) { _
                     {-1.0F, -2.0F, -1.0F}, _
                     {0.0F, 0.0F, 0.0F}, _
-                    {1.0F, 2.0F, 2.0F}})
+                    {1.0F, 2.0F, 1.0F}})
             ' This kernel sums to 0. Negative responses clamp to 0, so only edges of one gradient
             ' direction show.
             Case ImageConvolutionFilter.SpecialFilter.SobelHorizontal
