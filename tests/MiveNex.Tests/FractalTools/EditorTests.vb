@@ -23,11 +23,8 @@ Public Class EditorTests
     End Function
   End Class
 
-  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexEditors" & Guid.NewGuid().ToString("N"))
-
   Private Shared Sub Prepare()
-    ProductInfo.ResetProductHome(Home)
-    ProductInfo.CreateProductHome()
+    ProductInfo.ResetProductHome(TestHome.Folder)
     Fractal.SetupDataFiles()
     ComplexExpr.Key()
   End Sub
