@@ -78,6 +78,25 @@ Public Class ProgramTests
     t.Start()
   End Sub
 
+  ''' <summary>
+  ''' After the last window closed: what the message loop does next, and the ended program's debug
+  ''' window stops listening, so the next test can start the program again.
+  ''' </summary>
+  Private Shared Sub EndProgram()
+    Invoke(Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
+    Dim debug As Object = StartUpType.GetField("debugging", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    debug.GetType().GetProperty("m_DebugOutput", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(debug, Nothing)
+  End Sub
+
+  ''' <summary>
+  ''' The stand-ins for the OS shutdown and the browser (stubs/) come first on PATH and log into Home.
+  ''' </summary>
+  Private Shared Sub UseStubs()
+    Dim stubs As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ProgramTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "..", "..", "stubs"))
+    Environment.SetEnvironmentVariable("MIVENEX_STUB_LOG", Home)
+    Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+  End Sub
+
   <Fact>
   Public Sub MainStartsTheGeneratorWithTheDefaultFractalAndRefusesASecondCopy()
     Dim g As FractalGenerator = Generator()
@@ -221,11 +240,8 @@ Public Class ProgramTests
     Dim g As FractalGenerator = Generator()
     File.WriteAllText(Path.Combine(ProductInfo.MyPrograms, "p.xml"), "<Fractal/>")
     Invoke(Nothing, "CloseAllGenerators")
-    Invoke(Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
+    EndProgram()
     Assert.True(g.IsDisposed)
-    ' The ended program's debug window stops listening, so the next test can start a new one.
-    Dim debug As Object = StartUpType.GetField("debugging", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-    debug.GetType().GetProperty("m_DebugOutput", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(debug, Nothing)
     Assert.True(File.Exists(Path.Combine(Home, "My Global State.xml")))
     Assert.Single(Directory.GetFiles(ProductInfo.MyBackups, "p.xml", SearchOption.AllDirectories))
   End Sub
@@ -287,6 +303,55 @@ Public Class ProgramTests
     editor.Close()
     Invoke(g, "OpenBuiltinMacros", g, EventArgs.Empty)
     Assert.Contains("[read-only]", Application.OpenForms.OfType(Of MacroEditor)().Single().Text)
+  End Sub
+
+
+  <Fact>
+  Public Sub ImageSetRendersEachFileAndTheShutdownPromptAsksTheSystem()
+    Dim g As FractalGenerator = Generator()
+    Dim folder As String = Directory.CreateDirectory(Path.Combine(Home, "set")).FullName
+    g.AutoSave(Path.Combine(folder, "a.png"))
+    g.AutoSave(Path.Combine(folder, "b.png"))
+    Dim png As ImageCodecInfo = ImageCodecInfo.GetImageEncoders().First(Function(e) e.FormatID = ImageFormat.Png.Guid)
+    Invoke(g, "GenerateImageSet", folder, png, FractalGenerator.ImageSizeConstraint.ResetLargestDimension, 64, False, Fractal.OverSamplingMode.None)
+    For Each name As String In {"a.png", "b.png"}
+      Using b As New Bitmap(Path.Combine(folder, name))
+        Assert.Equal(64, Math.Max(b.Width, b.Height))
+      End Using
+    Next
+    UseStubs()
+    Dim seconds As String = Nothing
+    WhenShown("ShutdownPrompt", Sub(f, t)
+                                  Dim timer As Timer = CType(f.GetType().GetProperty("ShutdownTimer", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Timer)
+                                  Invoke(f, "ShutdownTimer_Tick", timer, EventArgs.Empty)
+                                  seconds = f.Controls.Find("lblSeconds", True).Single().Text
+                                  f.DialogResult = DialogResult.OK
+                                End Sub)
+    Invoke(g, "RequestShutdown")
+    EndProgram()
+    Assert.Equal("29", seconds)
+    Assert.True(g.IsDisposed)
+    Pump(Function() File.Exists(Path.Combine(Home, "shutdown-requests.log")), 10)
+    Assert.Contains("shutdown -s -f -t 15", File.ReadAllText(Path.Combine(Home, "shutdown-requests.log")))
+  End Sub
+
+  <Fact>
+  Public Sub OptionsAreSavedAndHelpOpensInTheBrowser()
+    Dim g As FractalGenerator = Generator()
+    Dim autoSave As Boolean = GlobalState.AutoSave
+    WhenShown("FractalOptions", Sub(f, t)
+                                  Dim box As CheckBox = CType(f.Controls.Find("chkAutoSave", True).Single(), CheckBox)
+                                  box.Checked = Not box.Checked
+                                  CType(f.Controls.Find("cmdOk", True).Single(), Button).PerformClick()
+                                End Sub)
+    Invoke(g, "HandleCommand_Options")
+    Assert.Equal(Not autoSave, GlobalState.AutoSave)
+    Invoke(g, "menuToolsClearSampleData_Click", g, EventArgs.Empty)
+    Assert.False(g.Fractal.SamplesOk)
+    UseStubs()
+    Invoke(g, "HandleCommand_Tutorials")
+    Pump(Function() File.Exists(Path.Combine(Home, "browser-requests.log")), 10)
+    Assert.Contains("tutorial/intro.htm", File.ReadAllText(Path.Combine(Home, "browser-requests.log")))
   End Sub
 
 End Class
