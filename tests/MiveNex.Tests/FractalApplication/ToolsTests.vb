@@ -18,7 +18,6 @@ Public Class ToolsTests
   Private Shared ReadOnly StubLog As String = Path.Combine(Path.GetTempPath(), "MiveNexStubs" & Guid.NewGuid().ToString("N"))
   Private Shared ReadOnly StartUpType As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
   Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
-  Private Shared m_Generator As FractalGenerator
 
   Private Shared Function [Call](ByVal target As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
     Dim t As Type = If(target Is Nothing, StartUpType, target.GetType())
@@ -69,22 +68,25 @@ Public Class ToolsTests
   End Sub
 
   ''' <summary>
-  ''' The generator of a program started on a Home of this class's (started again when a test closed it),
-  ''' with the stand-ins first on PATH.
+  ''' The program's running generator, or one started on a fresh Home (a second program in the process
+  ''' would leave the first one's debug window listening), with the stand-ins first on PATH.
   ''' </summary>
   Private Shared Function Generator() As FractalGenerator
     Directory.CreateDirectory(StubLog)
     Environment.SetEnvironmentVariable("MIVENEX_STUB_LOG", StubLog)
     Dim stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs"))
     If Not Environment.GetEnvironmentVariable("PATH").StartsWith(stubs) Then Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
-    If m_Generator Is Nothing OrElse m_Generator.IsDisposed Then
+    Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().FirstOrDefault()
+    If g Is Nothing Then
       Home = Path.Combine(Path.GetTempPath(), "MiveNexTools" & Guid.NewGuid().ToString("N"))
       [Call](Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home}})
-      m_Generator = Application.OpenForms.OfType(Of FractalGenerator)().Last()
-      Pump(Function() m_Generator.Fractal.IsValid)
+      g = Application.OpenForms.OfType(Of FractalGenerator)().Single()
+    ElseIf Home Is Nothing Then
+      Home = ProductInfo.Home
     End If
     ProductInfo.ResetProductHome(Home)
-    Return m_Generator
+    Pump(Function() g.Fractal IsNot Nothing AndAlso g.Fractal.IsValid)
+    Return g
   End Function
 
   Private Shared Function Click(ByVal f As Form, ByVal button As String) As Form
@@ -209,6 +211,24 @@ Public Class ToolsTests
     [Call](Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
     Dim debug As Object = StartUpType.GetField("debugging", Flags).GetValue(Nothing)
     debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
+  End Sub
+
+  <Theory>
+  <InlineData(FractalGenerator.ImageSizeConstraint.ResetSmallestDimension)>
+  <InlineData(FractalGenerator.ImageSizeConstraint.ResetLargestDimension)>
+  Public Sub ImageSetGivesTheConstrainedSideTheSize(ByVal constraint As FractalGenerator.ImageSizeConstraint)
+    Dim g As FractalGenerator = Generator()
+    Dim folder As String = Path.Combine(Home, "size" & CInt(constraint))
+    Directory.CreateDirectory(folder)
+    g.AutoSave(Path.Combine(folder, "one.png"))
+    File.Delete(Path.Combine(folder, "one.png"))
+    Dim p As Geometry.PointI = g.Fractal.Pixels
+    Dim png As Imaging.ImageCodecInfo = CommonTools.MyEncoders().First(Function(e) e.FormatID = Imaging.ImageFormat.Png.Guid)
+    [Call](g, "GenerateImageSet", folder, png, constraint, 100, False, Fractal.OverSamplingMode.None)
+    Dim xGetsSize As Boolean = If(constraint = FractalGenerator.ImageSizeConstraint.ResetLargestDimension, p.X > p.Y, p.X < p.Y)
+    Using b As New Bitmap(Path.Combine(folder, "one.png"))
+      Assert.Equal(If(xGetsSize, New Size(100, CInt(100 * p.Y / p.X)), New Size(CInt(100 * p.X / p.Y), 100)), b.Size)
+    End Using
   End Sub
 
   <Theory>
