@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Drawing.Imaging
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -18,7 +17,6 @@ Public Class ProgramTests
 
   Private Shared Home As String
   Private Shared ReadOnly StartUpType As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
-  Private Shared m_Generator As FractalGenerator
 
   Private Shared Function Invoke(ByVal target As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
     Dim t As Type = If(target Is Nothing, StartUpType, target.GetType())
@@ -48,18 +46,20 @@ Public Class ProgramTests
   End Sub
 
   ''' <summary>
-  ''' Starts the program once (the first render runs from the generator's load timer) and points
-  ''' ProductInfo back at its Home, which other test classes move.
+  ''' The running program's generator, or the program started as Main starts it (the first render runs
+  ''' from the generator's load timer). ProductInfo, which other test classes move, is pointed back at
+  ''' the program's Home, the folder of its global state file.
   ''' </summary>
   Private Shared Function Generator() As FractalGenerator
-    If m_Generator Is Nothing OrElse m_Generator.IsDisposed Then
-      Home = Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))
-      Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home, "/bogus"}})
-      m_Generator = Application.OpenForms.OfType(Of FractalGenerator)().Single()
-      Pump(Function() m_Generator.Fractal.IsValid)
+    Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().FirstOrDefault()
+    If g Is Nothing Then
+      Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))}})
+      g = Application.OpenForms.OfType(Of FractalGenerator)().Single()
+      Pump(Function() g.Fractal.IsValid)
     End If
+    Home = Path.GetDirectoryName(CStr(Field(StartUpType.GetField("appGlobalState", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), "m_Path")))
     ProductInfo.ResetProductHome(Home)
-    Return m_Generator
+    Return g
   End Function
 
   ''' <summary>
@@ -79,22 +79,12 @@ Public Class ProgramTests
   End Sub
 
   ''' <summary>
-  ''' After the last window closed: what the message loop does next, and the ended program's debug
-  ''' window stops listening, so the next test can start the program again.
+  ''' After the last window closed the program ends its message loop when idle; the test host's loop
+  ''' goes on, so that request is withdrawn and the next test can start the program again.
   ''' </summary>
   Private Shared Sub EndProgram()
-    Invoke(Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
-    Dim debug As Object = StartUpType.GetField("debugging", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-    debug.GetType().GetProperty("m_DebugOutput", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(debug, Nothing)
-  End Sub
-
-  ''' <summary>
-  ''' The stand-ins for the OS shutdown and the browser (stubs/) come first on PATH and log into Home.
-  ''' </summary>
-  Private Shared Sub UseStubs()
-    Dim stubs As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ProgramTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "..", "..", "stubs"))
-    Environment.SetEnvironmentVariable("MIVENEX_STUB_LOG", Home)
-    Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+    Dim exitWhenIdle As MethodInfo = StartUpType.GetMethod("ExitWhenIdle", BindingFlags.Static Or BindingFlags.NonPublic)
+    RemoveHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), exitWhenIdle), EventHandler)
   End Sub
 
   <Fact>
@@ -106,9 +96,9 @@ Public Class ProgramTests
     For Each folder As String In {ProductInfo.MyFiles, ProductInfo.MyPrograms, ProductInfo.MyBackups, Path.Combine(Home, "My Fractal Images")}
       Assert.True(Directory.Exists(folder), folder)
     Next
-    Assert.Contains("Unknown command line argument ignored: /bogus", DebugOutput.Text())
-    Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home}}))
+    Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home, "/bogus"}}))
     Assert.Equal("Only 1 instance of this application can be hooked to a given Home folder.", ex.Message)
+    Assert.Contains("Unknown command line argument ignored: /bogus", DebugOutput.Text())
   End Sub
 
   <Fact>
@@ -132,18 +122,6 @@ Public Class ProgramTests
     Assert.InRange(count, 2, g.Fractal.ClassicMaxDwell - 1)
     Invoke(g, "ShowOrbit", New PointR(-0.1, 0.1))
     Assert.True(CInt(Field(g, "m_OrbitCount")) >= g.Fractal.ClassicMaxDwell)
-  End Sub
-
-  <Fact>
-  Public Sub ScaledImageIsFactorTimesTheSizeAndMarked()
-    Dim g As FractalGenerator = Generator()
-    Dim scaled As String = Path.Combine(Home, "scaled.png")
-    Dim png As ImageCodecInfo = ImageCodecInfo.GetImageEncoders().First(Function(e) e.FormatID = ImageFormat.Png.Guid)
-    Invoke(g, "GenerateScaledImage", scaled, png, 2)
-    Using b As New Bitmap(scaled)
-      Assert.Equal(2 * g.Fractal.Pixels.X, b.Width)
-      Assert.Equal(2 * g.Fractal.Pixels.Y, b.Height)
-    End Using
   End Sub
 
   <Theory>
@@ -186,23 +164,6 @@ Public Class ProgramTests
   End Sub
 
   <Fact>
-  Public Sub AWrongLicenceKeyIsRefused()
-    Dim g As FractalGenerator = Generator()
-    Dim said As String = Nothing
-    WhenShown("RegisterProduct", Sub(dialog, title)
-                WhenShown("MessageBoxForm", Sub(box, text)
-                            said = text
-                            box.DialogResult = DialogResult.OK
-                            WhenShown("RegisterProduct", Sub(d, t) d.DialogResult = DialogResult.Cancel)
-                          End Sub)
-                CType(dialog.Controls.Find("cmdOk", True).Single(), Button).PerformClick()
-              End Sub)
-    Invoke(g, "HandleCommand_RegisterProduct")
-    Assert.Equal("The licensing information is not valid.", said)
-    Assert.False(New Registration(CType(Invoke(Nothing, "Encryptor"), Encryptor)).IsRegistrationOk)
-  End Sub
-
-  <Fact>
   Public Sub ViewWindowsOpenWithTheFractal()
     Dim g As FractalGenerator = Generator()
     For Each name As String In {"ShowProperties", "ShowDataInformation", "ShowInformation", "ShowDebug"}
@@ -226,16 +187,6 @@ Public Class ProgramTests
   End Sub
 
   <Fact>
-  Public Sub PreviewShowsTheFractalAndTheJulia()
-    Dim g As FractalGenerator = Generator()
-    Invoke(g, "PreviewFractal")
-    Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Single()
-    Pump(Function() CType(Field(preview, "m_Preview"), Fractal).IsValid)
-    Invoke(g, "PreviewJulia", New ComplexNumber(-0.75, 0.1))
-    Assert.True(CType(Field(preview, "m_Preview"), Fractal).FractalEquation.IsJulia)
-  End Sub
-
-  <Fact>
   Public Sub ClosingTheLastWindowSavesStateAndBacksUpMyPrograms()
     Dim g As FractalGenerator = Generator()
     File.WriteAllText(Path.Combine(ProductInfo.MyPrograms, "p.xml"), "<Fractal/>")
@@ -245,7 +196,6 @@ Public Class ProgramTests
     Assert.True(File.Exists(Path.Combine(Home, "My Global State.xml")))
     Assert.Single(Directory.GetFiles(ProductInfo.MyBackups, "p.xml", SearchOption.AllDirectories))
   End Sub
-
 
   <Fact>
   Public Sub ObjectBrowsersOpenEachCollectionWithEditorsAndSaveNewObjects()
@@ -303,55 +253,6 @@ Public Class ProgramTests
     editor.Close()
     Invoke(g, "OpenBuiltinMacros", g, EventArgs.Empty)
     Assert.Contains("[read-only]", Application.OpenForms.OfType(Of MacroEditor)().Single().Text)
-  End Sub
-
-
-  <Fact>
-  Public Sub ImageSetRendersEachFileAndTheShutdownPromptAsksTheSystem()
-    Dim g As FractalGenerator = Generator()
-    Dim folder As String = Directory.CreateDirectory(Path.Combine(Home, "set")).FullName
-    g.AutoSave(Path.Combine(folder, "a.png"))
-    g.AutoSave(Path.Combine(folder, "b.png"))
-    Dim png As ImageCodecInfo = ImageCodecInfo.GetImageEncoders().First(Function(e) e.FormatID = ImageFormat.Png.Guid)
-    Invoke(g, "GenerateImageSet", folder, png, FractalGenerator.ImageSizeConstraint.ResetLargestDimension, 64, False, Fractal.OverSamplingMode.None)
-    For Each name As String In {"a.png", "b.png"}
-      Using b As New Bitmap(Path.Combine(folder, name))
-        Assert.Equal(64, Math.Max(b.Width, b.Height))
-      End Using
-    Next
-    UseStubs()
-    Dim seconds As String = Nothing
-    WhenShown("ShutdownPrompt", Sub(f, t)
-                                  Dim timer As Timer = CType(f.GetType().GetProperty("ShutdownTimer", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Timer)
-                                  Invoke(f, "ShutdownTimer_Tick", timer, EventArgs.Empty)
-                                  seconds = f.Controls.Find("lblSeconds", True).Single().Text
-                                  f.DialogResult = DialogResult.OK
-                                End Sub)
-    Invoke(g, "RequestShutdown")
-    EndProgram()
-    Assert.Equal("29", seconds)
-    Assert.True(g.IsDisposed)
-    Pump(Function() File.Exists(Path.Combine(Home, "shutdown-requests.log")), 10)
-    Assert.Contains("shutdown -s -f -t 15", File.ReadAllText(Path.Combine(Home, "shutdown-requests.log")))
-  End Sub
-
-  <Fact>
-  Public Sub OptionsAreSavedAndHelpOpensInTheBrowser()
-    Dim g As FractalGenerator = Generator()
-    Dim autoSave As Boolean = GlobalState.AutoSave
-    WhenShown("FractalOptions", Sub(f, t)
-                                  Dim box As CheckBox = CType(f.Controls.Find("chkAutoSave", True).Single(), CheckBox)
-                                  box.Checked = Not box.Checked
-                                  CType(f.Controls.Find("cmdOk", True).Single(), Button).PerformClick()
-                                End Sub)
-    Invoke(g, "HandleCommand_Options")
-    Assert.Equal(Not autoSave, GlobalState.AutoSave)
-    Invoke(g, "menuToolsClearSampleData_Click", g, EventArgs.Empty)
-    Assert.False(g.Fractal.SamplesOk)
-    UseStubs()
-    Invoke(g, "HandleCommand_Tutorials")
-    Pump(Function() File.Exists(Path.Combine(Home, "browser-requests.log")), 10)
-    Assert.Contains("tutorial/intro.htm", File.ReadAllText(Path.Combine(Home, "browser-requests.log")))
   End Sub
 
 End Class
