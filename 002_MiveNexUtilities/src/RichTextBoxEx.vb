@@ -226,7 +226,7 @@ Partial Public Class RichTextBoxEx
             Return False
         End If
 
-        Return Clipboard.GetDataObject().GetDataPresent(DataFormats.Text)
+        Return Clipboard.ContainsData(DataFormats.Text)
     End Function
 
     Public Function CanDelete() As Boolean
@@ -306,7 +306,7 @@ Partial Public Class RichTextBoxEx
             redoMenuItem.Enabled = CanRedo()
             cutMenuItem.Enabled = (SelectionLength <> 0)
             copyMenuItem.Enabled = (SelectionLength <> 0)
-            pasteMenuItem.Enabled = Clipboard.GetDataObject().GetDataPresent(DataFormats.Text)
+            pasteMenuItem.Enabled = Clipboard.ContainsData(DataFormats.Text)
             deleteMenuItem.Enabled = (SelectionLength <> 0)
             selectAllMenuItem.Enabled = True
             clearAllMenuItem.Enabled = True
@@ -350,7 +350,7 @@ Partial Public Class RichTextBoxEx
         Dim obj As IDataObject
 
         obj = Clipboard.GetDataObject()
-        If Not obj.GetDataPresent(DataFormats.Text) Then
+        If obj Is Nothing OrElse Not obj.GetDataPresent(DataFormats.Text) Then
             Return ""
         End If
 
