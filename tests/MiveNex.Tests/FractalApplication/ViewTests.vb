@@ -14,6 +14,24 @@ Imports Xunit
 ''' </summary>
 <Collection("FractalTools")>
 Public Class ViewTests
+  Implements IClassFixture(Of ViewTests.Closer)
+
+  ''' <summary>
+  ''' Ends the program after the class, as closing its last window does, so later classes start their own.
+  ''' </summary>
+  Public Class Closer
+    Implements IDisposable
+    Public Sub Dispose() Implements IDisposable.Dispose
+      If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
+        GlobalState.PromptForSave = False
+        Dim startUp As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
+        startUp.GetMethod("CloseAllGenerators", Flags).Invoke(Nothing, Nothing)
+        startUp.GetMethod("ExitWhenIdle", Flags).Invoke(Nothing, New Object() {Nothing, EventArgs.Empty})
+        Dim debug As Object = startUp.GetField("debugging", Flags).GetValue(Nothing)
+        debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
+      End If
+    End Sub
+  End Class
 
   Private Shared ReadOnly Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
   Private Shared Home As String
