@@ -390,6 +390,20 @@ Public Class ViewTests
     Click(g, "menuViewDebugWindow")
     Dim data As FractalDataInformation = CType(Member(g, "m_FractalDataInformation"), FractalDataInformation)
     Assert.True(data.Visible)
+    ' Each data type and scale redraws the histogram; a cutoff at the median narrows its range.
+    Dim range As Label = CType(Member(data, "lblRange"), Label)
+    For Each name As String In {"cboType", "cboScale", "cboRegion"}
+      Dim box As ComboBox = CType(Member(data, name), ComboBox)
+      For i As Integer = box.Items.Count - 1 To 0 Step -1
+        box.SelectedIndex = i
+      Next
+    Next
+    Dim full As String = range.Text
+    CType(Member(data, "chkMaxCutoffIsPercentile"), CheckBox).Checked = True
+    CType(Member(data, "txtMaxCutoffValue"), NumericTextBox).Value = 50
+    CType(Member(data, "chkMaxCutoffValue"), CheckBox).Checked = True
+    Assert.NotEqual(full, range.Text)
+    Assert.StartsWith(full.Split(" "c)(0) & " to ", range.Text)
     Dim info As FractalInformation = CType(Member(g, "m_FractalInformation"), FractalInformation)
     Assert.Contains("Total time to process", info.Controls.OfType(Of Control)().First(Function(c) TypeOf c Is TextBoxBase).Text)
     Assert.True(Application.OpenForms.OfType(Of FractalDebug)().Single().Visible)
