@@ -317,6 +317,17 @@ Public Class ViewTests
   Public Sub PropertiesWindowOpensEachEditorOfTheKind(ByVal type As Fractal.FractalType)
     Dim g As FractalGenerator = Generator()
     Dim f As New Fractal With {.Type = type}
+    If type = Fractal.FractalType.Classic Then
+      ' One orbit trap of every kind, oversampled, with the post filters and a border.
+      f.OrbitTrapProcessing = Fractal.ProcessingMode.ActivateControllers
+      For Each trap As IOrbitTrap In OrbitTrapArray.TrapDescriptors()
+        f.OrbitTrap.OrbitTrapArray.Add(New OrbitTrapArray.OrbitTrapItem(trap.Clone()))
+      Next
+      f.OverSampling = Fractal.OverSamplingMode.Sample2x2
+      f.EmbossImage = True
+      f.FilterImage = True
+      f.BorderWidth = 6
+    End If
     g.Reset(f, "")
     Environment.SetEnvironmentVariable("MIVENEX_STUB_LOG", Home)
     Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(GetType(ViewTests).Assembly.Location, "../../../../../../stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
@@ -365,6 +376,8 @@ Public Class ViewTests
     Assert.Equal(type, CType(Member(preview, "m_Preview"), Fractal).Type)
     Click(g, "menuToolsGo")
     Assert.True(g.Fractal.IsValid, DebugOutput.Text())
+    Assert.True(g.Fractal.IsMarked)
+    Assert.Equal(g.Fractal.Pixels.X, g.Fractal.FractalImage.Width)
   End Sub
 
   <Fact>
