@@ -925,7 +925,7 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
             m_Orbit = f.Orbit
             m_OrbitCount = f.OrbitCount
             f.Release()
-            picFractal.Invalidate()
+            picFractal.ShowOverlay()
         End If
     End Sub
 
