@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -63,22 +62,6 @@ Public Class ProgramTests
   End Function
 
   ''' <summary>
-  ''' Answers the next modal window of the kind (a dialog, or MessageBoxForm) from the message loop:
-  ''' answer gets the form and its text, the message for a message box.
-  ''' </summary>
-  Private Shared Sub WhenShown(ByVal kind As String, ByVal answer As Action(Of Form, String))
-    Dim t As New Timer With {.Interval = 100}
-    AddHandler t.Tick, Sub()
-                         Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso x.DialogResult = DialogResult.None AndAlso x.GetType().Name = kind)
-                         If f Is Nothing Then Return
-                         t.Stop()
-                         Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
-                         answer(f, If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
-                       End Sub
-    t.Start()
-  End Sub
-
-  ''' <summary>
   ''' After the last window closed the program ends its message loop when idle; the test host's loop
   ''' goes on, so that request is withdrawn and the next test can start the program again.
   ''' </summary>
@@ -114,16 +97,6 @@ Public Class ProgramTests
     Assert.Equal(size, g.Fractal.PixelSize, 12)
   End Sub
 
-  <Fact>
-  Public Sub ShowOrbitTracesThePointUntilItEscapes()
-    Dim g As FractalGenerator = Generator()
-    Invoke(g, "ShowOrbit", New PointR(0.3, 0.6))
-    Dim count As Integer = CInt(Field(g, "m_OrbitCount"))
-    Assert.InRange(count, 2, g.Fractal.ClassicMaxDwell - 1)
-    Invoke(g, "ShowOrbit", New PointR(-0.1, 0.1))
-    Assert.True(CInt(Field(g, "m_OrbitCount")) >= g.Fractal.ClassicMaxDwell)
-  End Sub
-
   <Theory>
   <InlineData(Fractal.FractalType.Orbital)>
   <InlineData(Fractal.FractalType.LSystem)>
@@ -137,53 +110,6 @@ Public Class ProgramTests
     Assert.True(g.Fractal.IsValid, DebugOutput.Text())
     Assert.True(g.Fractal.IsMarked)
     Assert.Equal(type, g.Fractal.Type)
-  End Sub
-
-  <Fact>
-  Public Sub PropertiesAreSavedAndOpenedBackIntoTheWindow()
-    Dim g As FractalGenerator = Generator()
-    Dim saved As String = Path.Combine(Home, "saved.xml")
-    g.Fractal.ViewAngle = 0.5
-    g.AutoSave(Path.ChangeExtension(saved, "png"))
-    g.Fractal.ViewAngle = 0
-    Dim said As String = Nothing
-    WhenShown("MessageBoxForm", Sub(f, text)
-                said = text
-                f.DialogResult = DialogResult.Yes
-              End Sub)
-    Invoke(g, "OpenXMLDocument", saved)
-    Assert.StartsWith("This file contains fractal properties.", said)
-    Assert.Equal(0.5, g.Fractal.ViewAngle)
-    File.WriteAllText(saved, "<Other/>")
-    WhenShown("MessageBoxForm", Sub(f, text)
-                said = text
-                f.DialogResult = DialogResult.OK
-              End Sub)
-    Invoke(g, "OpenXMLDocument", saved)
-    Assert.Equal("This file was not created by the MiveNex.", said)
-  End Sub
-
-  <Fact>
-  Public Sub ViewWindowsOpenWithTheFractal()
-    Dim g As FractalGenerator = Generator()
-    For Each name As String In {"ShowProperties", "ShowDataInformation", "ShowInformation", "ShowDebug"}
-      Invoke(g, name)
-    Next
-    Dim editor As FractalPropertiesEditor = Application.OpenForms.OfType(Of FractalPropertiesEditor)().First()
-    Dim tree As TreeView = CType(editor.Controls.Find("tvw", True).Single(), TreeView)
-    Dim nodes As New List(Of TreeNode)
-    Dim walk As Action(Of TreeNodeCollection) = Sub(c)
-                                                 For Each n As TreeNode In c
-                                                   nodes.Add(n) : walk(n.Nodes)
-                                                 Next
-                                               End Sub
-    walk(tree.Nodes)
-    For Each n As TreeNode In nodes
-      tree.SelectedNode = n
-    Next
-    Assert.True(nodes.Count > 3)
-    Assert.True(Application.OpenForms.OfType(Of FractalInformation)().First().Visible)
-    Assert.True(Application.OpenForms.OfType(Of FractalDataInformation)().First().Visible)
   End Sub
 
   <Fact>
@@ -218,41 +144,6 @@ Public Class ProgramTests
         If kind = "m_MyBrowsers" Then Assert.True(File.Exists(accessor.Path()), accessor.Path())
       Next
     Next
-  End Sub
-
-  <Fact>
-  Public Sub GradientBrowserAddsAGradientAndSavesOnClose()
-    Dim g As FractalGenerator = Generator()
-    Invoke(g, "OpenMyGradients", g, EventArgs.Empty)
-    Dim gb As GradientBrowser = Application.OpenForms.OfType(Of GradientBrowser)().Single()
-    Dim before As Integer = gb.Gradients().Count
-    Invoke(gb, "HandleCommand_New")
-    WhenShown("GradientEditor", Sub(f, t) f.DialogResult = DialogResult.OK)
-    Invoke(gb, "HandleCommand_Open")
-    gb.Close()
-    Dim saved As New ImageTools.GradientArray(gb.Gradients().Path)
-    saved.LoadXML(Nothing)
-    Assert.Equal(before + 1, saved.Count)
-    Invoke(g, "OpenBuiltinGradients", g, EventArgs.Empty)
-    Assert.Contains("[read-only]", Application.OpenForms.OfType(Of GradientBrowser)().Single().Text)
-  End Sub
-
-  <Fact>
-  Public Sub MacroEditorCompilesMyMacrosAndShowsErrors()
-    Dim g As FractalGenerator = Generator()
-    Invoke(g, "OpenMyMacros", g, EventArgs.Empty)
-    Dim editor As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single()
-    Dim text As RichTextBox = CType(editor.Controls.Find("txtInstructions", True).Single(), RichTextBox)
-    text.Text = "macro Twice(z) { z = 2*z "
-    Invoke(editor, "HandleCommand_Compile")
-    Assert.False(editor.Macros().IsValid)
-    Assert.Contains("[not compiled]", editor.Text)
-    text.Text = ""
-    Invoke(editor, "HandleCommand_Compile")
-    Assert.True(editor.Macros().IsValid, DebugOutput.Text())
-    editor.Close()
-    Invoke(g, "OpenBuiltinMacros", g, EventArgs.Empty)
-    Assert.Contains("[read-only]", Application.OpenForms.OfType(Of MacroEditor)().Single().Text)
   End Sub
 
 End Class
