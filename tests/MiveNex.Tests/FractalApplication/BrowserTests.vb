@@ -105,7 +105,7 @@ Public Class BrowserTests
   Public Sub MacroEditorCompilesExportsPrintsAndSavesOnClose()
     Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
     [Call](Nothing, "OpenNewMacroEditor", my)
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single()
+    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
     Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
     txt.Text = "twice(x) = 2*x"
     [Call](ed, "HandleCommand_Compile")
@@ -134,11 +134,11 @@ Public Class BrowserTests
   Public Sub MacroEditorFindReplacesAndSaves()
     Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
     [Call](Nothing, "OpenNewMacroEditor", my)
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single()
+    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
     Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
     txt.Text = "a(x) = x" & vbLf & "b(x) = x*x"
     [Call](ed, "HandleCommand_Find")
-    Dim find As Form = Application.OpenForms.OfType(Of FindReplaceText)().Single()
+    Dim find As Form = ed.OwnedForms.OfType(Of FindReplaceText)().Single()
     CType(Fld(find, "txtFind"), TextBox).Text = "x"
     CType(Fld(find, "txtReplace"), TextBox).Text = "y"
     Answer(Sub() CType(Fld(find, "cmdReplaceAll"), Button).PerformClick(), Sub(f) f.Close())
@@ -153,7 +153,7 @@ Public Class BrowserTests
   <Fact>
   Public Sub BuiltInMacrosAreReadOnly()
     [Call](Nothing, "OpenNewMacroEditor", ComplexExprMacros.BuiltInMacros())
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single()
+    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is ComplexExprMacros.BuiltInMacros())
     Assert.EndsWith("[read-only]", ed.Text)
     Assert.True(CType(Fld(ed, "txtInstructions"), RichTextBoxEx).ReadOnly)
     Assert.False(CType(Fld(ed, "MenuCompile"), MenuItem).Enabled)
@@ -171,7 +171,7 @@ Public Class BrowserTests
   Public Sub GradientBrowserEditsListAndGradientAndSavesOnClose()
     Dim builtIn As GradientArray = GradientArray.BuiltInGradients()
     [Call](Nothing, "OpenNewGradientBrowser", builtIn)
-    Dim gb As GradientBrowser = Application.OpenForms.OfType(Of GradientBrowser)().Single()
+    Dim gb As GradientBrowser = Application.OpenForms.OfType(Of GradientBrowser)().Single(Function(x) x.Gradients() Is builtIn)
     Dim lst As ListBoxEx = Fld(gb, "lstObjs")
     Assert.EndsWith("[read-only]", gb.Text)
     [Call](gb, "HandleCommand_New")
@@ -182,7 +182,7 @@ Public Class BrowserTests
     Dim my As GradientArray = GradientArray.MyGradients()
     Dim n As Integer = my.Count
     [Call](Nothing, "OpenNewGradientBrowser", my)
-    gb = Application.OpenForms.OfType(Of GradientBrowser)().Single()
+    gb = Application.OpenForms.OfType(Of GradientBrowser)().Single(Function(x) x.Gradients() Is my)
     lst = Fld(gb, "lstObjs")
     [Call](gb, "HandleCommand_New")
     [Call](gb, "HandleCommand_Paste")
@@ -238,7 +238,7 @@ Public Class BrowserTests
     Dim acc As IObjectAccessor = Accessor("m_MyBrowsers", index)
     Dim n As Integer = acc.Objects().Count
     [Call](Nothing, "OpenNewObjectBrowser", acc)
-    Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Single()
+    Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Single(Function(x) x.Accessor() Is acc)
     [Call](ob, "HandleCommand_New")
     Dim ctl As IObjectControl = Fld(ob, "m_ObjectControl")
     Assert.Same(ctl.Control(), CType(Fld(ob, "panel"), Panel).Controls(0))
@@ -257,7 +257,7 @@ Public Class BrowserTests
   Public Sub ObjectBrowserExportsAndKeepsBuiltInsReadOnly()
     Dim acc As IObjectAccessor = Accessor("m_BuiltInBrowsers", 3)
     [Call](Nothing, "OpenNewObjectBrowser", acc)
-    Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Single()
+    Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Single(Function(x) x.Accessor() Is acc)
     Assert.EndsWith("[read-only]", ob.Text)
     [Call](ob, "HandleCommand_New")
     Dim lst As ListBoxEx = Fld(ob, "lstObjs")
