@@ -16,7 +16,7 @@ Imports Xunit
 <Collection("FractalTools")>
 Public Class BrowserTests
 
-  Private Shared ReadOnly Home As String = TestHome.Folder
+  Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexBrowsers" & Guid.NewGuid().ToString("N"))
   Private Shared ReadOnly StartUpType As Type = GetType(MacroEditor).Assembly.GetType("MiveNex.FractalApplication.StartUp")
   Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
 

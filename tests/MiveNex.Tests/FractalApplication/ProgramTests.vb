@@ -52,7 +52,7 @@ Public Class ProgramTests
   Private Shared Function Generator() As FractalGenerator
     Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().FirstOrDefault()
     If g Is Nothing Then
-      Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & TestHome.Folder}})
+      Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))}})
       g = Application.OpenForms.OfType(Of FractalGenerator)().Single()
       Pump(Function() g.Fractal.IsValid)
     End If

@@ -78,7 +78,7 @@ Public Class ToolsTests
     If Not Environment.GetEnvironmentVariable("PATH").StartsWith(stubs) Then Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
     Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().FirstOrDefault()
     If g Is Nothing Then
-      Home = TestHome.Folder
+      Home = Path.Combine(Path.GetTempPath(), "MiveNexTools" & Guid.NewGuid().ToString("N"))
       [Call](Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Home}})
       g = Application.OpenForms.OfType(Of FractalGenerator)().Single()
     ElseIf Home Is Nothing Then

@@ -97,7 +97,7 @@ Public Class ViewTests
   Private Shared Function Generator() As FractalGenerator
     Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().FirstOrDefault()
     If g Is Nothing Then
-      Home = TestHome.Folder
+      Home = Path.Combine(Path.GetTempPath(), "MiveNexView" & Guid.NewGuid().ToString("N"))
       Dim startUp As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
       startUp.GetMethod("InitializeApplication", Flags).Invoke(Nothing, New Object() {New String() {"/home:" & Home}})
       g = Application.OpenForms.OfType(Of FractalGenerator)().Single()

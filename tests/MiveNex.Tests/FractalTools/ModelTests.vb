@@ -26,7 +26,7 @@ Public Class ModelTests
 
   Private Shared Sub Prepare()
     ComplexExpr.Key()
-    Assert.NotNull(TestHome.Folder)
+    ProductInfo.ResetProductHome(TestHome.Folder)
     Fractal.SetupDataFiles()
   End Sub
 

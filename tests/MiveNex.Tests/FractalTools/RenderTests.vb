@@ -34,7 +34,7 @@ Public Class RenderTests
   End Class
 
   Private Shared Function NewFractal(ByVal type As Fractal.FractalType, ByVal x As Integer, ByVal y As Integer) As Fractal
-    Assert.NotNull(TestHome.Folder)
+    ProductInfo.ResetProductHome(TestHome.Folder)
     Fractal.SetupDataFiles()
     ComplexExpr.ComplexExprMacros.BuiltInMacros()
     Dim f As New Fractal
