@@ -26,9 +26,8 @@ Public Class ViewTests
         GlobalState.PromptForSave = False
         Dim startUp As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
         startUp.GetMethod("CloseAllGenerators", Flags).Invoke(Nothing, Nothing)
-        startUp.GetMethod("ExitWhenIdle", Flags).Invoke(Nothing, New Object() {Nothing, EventArgs.Empty})
-        Dim debug As Object = startUp.GetField("debugging", Flags).GetValue(Nothing)
-        debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
+        ' The test host's message loop goes on: the program's request to end it is withdrawn.
+        RemoveHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), startUp.GetMethod("ExitWhenIdle", Flags)), EventHandler)
       End If
     End Sub
   End Class
