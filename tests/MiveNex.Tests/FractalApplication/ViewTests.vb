@@ -365,7 +365,8 @@ Public Class ViewTests
                                            Click(editor, "tbOpenDocumentation")
                                            t.Stop()
                                            Dim log As String = Path.Combine(Home, "browser-requests.log")
-                                           Assert.Contains(node.HelpPath().Replace("\", "/"), If(File.Exists(log), File.ReadAllText(log), "") & said)
+                                           ' The stand-in browser runs on its own, so its log line may come a little later.
+                                           Pump(Function() (If(File.Exists(log), File.ReadAllText(log), "") & said).Contains(node.HelpPath().Replace("\", "/")), 10)
                                          End If
                                          For Each c As TreeNode In n.Nodes
                                            visit(c)
