@@ -286,7 +286,7 @@ Public Class ToolsTests
     Assert.Equal(4, GlobalState.SpacesToIndent)
     Assert.Equal(folder, GlobalState.PreviewFolder)
     [Call](g, "PreviewFractal")
-    Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Single()
+    Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Last()
     Pump(Function() CType(Fld(preview, "m_Preview"), Fractal).IsValid)
     [Call](preview, "tbToolbar_ButtonClick", preview, New ToolBarButtonClickEventArgs(CType(Fld(preview, "tbSave"), ToolBarButton)))
     Assert.Single(Directory.GetFiles(folder, "New Fractal *.png"))
