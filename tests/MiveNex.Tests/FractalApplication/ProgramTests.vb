@@ -68,6 +68,9 @@ Public Class ProgramTests
   Private Shared Sub EndProgram()
     Dim exitWhenIdle As MethodInfo = StartUpType.GetMethod("ExitWhenIdle", BindingFlags.Static Or BindingFlags.NonPublic)
     RemoveHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), exitWhenIdle), EventHandler)
+    ' The ended program's debug window stops listening, so the next start can hook a new one.
+    Dim debug As Object = StartUpType.GetField("debugging", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+    debug.GetType().GetProperty("m_DebugOutput", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(debug, Nothing)
   End Sub
 
   <Fact>

@@ -28,6 +28,8 @@ Public Class ViewTests
         startUp.GetMethod("CloseAllGenerators", Flags).Invoke(Nothing, Nothing)
         ' The test host's message loop goes on: the program's request to end it is withdrawn.
         RemoveHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), startUp.GetMethod("ExitWhenIdle", Flags)), EventHandler)
+        Dim debug As Object = startUp.GetField("debugging", Flags).GetValue(Nothing)
+        debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
       End If
     End Sub
   End Class
