@@ -305,6 +305,10 @@ Public Class MacroEditor
 
     Private Sub HandleCommand_PrintPreview()
         Dim PrintPreview As New PrintPreviewDialog
+        ' Mono's preview prints through a status-dialog controller already on the document (as its Print
+        ' dialog leaves one) and leaves its own on it: it gets none, and the old one is put back after.
+        Dim Controller As Printing.PrintController = StartUp.MyPrintDocument.PrintController
+        StartUp.MyPrintDocument.PrintController = Nothing
         Try
             Try
                 ' The shared document's text is refreshed from the editor before every preview, so
@@ -321,6 +325,7 @@ Public Class MacroEditor
                 CommonTools.ShowError(e.Message)
             End Try
         Finally
+            StartUp.MyPrintDocument.PrintController = Controller
             PrintPreview.Dispose()
         End Try
     End Sub

@@ -672,6 +672,10 @@ Public Class ObjectBrowser
 
     Private Sub HandleCommand_PrintPreview()
         Dim d As PrintPreviewDialog = New PrintPreviewDialog()
+        ' Mono's preview prints through a status-dialog controller already on the document (as its Print
+        ' dialog leaves one) and leaves its own on it: it gets none, and the old one is put back after.
+        Dim Controller As PrintController = MyPrintDocument.PrintController
+        MyPrintDocument.PrintController = Nothing
 
         Try
             ' The instructions' plain text is printed, without formatting. The menu items are
@@ -688,6 +692,7 @@ Public Class ObjectBrowser
         Catch ex As Exception
             MiveNex.Utilities.CommonTools.ShowError(ex.Message)
         Finally
+            MyPrintDocument.PrintController = Controller
             d.Dispose()
         End Try
 

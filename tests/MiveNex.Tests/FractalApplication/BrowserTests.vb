@@ -101,6 +101,29 @@ Public Class BrowserTests
     Return n
   End Function
 
+  ''' <summary>
+  ''' Print Preview (pages counted), then Print answered with OK on the default printer: the CUPS PDF
+  ''' queue that .ci/run sets up writes the job into the user's PDF folder.
+  ''' </summary>
+  Private Shared Sub PreviewAndPrint(ByVal browser As Form, ByVal pages As Integer)
+    Answer(Sub() [Call](browser, "HandleCommand_PageSetup"), Sub(f) All(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
+    Answer(Sub() [Call](browser, "HandleCommand_PrintPreview"),
+           Sub(f)
+             Application.DoEvents()
+             Assert.Equal(pages, CType(Fld(All(f).OfType(Of PrintPreviewControl)().Single(), "page_infos"), Array).Length)
+             f.Close()
+           End Sub)
+    Dim pdfs As New DirectoryInfo(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"))
+    Dim since As Date = Date.Now.AddSeconds(-1)
+    Answer(Sub() [Call](browser, "HandleCommand_Print"), Sub(f) All(f).OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick())
+    For i As Integer = 1 To 100
+      pdfs.Refresh()
+      If pdfs.Exists AndAlso pdfs.GetFiles("*.pdf").Any(Function(x) x.LastWriteTime > since AndAlso x.Length > 0) Then Return
+      Threading.Thread.Sleep(200)
+    Next
+    Assert.Fail("nothing printed into " & pdfs.FullName & " " & DebugOutput.Text())
+  End Sub
+
   <Fact>
   Public Sub MacroEditorCompilesExportsPrintsAndSavesOnClose()
     Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
@@ -123,6 +146,8 @@ Public Class BrowserTests
     back.LoadXML()
     Assert.Equal(txt.Text, back.Source)
 
+    txt.Text = String.Join(vbLf, Enumerable.Repeat("x = 1", 200))
+    PreviewAndPrint(ed, 3)
     txt.Text = "twice(x) = 2*x"
     [Call](Nothing, "CloseAllMacroEditors")
     back = New ComplexExprMacros(my.Path, ComplexExprMacros.MacroType.LocalMacros)
@@ -265,6 +290,8 @@ Public Class BrowserTests
     Dim file As String = Path.Combine(Home, "exported equation.xml")
     Answer(Sub() [Call](ob, "HandleCommand_Export"), Sub(f) SaveAs(f, file))
     Assert.Contains(acc.ObjectTitle(lst.SelectedItem), IO.File.ReadAllText(file))
+    [Call](ob, "HandleCommand_CodeView")
+    PreviewAndPrint(ob, 1)
     [Call](Nothing, "CloseAllObjectBrowsers")
   End Sub
 
