@@ -49,7 +49,7 @@ Public Class BrowserTests
   ''' <summary>
   ''' Runs action; the first window it opens is handed to answer, which must close it.
   ''' </summary>
-  Private Shared Sub Answer(ByVal action As Action, ByVal answer As Action(Of Form))
+  Friend Shared Sub Answer(ByVal action As Action, ByVal answer As Action(Of Form))
     Dim before As Form() = Application.OpenForms.Cast(Of Form)().ToArray()
     Dim err As Exception = Nothing, t As New Timer With {.Interval = 100}
     AddHandler t.Tick, Sub()

@@ -376,6 +376,43 @@ Public Class ImageToolsFormTests
   End Sub
 
   <Fact>
+  Public Sub PointGeneratorOkTakesTheColoursFromTheColourBrowser()
+    Dim g As Gradient = Gradient.DefaultGradient()
+    Using gen As New GradientPointGenerator(g.ColorController)
+      gen.Show()
+      Member(Of NumericUpDown)(gen, "numCount").Value = 1
+      BrowserTests.Answer(Sub() Member(Of Button)(gen, "cmdOk").PerformClick(),
+                          Sub(cb)
+                            Member(Of NumericUpDown)(cb, "numRed").Value = 0
+                            Member(Of NumericUpDown)(cb, "numGreen").Value = 255
+                            Member(Of NumericUpDown)(cb, "numBlue").Value = 0
+                            Member(Of Button)(cb, "cmdOk").PerformClick()
+                          End Sub)
+      Assert.Equal(DialogResult.OK, gen.DialogResult)
+      Dim colours As IEnumerable(Of String) = Enumerable.Range(0, g.ColorController.ControlPointCount).Select(Function(i) New ImageRGB(g.ColorController(i).Color).ToHexString())
+      Assert.Contains("00FF00", colours)
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub ColourBrowserAddsTheColourToMyColorsByName()
+    Dim d() As Color = {Color.Red}, name As String = "Yellow " & Guid.NewGuid().ToString("N")
+    Using b As New ColorBrowser(1, d)
+      b.Show()
+      Member(Of NumericUpDown)(b, "numGreen").Value = 255
+      BrowserTests.Answer(Sub() Member(Of Button)(b, "cmdAddToMyColors").PerformClick(),
+                          Sub(f)
+                            Member(Of TextBox)(f, "txtName").Text = name
+                            Member(Of Button)(f, "cmdOK").PerformClick()
+                          End Sub)
+      Assert.Equal(name, Member(Of ComboBox)(b, "cboMyColors").Text)
+    End Using
+    Dim back As New ColorList(ProductInfo.MyProgram("My Colors.xml"))
+    Assert.True(XMLTools.Load(ColorList.ElementName, ProductInfo.MyProgram("My Colors.xml"), Nothing, AddressOf back.Load))
+    Assert.Equal(Color.Yellow.ToArgb(), CType(back.GetByIndex(back.IndexOfKey(name)), ColorHSL).Color.ToArgb())
+  End Sub
+
+  <Fact>
   Public Sub EyedropperSamplesTheScreen()
     Dim d() As Color = {Color.Orange, Color.Blue, Color.Green}
     Using b As New ColorBrowser(3, d)
