@@ -124,6 +124,45 @@ Public Class RenderTests
     Assert.NotEqual(inside, b.GetPixel(8, 44))
   End Sub
 
+  <Theory>
+  <InlineData("SolidGuessingOff")> <InlineData("SolidGuessing8x8")> <InlineData("RootDetection")>
+  <InlineData("NoCycleDetection")> <InlineData("MagnitudeExpression")> <InlineData("PreviousPointReference")>
+  Public Sub ClassicOptionsKeepTheSetApart(ByVal fractalOption As String)
+    Dim f As Fractal = OffCentre(Fractal.FractalType.Classic)
+    Select Case fractalOption
+      Case "SolidGuessingOff" : f.SolidGuessing = Fractal.SolidGuessingMode.None
+      Case "SolidGuessing8x8" : f.SolidGuessing = Fractal.SolidGuessingMode.Box8x8
+      Case "RootDetection" : f.RootDetectionActive = True
+      Case "NoCycleDetection" : f.CycleDetectionActive = False
+      Case "MagnitudeExpression" : f.MagnitudeValueExpression = Fractal.MagnitudeValueExpressionMap.MagnitudeExpression
+      Case "PreviousPointReference"
+        f.MagnitudeReferencePoint = Fractal.MagnitudeReferencePointMap.PreviousOrbitPoint
+        f.AngleReferencePoint = Fractal.AngleReferencePointMap.SecondPreviousOrbitPoint
+    End Select
+    Dim b As Bitmap = Render(f)
+    Dim inside As Color = b.GetPixel(26, 26)
+    Assert.Equal(inside, b.GetPixel(21, 26))
+    Assert.Equal(inside, b.GetPixel(24, 22))
+    Assert.NotEqual(inside, b.GetPixel(8, 44))
+  End Sub
+
+  <Theory>
+  <InlineData(AlternateValueInfo.AlternateMap.Instructions)>
+  <InlineData(AlternateValueInfo.AlternateMap.TransformedValueMinimum)>
+  Public Sub AlternateValueColoursThePointsItIsMappedTo(ByVal map As AlternateValueInfo.AlternateMap)
+    Dim byDwell As Bitmap = Render(OffCentre(Fractal.FractalType.Classic))
+    Dim f As Fractal = OffCentre(Fractal.FractalType.Classic)
+    f.Alternate1.Mapping = map
+    f.Alternate1.TransformationArray(0).Copy(TransformationArray.BuiltInTransformations()(1))
+    f.Classic.ControllerArray(0).Instructions.Reset("color:" & vbLf & "  color = Gradient.Color(0, Sample.Alternate1Value)")
+    Dim b As Bitmap = Render(f)
+    Assert.NotEqual(byDwell.GetPixel(8, 44), b.GetPixel(8, 44))
+    ' Unmapped, the value is 0 at every point.
+    f.Alternate1.Mapping = AlternateValueInfo.AlternateMap.None
+    b = Render(f)
+    Assert.Equal(b.GetPixel(8, 44), b.GetPixel(12, 50))
+  End Sub
+
   <Fact>
   Public Sub OrbitalDrawsTheSierpinskiTriangleWithItsHole()
     ' The default orbital equation plays the chaos game on the triangle with corners i and
