@@ -407,8 +407,10 @@ Public Class ImageToolsFormTests
                           End Sub)
       Assert.Equal(name, Member(Of ComboBox)(b, "cboMyColors").Text)
     End Using
-    Dim back As New ColorList(ProductInfo.MyProgram("My Colors.xml"))
-    Assert.True(XMLTools.Load(ColorList.ElementName, ProductInfo.MyProgram("My Colors.xml"), Nothing, AddressOf back.Load))
+    ' My Colors is read back from the file it was loaded from (Home may have moved since).
+    Dim file As String = GetType(ColorList).GetField("m_Path", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ColorList.MyColors())
+    Dim back As New ColorList(file)
+    Assert.True(XMLTools.Load(ColorList.ElementName, file, Nothing, AddressOf back.Load))
     Assert.Equal(Color.Yellow.ToArgb(), CType(back.GetByIndex(back.IndexOfKey(name)), ColorHSL).Color.ToArgb())
   End Sub
 
