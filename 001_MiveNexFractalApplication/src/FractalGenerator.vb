@@ -340,7 +340,8 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
         registration = New Utilities.Registration(StartUp.Encryptor())
         m_IsRegistered = registration.IsRegistrationOk
         If Not m_IsRegistered Then
-            If Not m_Current.IsMarked Then
+            ' A render stopped before it made an image (My Macros not compiling) has nothing to mark.
+            If Not m_Current.IsMarked AndAlso m_Current.IsValid Then
                 Application.Exit()
             End If
         End If
@@ -1418,6 +1419,8 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                 For i As Integer = 0 To factor - 1
                     ResetTastPrefix(String.Format("Cell {0} of {1}", j * factor + i + 1, factor * factor))
                     Dim cell As Fractal = m_Current.Clone
+                    ' The frame is drawn once round the whole image below, not round each cell.
+                    cell.BorderWidth = 0
                     cell.PixelSize = big.PixelSize
                     cell.ViewCenter = big.ImagePointToFractalPoint(i * size.X + size.X \ 2, j * size.Y + size.Y \ 2)
                     cell.InitializePartialFractal(m_Current)
@@ -1429,6 +1432,13 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                 Next
             Next
             gr.Dispose()
+            If m_Current.BorderWidth <> 0 Then
+                Dim rgb As ImageRGB(,) = ImageRGB.LoadImage(image, True)
+                Dim border As New ImageBorder(m_Current.BorderWidth, m_Current.BorderColor)
+                border.Apply(rgb)
+                image.Dispose()
+                image = ImageRGB.CreateBitmap(rgb, True)
+            End If
             SaveImage(path, encoder, image, (m_Current.BackColor.Alpha <> 255))
         Catch ex As System.Exception
             CommonTools.ShowError(String.Format("An error occurred while generating the scaled image ({0}).", ex.Message))

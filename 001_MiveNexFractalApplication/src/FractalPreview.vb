@@ -334,8 +334,8 @@ Partial Public Class FractalPreview : Implements ITaskController
 
   Private Sub ValidateState()
     Dim r As New Registration(StartUp.Encryptor)
-    ' The application exits when registration fails and the preview is not marked.
-    If Not r.IsRegistrationOk AndAlso Not m_Preview.IsMarked Then Application.Exit()
+    ' The application exits when registration fails and a preview that was made is not marked.
+    If Not r.IsRegistrationOk AndAlso Not m_Preview.IsMarked AndAlso m_Preview.IsValid Then Application.Exit()
   End Sub
 
   Private Sub GenerateFractalImage()

@@ -626,7 +626,8 @@ Partial Public Class RichTextBoxEx
     Private Function AddRemoveString(ByVal str As String, ByVal [remove] As Boolean) As Boolean
         Dim length As Integer = str.Length
         Dim start As Integer = SelectionStart
-        Dim count As Integer = SelectionLength
+        ' Lengths are taken from the selected text: Mono's SelectionLength counts a line break twice.
+        Dim count As Integer = SelectedText.Length
 
         '
         '  Determine which line contains the start of the selection and which
@@ -646,10 +647,10 @@ Partial Public Class RichTextBoxEx
             ' be examined.
             '
             start = GetLineStart(startLine)
-            ' SelectionStart and SelectionLength still describe the user's selection here, so
+            ' SelectionStart and SelectedText still describe the user's selection here, so
             ' count runs from the start of the first line to the original selection end. This must
             ' happen before the Select call below, which moves them.
-            count = SelectionStart + SelectionLength - start
+            count = SelectionStart + SelectedText.Length - start
             Me.Select(start, count)
 
             '
@@ -675,7 +676,7 @@ Partial Public Class RichTextBoxEx
 
                     ' On a partial last line the slice stops at the selection end. Text after it
                     ' on that line is not part of the replaced selection and stays unchanged.
-                    next_ = SelectionLength
+                    next_ = selection.Length
                 Else
                     ' Offsets are relative to start, so they index directly into the selection
                     ' string.
@@ -759,13 +760,13 @@ Partial Public Class RichTextBoxEx
         End If
 
         '
-        ' Check to see if we got a TAB key press.  In this special case we
+        ' Check to see if we got a TAB (or BACKSPACE) key press.  In this special case we
         ' simply ignore the event.
         '
-        If e.KeyChar = ControlChars.Tab Then
-            ' Setting Handled in OnKeyDown does not stop the tab character from arriving as a key
+        If e.KeyChar = ControlChars.Tab OrElse e.KeyChar = ControlChars.Back Then
+            ' Setting Handled in OnKeyDown does not stop the character from arriving as a key
             ' press, so it is dropped here. Otherwise a literal tab would follow the spaces
-            ' inserted by ProcessTabKey.
+            ' inserted by ProcessTabKey, and Mono would delete again after ProcessBackspace.
             e.Handled = True
             Exit Sub
         End If
@@ -1120,14 +1121,10 @@ Partial Public Class RichTextBoxEx
     '
     Public Function GetLineStart(ByVal line As Integer) As Integer
         '
-        '  Use EM_LINEINDEX to determine the character index for the first character
-        ' in the line.
-        '   Grab the handle to our window and send EM_LINEINDEX, passing the line
-        ' number.
+        '  The managed call gives what EM_LINEINDEX gives (-1 past the last line); Mono's
+        ' window procedure answers no EM_ message.
         '
-        Dim msg As Message = Message.Create(Handle, EM_LINEINDEX, New IntPtr(line), New IntPtr(0))
-        MyBase.WndProc(msg)
-        Return msg.Result.ToInt32()
+        Return GetFirstCharIndexFromLine(line)
     End Function
 
     '

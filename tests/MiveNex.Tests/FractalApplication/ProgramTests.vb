@@ -127,6 +127,32 @@ Public Class ProgramTests
   End Sub
 
   <Fact>
+  Public Sub StartWithMyMacrosNotCompilingShowsTheMessageAndStaysOpen()
+    If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
+      Invoke(Nothing, "CloseAllGenerators")
+      EndProgram()
+    End If
+    Dim my As ComplexExpr.ComplexExprMacros = ComplexExpr.ComplexExprMacros.MyMacros()
+    Dim source As String = my.Source
+    my.Reset("half(x) = (x/2")
+    my.IsValid = False
+    DebugOutput.Clear()
+    Try
+      Invoke(Nothing, "InitializeApplication", New Object() {New String() {"/home:" & Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))}})
+      Dim g As FractalGenerator = Application.OpenForms.OfType(Of FractalGenerator)().Single()
+      Pump(Function() DebugOutput.Text().Contains("My Macros must compile error free prior to use."))
+      Application.DoEvents()
+      Assert.False(g.IsDisposed)
+      Assert.False(g.Fractal.IsValid)
+    Finally
+      my.Reset(source)
+      ComplexExpr.CompileMacros(my)
+      Invoke(Nothing, "CloseAllGenerators")
+      EndProgram()
+    End Try
+  End Sub
+
+  <Fact>
   Public Sub ObjectBrowsersOpenEachCollectionWithEditorsAndSaveNewObjects()
     Dim g As FractalGenerator = Generator()
     For Each kind As String In {"m_BuiltInBrowsers", "m_MyBrowsers"}

@@ -159,6 +159,8 @@ Public Class ToolsTests
     Dim g As FractalGenerator = Generator()
     Dim scaled As String = Path.Combine(Home, "scaled.png")
     Dim size As Drawing.Size = g.Fractal.FractalImage.Size
+    Dim frame As MiveNex.ImageTools.ImageRGB = g.Fractal.BorderColor
+    g.Fractal.BorderColor = MiveNex.ImageTools.ImageRGB.FromHexString("00FF00FF")
     GlobalState.ImageFilterIndex = Array.FindIndex(CommonTools.MyEncoders(), Function(e) e.FormatID = Imaging.ImageFormat.Png.Guid) + 1
     WhenShown("DialogForm", Sub(d, t)
                               Dim save As Object = d.GetType().GetField("owner", Flags).GetValue(d)
@@ -173,7 +175,11 @@ Public Class ToolsTests
     Assert.Equal(3, GlobalState.ImageScaleFactor)
     Using b As New Bitmap(scaled)
       Assert.Equal(New Drawing.Size(3 * size.Width, 3 * size.Height), b.Size)
+      ' The frame goes round the whole image, not round each cell.
+      Assert.Equal(Drawing.Color.Lime.ToArgb(), b.GetPixel(1, size.Height).ToArgb())
+      Assert.NotEqual(Drawing.Color.Lime.ToArgb(), b.GetPixel(size.Width, size.Height \ 2).ToArgb())
     End Using
+    g.Fractal.BorderColor = frame
     GlobalState.ImageScaleFactor = 2
   End Sub
 

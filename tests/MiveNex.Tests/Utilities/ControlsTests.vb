@@ -115,6 +115,25 @@ Public Class RichTextBoxExTests
     Assert.Equal(12, rtb.SelectionStart)    ' the next match (case ignored) is selected
     Assert.Equal(-1, f.FindNext())
   End Sub
+
+  <Fact>
+  Public Sub BackspaceTakesAWholeIndentAndIndentShiftsEachSelectedLine()
+    GlobalState.SpacesToIndent = 2
+    Dim rtb As New RichTextBoxEx With {.Text = "a" & vbLf & "    b" & vbLf & "c"}
+    Dim wndProc As Reflection.MethodInfo = GetType(RichTextBoxEx).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    rtb.Select(6, 0)
+    ' A Backspace key stroke: key down, then the character.
+    For Each msg As Integer In {&H100, &H102}
+      wndProc.Invoke(rtb, {Message.Create(rtb.Handle, msg, New IntPtr(Keys.Back), IntPtr.Zero)})
+    Next
+    Assert.Equal("a" & vbLf & "  b" & vbLf & "c", rtb.Text)
+    rtb.Select(0, rtb.TextLength)
+    rtb.HandleIndent()
+    Assert.Equal("  a" & vbLf & "    b" & vbLf & "  c", rtb.Text)
+    rtb.Select(0, rtb.TextLength)
+    rtb.HandleUnindent()
+    Assert.Equal("a" & vbLf & "  b" & vbLf & "c", rtb.Text)
+  End Sub
 End Class
 
 <Collection("WinForms")>
