@@ -811,6 +811,7 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
             MessageBoxDefaultButton.Button1)
             Case Windows.Forms.DialogResult.Yes
                 Reset(loaded, path)
+                Go(True)
             ' The new window takes ownership of loaded.
             Case Windows.Forms.DialogResult.No
                 StartUp.OpenNewGenerator(loaded, path)

@@ -194,6 +194,13 @@ Public Class ViewTests
     Assert.StartsWith("This file contains fractal properties.", question())
     Assert.Equal(0.25, Generators().Last().Fractal.ViewAngle)
     CloseOthers(g)
+    ' Or into this window, which shows it at once.
+    WhenAsked(fractalFile)
+    Said("MessageBoxForm", DialogResult.Yes)
+    Invoke(g, "HandleCommand_Open")
+    Assert.Equal(0.25, g.Fractal.ViewAngle)
+    Assert.True(g.Fractal.IsValid)
+    g.Fractal.ViewAngle = 0
     ' Macros, gradients (.xml and .ugr) and each object collection, from copies of their files.
     Dim macros As String = Path.Combine(Home, "m.xml")
     File.WriteAllText(macros, "<Macros/>")
