@@ -5,11 +5,16 @@ Namespace Global.MiveNex.Geometry
     ''' </summary>
     Public MustInherit Class ParametricCurve
         Protected m_Period As Double = 2 * Math.PI
+        ''' <summary>
+        ''' How far the *Parallel curves move each point along the normal; 0 leaves the curve.
+        ''' </summary>
+        Protected m_K As Double
 
         Protected MustOverride Function Position(ByVal t As Double) As PointR
 
-        Public Overridable Function CurvePoint(ByVal t As Double) As PointR
-            Return Position(t)
+        Public Function CurvePoint(ByVal t As Double) As PointR
+            If m_K = 0 Then Return Position(t)
+            Return ParallelPoint(t)
         End Function
 
         ''' <summary>
@@ -24,11 +29,11 @@ Namespace Global.MiveNex.Geometry
         End Function
 
         ''' <summary>
-        ''' The point at distance k from the curve along its normal, to the right of the direction
+        ''' The point at distance m_K from the curve along its normal, to the right of the direction
         ''' of travel (outside for a counterclockwise curve). Where the curve stops (a cusp) it
         ''' leaves along its second derivative, which then gives the direction.
         ''' </summary>
-        Protected Function ParallelPoint(ByVal t As Double, ByVal k As Double) As PointR
+        Private Function ParallelPoint(ByVal t As Double) As PointR
             Const h As Double = 0.000001
             Dim p As PointR = Position(t)
             Dim d As PointR = Position(t + h)
@@ -40,7 +45,7 @@ Namespace Global.MiveNex.Geometry
                 d.Add(-2 * p.X, -2 * p.Y)
                 length = Math.Sqrt(d.X * d.X + d.Y * d.Y)
             End If
-            If length > 0 Then p.Add(k * d.Y / length, -k * d.X / length)
+            If length > 0 Then p.Add(m_K * d.Y / length, -m_K * d.X / length)
             Return p
         End Function
     End Class
@@ -60,8 +65,8 @@ Namespace Global.MiveNex.Geometry
             m_Period = 2 * Math.PI * revolutions
         End Sub
 
-        Public Overridable Function OuterRadius() As Double
-            Return 1 + m_R + m_D
+        Public Function OuterRadius() As Double
+            Return 1 + m_R + m_D + Math.Abs(m_K)
         End Function
 
         Protected Overrides Function Position(ByVal t As Double) As PointR
@@ -83,8 +88,8 @@ Namespace Global.MiveNex.Geometry
             m_Period = 2 * Math.PI * revolutions
         End Sub
 
-        Public Overridable Function OuterRadius() As Double
-            Return Math.Abs(1 - m_R) + m_D
+        Public Function OuterRadius() As Double
+            Return Math.Abs(1 - m_R) + m_D + Math.Abs(m_K)
         End Function
 
         Protected Overrides Function Position(ByVal t As Double) As PointR
@@ -162,66 +167,38 @@ Namespace Global.MiveNex.Geometry
     ''' </summary>
     Public Class EpicycloidParallel
         Inherits Epicycloid
-        Private m_K As Double
 
         Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double, ByVal k As Double)
             MyBase.New(cusps, revolutions, delta)
             m_K = k
         End Sub
-
-        Public Overrides Function OuterRadius() As Double
-            Return MyBase.OuterRadius() + Math.Abs(m_K)
-        End Function
-
-        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
-            Return ParallelPoint(t, m_K)
-        End Function
     End Class
 
     Public Class HypocycloidParallel
         Inherits Hypocycloid
-        Private m_K As Double
 
         Public Sub New(ByVal cusps As Integer, ByVal revolutions As Integer, ByVal delta As Double, ByVal k As Double)
             MyBase.New(cusps, revolutions, delta)
             m_K = k
         End Sub
-
-        Public Overrides Function OuterRadius() As Double
-            Return MyBase.OuterRadius() + Math.Abs(m_K)
-        End Function
-
-        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
-            Return ParallelPoint(t, m_K)
-        End Function
     End Class
 
     Public Class RoseParallel
         Inherits Rose
-        Private m_K As Double
 
         Public Sub New(ByVal numerator As Integer, ByVal denominator As Integer, ByVal radius As Double, ByVal k As Double)
             MyBase.New(numerator, denominator, radius)
             m_K = k
         End Sub
-
-        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
-            Return ParallelPoint(t, m_K)
-        End Function
     End Class
 
     Public Class OscillatorParallel
         Inherits Oscillator
-        Private m_K As Double
 
         Public Sub New(ByVal ax As Double, ByVal ay As Double, ByVal fx As Double, ByVal fy As Double, ByVal phase As Double, ByVal k As Double)
             MyBase.New(ax, ay, fx, fy, phase)
             m_K = k
         End Sub
-
-        Public Overrides Function CurvePoint(ByVal t As Double) As PointR
-            Return ParallelPoint(t, m_K)
-        End Function
     End Class
 
 End Namespace

@@ -11,7 +11,7 @@ Partial Class RenameDialog
     MyBase.Dispose(disposing)
   End Sub
   Friend WithEvents txtName As System.Windows.Forms.TextBox
-  Friend WithEvents Label1 As System.Windows.Forms.Label
+  Protected Friend WithEvents Label1 As System.Windows.Forms.Label
   Friend WithEvents cmdCancel As System.Windows.Forms.Button
   Friend WithEvents cmdOK As System.Windows.Forms.Button
   'Required by the Windows Form Designer

@@ -1,19 +1,21 @@
+Imports MiveNex.Utilities
+
 ''' <summary>
-''' Asks for a name: the dialog shows title as its caption and label above the text box. Value holds
-''' the trimmed text after OK.
+''' Asks for a name: the rename dialog with title as its caption and label above the text box.
+''' Value holds the trimmed text after OK.
 ''' </summary>
 Public Class NameSelector
+    Inherits RenameDialog
 
     Public Sub New(ByVal title As String, ByVal label As String, Optional ByVal defaultValue As String = "")
-        InitializeComponent()
+        MyBase.New(defaultValue)
         Me.Text = title
-        Me.lblName.Text = label
-        Me.txtName.Text = defaultValue
+        Me.Label1.Text = label
     End Sub
 
     Public ReadOnly Property Value() As String
         Get
-            Return Me.txtName.Text.Trim
+            Return Title
         End Get
     End Property
 
