@@ -18,3 +18,16 @@ Public Class TestHomeFirstAttribute
     MiveNex.FractalTools.Fractal.SetupDataFiles()
   End Sub
 End Class
+
+''' <summary>A task controller that lets every task run to its end.</summary>
+Friend Class Task
+  Implements MiveNex.Utilities.ITaskController
+  Public Sub Start(ByVal task As String) Implements MiveNex.Utilities.ITaskController.Start
+  End Sub
+  Public Sub Update(ByVal percentDone As Double) Implements MiveNex.Utilities.ITaskController.Update
+  End Sub
+  Public Sub Yield() Implements MiveNex.Utilities.ITaskController.Yield
+  End Sub
+  Public Sub Finish() Implements MiveNex.Utilities.ITaskController.Finish
+  End Sub
+End Class

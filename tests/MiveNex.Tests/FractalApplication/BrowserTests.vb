@@ -17,8 +17,6 @@ Imports Xunit
 Public Class BrowserTests
 
   Private Shared ReadOnly Home As String = Path.Combine(Path.GetTempPath(), "MiveNexBrowsers" & Guid.NewGuid().ToString("N"))
-  Private Shared ReadOnly StartUpType As Type = GetType(MacroEditor).Assembly.GetType("MiveNex.FractalApplication.StartUp")
-  Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
 
   Public Sub New()
     ProductInfo.ResetProductHome(Home)
@@ -26,21 +24,6 @@ Public Class BrowserTests
     FractalTools.Fractal.SetupDataFiles()
     ComplexExpr.Key()
   End Sub
-
-  ''' <summary>Calls a (private) method of target, or of StartUp when target is Nothing.</summary>
-  Private Shared Function [Call](ByVal target As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
-    Dim t As Type = If(target Is Nothing, StartUpType, target.GetType())
-    Try
-      Return t.GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(target, args)
-    Catch ex As TargetInvocationException
-      Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw() : Return Nothing
-    End Try
-  End Function
-
-  Private Shared Function Fld(ByVal target As Object, ByVal name As String) As Object
-    Dim p As PropertyInfo = target.GetType().GetProperty(name, Flags)
-    Return If(p IsNot Nothing, p.GetValue(target), target.GetType().GetField(name, Flags).GetValue(target))
-  End Function
 
   Private Shared Function All(ByVal c As Control) As IEnumerable(Of Control)
     Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))

@@ -16,32 +16,6 @@ Public Class ToolsTests
 
   Private Shared Home As String
   Private Shared ReadOnly StubLog As String = Path.Combine(Path.GetTempPath(), "MiveNexStubs" & Guid.NewGuid().ToString("N"))
-  Private Shared ReadOnly StartUpType As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
-  Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
-
-  Private Shared Function [Call](ByVal target As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
-    Dim t As Type = If(target Is Nothing, StartUpType, target.GetType())
-    Try
-      Return t.GetMethods(Flags).First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(target, args)
-    Catch ex As TargetInvocationException
-      Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw() : Return Nothing
-    End Try
-  End Function
-
-  ''' <summary>A field, or a designer control (a WithEvents property), of target.</summary>
-  Private Shared Function Fld(ByVal target As Object, ByVal name As String) As Object
-    Dim p As PropertyInfo = target.GetType().GetProperty(name, Flags)
-    Return If(p IsNot Nothing, p.GetValue(target), target.GetType().GetField(name, Flags).GetValue(target))
-  End Function
-
-  Private Shared Sub Pump(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 120)
-    Dim limit As Date = Now.AddSeconds(seconds)
-    Do Until done() OrElse Now > limit
-      Application.DoEvents()
-      Threading.Thread.Sleep(20)
-    Loop
-    Assert.True(done(), DebugOutput.Text())
-  End Sub
 
   ''' <summary>
   ''' Answers the next modal window of the kind from the message loop: answer gets the form and its
@@ -213,10 +187,7 @@ Public Class ToolsTests
     Assert.Equal({"30"}, seconds)
     Assert.Contains("shutdown -s -f -t 15", StubRequests("shutdown-requests.log", "shutdown"))
     Assert.True(g.IsDisposed)
-    ' The ended program's debug window stops listening, so the next start can hook a new one.
-    [Call](Nothing, "ExitWhenIdle", Nothing, EventArgs.Empty)
-    Dim debug As Object = StartUpType.GetField("debugging", Flags).GetValue(Nothing)
-    debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
+    EndProgram()
   End Sub
 
   <Theory>

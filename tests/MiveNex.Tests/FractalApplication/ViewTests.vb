@@ -24,59 +24,25 @@ Public Class ViewTests
     Public Sub Dispose() Implements IDisposable.Dispose
       If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
         GlobalState.PromptForSave = False
-        Dim startUp As Type = GetType(FractalGenerator).Assembly.GetType("MiveNex.FractalApplication.StartUp")
-        startUp.GetMethod("CloseAllGenerators", Flags).Invoke(Nothing, Nothing)
-        ' The test host's message loop goes on: the program's request to end it is withdrawn.
-        RemoveHandler Application.Idle, CType([Delegate].CreateDelegate(GetType(EventHandler), startUp.GetMethod("ExitWhenIdle", Flags)), EventHandler)
-        Dim debug As Object = startUp.GetField("debugging", Flags).GetValue(Nothing)
-        debug.GetType().GetProperty("m_DebugOutput", Flags).SetValue(debug, Nothing)
+        [Call](Nothing, "CloseAllGenerators")
+        EndProgram()
       End If
     End Sub
   End Class
 
-  Private Shared ReadOnly Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
   Private Shared Home As String
-
-  Private Shared Function Invoke(ByVal target As Object, ByVal name As String, ParamArray ByVal args() As Object) As Object
-    Try
-      Return target.GetType().GetMethods(Flags).First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length).Invoke(target, args)
-    Catch ex As TargetInvocationException
-      Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
-      Throw
-    End Try
-  End Function
-
-  ''' <summary>
-  ''' A field of the object or of a base class; designer WithEvents fields are found by their name.
-  ''' </summary>
-  Private Shared Function Member(ByVal target As Object, ByVal name As String) As Object
-    Dim t As Type = target.GetType()
-    Do Until t.GetField(name, Flags) IsNot Nothing OrElse t.GetField("_" & name, Flags) IsNot Nothing
-      t = t.BaseType
-    Loop
-    Return If(t.GetField(name, Flags), t.GetField("_" & name, Flags)).GetValue(target)
-  End Function
 
   ''' <summary>
   ''' Clicks a menu item or toolbar button of the window by its designer name.
   ''' </summary>
   Private Shared Sub Click(ByVal f As Form, ByVal name As String)
-    Dim item As Object = Member(f, name)
+    Dim item As Object = Fld(f, name)
     If TypeOf item Is MenuItem Then
       CType(item, MenuItem).PerformClick()
     Else
       Dim bar As ToolBar = CType(item, ToolBarButton).Parent
-      Invoke(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(CType(item, ToolBarButton)))
+      [Call](bar, "OnButtonClick", New ToolBarButtonClickEventArgs(CType(item, ToolBarButton)))
     End If
-  End Sub
-
-  Private Shared Sub Pump(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 120)
-    Dim limit As Date = Now.AddSeconds(seconds)
-    Do Until done() OrElse Now > limit
-      Application.DoEvents()
-      Threading.Thread.Sleep(20)
-    Loop
-    Assert.True(done(), DebugOutput.Text())
   End Sub
 
   ''' <summary>
@@ -116,10 +82,10 @@ Public Class ViewTests
   ''' </summary>
   Private Shared Sub WhenAsked(ByVal file As String, Optional ByVal filter As Integer = 0)
     WhenShown("DialogForm", Sub(f, t)
-                              Dim d As Object = Member(f, "owner")
-                              If filter > 0 Then CType(Member(d, "fileTypeComboBox"), ComboBox).SelectedIndex = filter - 1
-                              CType(Member(d, "fileNameComboBox"), ComboBox).Text = file
-                              CType(Member(d, "openSaveButton"), Button).PerformClick()
+                              Dim d As Object = Fld(f, "owner")
+                              If filter > 0 Then CType(Fld(d, "fileTypeComboBox"), ComboBox).SelectedIndex = filter - 1
+                              CType(Fld(d, "fileNameComboBox"), ComboBox).Text = file
+                              CType(Fld(d, "openSaveButton"), Button).PerformClick()
                             End Sub)
   End Sub
 
@@ -171,7 +137,7 @@ Public Class ViewTests
     Click(g, "menuToolsGo")
     Assert.StartsWith("Are you sure you want to cancel", question())
     Assert.False(g.Fractal.IsValid)
-    Assert.Equal("Ready", CType(Member(g, "statusPanel"), StatusBarPanel).Text)
+    Assert.Equal("Ready", CType(Fld(g, "statusPanel"), StatusBarPanel).Text)
     g.Reset(New Fractal, "")
     Click(g, "menuToolsGo")
   End Sub
@@ -190,14 +156,14 @@ Public Class ViewTests
     g.Fractal.ViewAngle = 0
     WhenAsked(fractalFile)
     Dim question As Func(Of String) = Said("MessageBoxForm", DialogResult.No)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.StartsWith("This file contains fractal properties.", question())
     Assert.Equal(0.25, Generators().Last().Fractal.ViewAngle)
     CloseOthers(g)
     ' Or into this window, which shows it at once.
     WhenAsked(fractalFile)
     Said("MessageBoxForm", DialogResult.Yes)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.Equal(0.25, g.Fractal.ViewAngle)
     Assert.True(g.Fractal.IsValid)
     g.Fractal.ViewAngle = 0
@@ -205,32 +171,32 @@ Public Class ViewTests
     Dim macros As String = Path.Combine(Home, "m.xml")
     File.WriteAllText(macros, "<Macros/>")
     WhenAsked(macros)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.Contains(Application.OpenForms.OfType(Of MacroEditor)(), Function(e) e.Macros().Path = macros)
     Dim gradients As String = Path.Combine(Home, "g.xml")
     ImageTools.GradientArray.BuiltInGradients.Save(gradients)
     WhenAsked(gradients)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.Contains(Application.OpenForms.OfType(Of GradientBrowser)(), Function(b) b.Gradients().Path = gradients AndAlso b.Gradients().Count > 0)
     Dim ugr As String = Path.Combine(Home, "g.ugr")
     File.WriteAllText(ugr, "blue {" & vbLf & "gradient:" & vbLf & " numnodes=2" & vbLf & " index=0 color=16711680" & vbLf & " index=399 color=255" & vbLf & "}" & vbLf)
     WhenAsked(ugr)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.Contains(Application.OpenForms.OfType(Of GradientBrowser)(), Function(b) b.Gradients().Path = ugr AndAlso b.Gradients().Count = 1)
     For Each b As Object In CType(GetType(FractalGenerator).GetField("m_MyBrowsers", Flags).GetValue(Nothing), Array)
-      Dim accessor As IObjectAccessor = CType(Member(b, "m_Accessor"), IObjectAccessor)
+      Dim accessor As IObjectAccessor = CType(Fld(b, "m_Accessor"), IObjectAccessor)
       accessor.SaveToFile()
       Dim copy As String = Path.Combine(Home, "copy-" & Path.GetFileName(accessor.Path()))
       File.Copy(accessor.Path(), copy, True)
       WhenAsked(copy)
-      Invoke(g, "HandleCommand_Open")
+      [Call](g, "HandleCommand_Open")
       Assert.Contains(Application.OpenForms.OfType(Of ObjectBrowser)(), Function(o) o.Accessor().Path() = copy)
     Next
     ' A file that is not XML gets its message in the Error/Debug window.
     Dim bad As String = Path.Combine(Home, "bad.xml")
     File.WriteAllText(bad, "not xml")
     WhenAsked(bad)
-    Invoke(g, "HandleCommand_Open")
+    [Call](g, "HandleCommand_Open")
     Assert.Contains(String.Format("An error occurred while loading XML file '{0}'", bad), DebugOutput.Text())
   End Sub
 
@@ -273,8 +239,8 @@ Public Class ViewTests
     Dim size As Double = g.Fractal.PixelSize
     WhenShown("FractalViewport", Sub(f, t)
                                    Dim v As Control = f.Controls.Find("viewport", True).Single()
-                                   CType(Member(v, "txtImageSizeX"), Control).Text = "300"
-                                   CType(Member(f, "cmdOk"), Button).PerformClick()
+                                   CType(Fld(v, "txtImageSizeX"), Control).Text = "300"
+                                   CType(Fld(f, "cmdOk"), Button).PerformClick()
                                  End Sub)
     Click(g, "menuViewResize")
     Assert.Equal(300, g.Fractal.Pixels.X)
@@ -297,28 +263,28 @@ Public Class ViewTests
     Dim g As FractalGenerator = Generator()
     g.Reset(New Fractal, "")
     Click(g, "menuToolsGo")
-    Dim pic As Control = CType(Member(g, "picFractal"), Control)
-    Dim info As FractalInformation = CType(Member(g, "m_FractalInformation"), FractalInformation)
+    Dim pic As Control = CType(Fld(g, "picFractal"), Control)
+    Dim info As FractalInformation = CType(Fld(g, "m_FractalInformation"), FractalInformation)
     Dim text As Control = info.Controls.OfType(Of Control)().First(Function(c) TypeOf c Is TextBoxBase)
     Dim mouse As New MouseEventArgs(MouseButtons.Left, 1, 100, 120, 0)
-    Invoke(pic, "OnMouseDown", mouse)
+    [Call](pic, "OnMouseDown", mouse)
     Assert.Contains("Location in image = (100, 120)", text.Text)
     Click(g, "tbPreviewJulia")
-    Invoke(pic, "OnMouseDown", mouse)
+    [Call](pic, "OnMouseDown", mouse)
     Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Single()
-    Dim julia As Fractal = CType(Member(preview, "m_Preview"), Fractal)
+    Dim julia As Fractal = CType(Fld(preview, "m_Preview"), Fractal)
     Assert.True(julia.FractalEquation.IsJulia)
     ' The orbit of the point is drawn over the image.
     Click(g, "menuToolsShowOrbit")
     Dim inside As PointR = g.Fractal.FractalPointToImagePoint(0.3, 0.6)
-    Invoke(pic, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, CInt(inside.X), CInt(inside.Y), 0))
-    Assert.True(CInt(Member(g, "m_OrbitCount")) > 0)
+    [Call](pic, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, CInt(inside.X), CInt(inside.Y), 0))
+    Assert.True(CInt(Fld(g, "m_OrbitCount")) > 0)
     Dim shown As New Bitmap(pic.Width, pic.Height)
     pic.DrawToBitmap(shown, New Rectangle(0, 0, pic.Width, pic.Height))
     Dim image As Bitmap = CType(g.Fractal.FractalImage, Bitmap)
     Assert.Contains(Enumerable.Range(0, image.Width * image.Height), Function(i) shown.GetPixel(i Mod image.Width, i \ image.Width) <> image.GetPixel(i Mod image.Width, i \ image.Width))
     Click(g, "tbGetPoint")
-    Invoke(pic, "OnMouseDown", mouse)
+    [Call](pic, "OnMouseDown", mouse)
     Dim p As PointR = g.Fractal.ImagePointToFractalPoint(100, 120)
     Assert.Equal(String.Format("{0}{1}{2}i", p.X, If(p.Y < 0, "-", "+"), Math.Abs(p.Y)), Clipboard.GetText())
     Click(g, "tbGetPoint")
@@ -346,8 +312,8 @@ Public Class ViewTests
     Environment.SetEnvironmentVariable("MIVENEX_STUB_LOG", Home)
     Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Path.Combine(GetType(ViewTests).Assembly.Location, "../../../../../../stubs")) & ":" & Environment.GetEnvironmentVariable("PATH"))
     Click(g, "menuViewPropertiesWindow")
-    Dim editor As FractalPropertiesEditor = CType(Member(g, "m_FractalPropertiesEditor"), FractalPropertiesEditor)
-    Dim tree As TreeView = CType(Member(editor, "tvw"), TreeView)
+    Dim editor As FractalPropertiesEditor = CType(Fld(g, "m_FractalPropertiesEditor"), FractalPropertiesEditor)
+    Dim tree As TreeView = CType(Fld(editor, "tvw"), TreeView)
     Dim visit As Action(Of TreeNode) = Sub(n)
                                          tree.SelectedNode = n
                                          Application.DoEvents()
@@ -357,7 +323,7 @@ Public Class ViewTests
                                            Dim asked As Boolean = False
                                            Dim t As Timer = WhenShown("SaveDialog", Sub(d, title)
                                                                                       asked = True
-                                                                                      CType(Member(d, "cmdSaveAs"), Button).PerformClick()
+                                                                                      CType(Fld(d, "cmdSaveAs"), Button).PerformClick()
                                                                                     End Sub)
                                            Click(editor, "tbSave")
                                            t.Stop()
@@ -387,8 +353,8 @@ Public Class ViewTests
     Assert.True(tree.GetNodeCount(True) > 1)
     Click(editor, "tbPreviewFractal")
     Dim preview As FractalPreview = Application.OpenForms.OfType(Of FractalPreview)().Single()
-    Pump(Function() CType(Member(preview, "m_Preview"), Fractal).IsValid)
-    Assert.Equal(type, CType(Member(preview, "m_Preview"), Fractal).Type)
+    Pump(Function() CType(Fld(preview, "m_Preview"), Fractal).IsValid)
+    Assert.Equal(type, CType(Fld(preview, "m_Preview"), Fractal).Type)
     Click(g, "menuToolsGo")
     Assert.True(g.Fractal.IsValid, DebugOutput.Text())
     Assert.True(g.Fractal.IsMarked)
@@ -399,13 +365,13 @@ Public Class ViewTests
   Public Sub PropertiesEditsAreResetOnRequest()
     Dim g As FractalGenerator = Generator()
     g.Reset(New Fractal, "")
-    Dim editor As FractalPropertiesEditor = CType(Member(g, "m_FractalPropertiesEditor"), FractalPropertiesEditor)
-    Dim working As Fractal = CType(Member(g, "m_Working"), Fractal)
+    Dim editor As FractalPropertiesEditor = CType(Fld(g, "m_FractalPropertiesEditor"), FractalPropertiesEditor)
+    Dim working As Fractal = CType(Fld(g, "m_Working"), Fractal)
     working.ViewAngle = 1
     Dim question As Func(Of String) = Said("MessageBoxForm", DialogResult.Yes)
     Click(editor, "tbResetProperties")
     Assert.StartsWith("This action will reset the fractal properties", question())
-    Assert.Equal(0, CType(Member(g, "m_Working"), Fractal).ViewAngle)
+    Assert.Equal(0, CType(Fld(g, "m_Working"), Fractal).ViewAngle)
   End Sub
 
   <Fact>
@@ -416,23 +382,23 @@ Public Class ViewTests
     Click(g, "menuViewDataWindow")
     Click(g, "menuViewInformationWinodw")
     Click(g, "menuViewDebugWindow")
-    Dim data As FractalDataInformation = CType(Member(g, "m_FractalDataInformation"), FractalDataInformation)
+    Dim data As FractalDataInformation = CType(Fld(g, "m_FractalDataInformation"), FractalDataInformation)
     Assert.True(data.Visible)
     ' Each data type and scale redraws the histogram; a cutoff at the median narrows its range.
-    Dim range As Label = CType(Member(data, "lblRange"), Label)
+    Dim range As Label = CType(Fld(data, "lblRange"), Label)
     For Each name As String In {"cboType", "cboScale", "cboRegion"}
-      Dim box As ComboBox = CType(Member(data, name), ComboBox)
+      Dim box As ComboBox = CType(Fld(data, name), ComboBox)
       For i As Integer = box.Items.Count - 1 To 0 Step -1
         box.SelectedIndex = i
       Next
     Next
     Dim full As String = range.Text
-    CType(Member(data, "chkMaxCutoffIsPercentile"), CheckBox).Checked = True
-    CType(Member(data, "txtMaxCutoffValue"), NumericTextBox).Value = 50
-    CType(Member(data, "chkMaxCutoffValue"), CheckBox).Checked = True
+    CType(Fld(data, "chkMaxCutoffIsPercentile"), CheckBox).Checked = True
+    CType(Fld(data, "txtMaxCutoffValue"), NumericTextBox).Value = 50
+    CType(Fld(data, "chkMaxCutoffValue"), CheckBox).Checked = True
     Assert.NotEqual(full, range.Text)
     Assert.StartsWith(full.Split(" "c)(0) & " to ", range.Text)
-    Dim info As FractalInformation = CType(Member(g, "m_FractalInformation"), FractalInformation)
+    Dim info As FractalInformation = CType(Fld(g, "m_FractalInformation"), FractalInformation)
     Assert.Contains("Total time to process", info.Controls.OfType(Of Control)().First(Function(c) TypeOf c Is TextBoxBase).Text)
     Assert.True(Application.OpenForms.OfType(Of FractalDebug)().Single().Visible)
   End Sub

@@ -12,18 +12,6 @@ Imports Xunit
 <Collection("FractalTools")>
 Public Class ModelTests
 
-  Private Class Task
-    Implements ITaskController
-    Public Sub Start(ByVal task As String) Implements ITaskController.Start
-    End Sub
-    Public Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
-    End Sub
-    Public Sub Yield() Implements ITaskController.Yield
-    End Sub
-    Public Sub Finish() Implements ITaskController.Finish
-    End Sub
-  End Class
-
   Private Shared Sub Prepare()
     ComplexExpr.Key()
     ProductInfo.ResetProductHome(TestHome.Folder)

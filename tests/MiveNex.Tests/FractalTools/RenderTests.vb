@@ -12,18 +12,6 @@ Imports Xunit
 <Collection("FractalTools")>
 Public Class RenderTests
 
-  Private Class Task
-    Implements ITaskController
-    Public Sub Start(ByVal task As String) Implements ITaskController.Start
-    End Sub
-    Public Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
-    End Sub
-    Public Sub Yield() Implements ITaskController.Yield
-    End Sub
-    Public Sub Finish() Implements ITaskController.Finish
-    End Sub
-  End Class
-
   ''' <summary>Cancel Display: the task stops at its first progress report.</summary>
   Private Class CancelledTask
     Inherits Task

@@ -7,18 +7,6 @@ Imports MiveNex.Utilities
 Imports Xunit
 
 Friend Module ImageToolsHelpers
-  Friend Class Task
-    Implements ITaskController
-    Public Sub Start(ByVal task As String) Implements ITaskController.Start
-    End Sub
-    Public Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
-    End Sub
-    Public Sub Yield() Implements ITaskController.Yield
-    End Sub
-    Public Sub Finish() Implements ITaskController.Finish
-    End Sub
-  End Class
-
   ''' <summary>A rows x cols gray image whose value at (r, c) is f(r, c).</summary>
   Friend Function Gray(rows As Integer, cols As Integer, f As Func(Of Integer, Integer, Integer)) As ImageRGB(,)
     Dim im(rows - 1, cols - 1) As ImageRGB

@@ -9,18 +9,6 @@ Imports Xunit
 <Collection("FractalTools")>
 Public Class LibraryJobTests
 
-  Private Class Task
-    Implements ITaskController
-    Public Sub Start(ByVal task As String) Implements ITaskController.Start
-    End Sub
-    Public Sub Update(ByVal percentDone As Double) Implements ITaskController.Update
-    End Sub
-    Public Sub Yield() Implements ITaskController.Yield
-    End Sub
-    Public Sub Finish() Implements ITaskController.Finish
-    End Sub
-  End Class
-
   ''' <summary>A size x size image of one grey level, with an optional bright centre pixel.</summary>
   Private Shared Function Image(ByVal size As Integer, ByVal level As Byte, Optional ByVal centre As Byte = 0) As ImageRGB(,)
     Dim im(size - 1, size - 1) As ImageRGB
