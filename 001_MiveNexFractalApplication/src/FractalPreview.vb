@@ -197,9 +197,10 @@ Partial Public Class FractalPreview : Implements ITaskController
     Dim deltaY As Integer = Height - ClientSize.Height
     Dim sz As Size = New Size(m_Pixels.X + deltaX, m_Pixels.Y + deltaY + statusBar.Height + tbToolbar.Height)
     ' Setting MaximumSize and MinimumSize to the same size locks the window, so the user cannot
-    ' resize it.
+    ' resize it. Size is set as well: under Mono the limits alone do not shrink the window.
     MaximumSize = sz
     MinimumSize = sz
+    Size = sz
     m_ResizeRequired = False
   End Sub
 

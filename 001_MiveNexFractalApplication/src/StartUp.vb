@@ -128,6 +128,7 @@ Friend Module StartUp
     ''' released, a second copy could start on the same Home folder.
     ''' </summary>
     Private mutexLock As Mutex
+    Private lockFile As FileStream
 
     Private Function IsRunning() As Boolean
         Try
@@ -136,7 +137,16 @@ Friend Module StartUp
             ' isCreated is False when another process already created the same name. If the
             ' check itself throws, startup carries on as if no copy were running.
             mutexLock = New Mutex(False, MutexName(), isCreated)
-            Return Not isCreated
+            If Not isCreated Then Return True
+            ' Under Mono a named mutex is seen only inside its own process, so a file named after
+            ' it (escaped), in the temp folder, is locked too; another process cannot lock it again.
+            lockFile = New FileStream(Path.Combine(Path.GetTempPath(), Uri.EscapeDataString(MutexName())), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
+            Try
+                lockFile.Lock(0, 1)
+            Catch ex As IOException
+                Return True
+            End Try
+            Return False
         Catch ex As Exception
             Return False
         End Try

@@ -48,6 +48,23 @@ Public Class ProgramTests
   End Sub
 
   <Fact>
+  Public Sub ASecondProcessOnTheSameHomeIsRefused()
+    If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
+      [Call](Nothing, "CloseAllGenerators")
+      EndProgram()
+    End If
+    Dim other As String = Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))
+    Dim first As Process = Process.Start("mono", String.Format("""{0}"" ""/home:{1}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiveNex.exe"), other))
+    Try
+      Pump(Function() Directory.Exists(other))   ' the first copy makes its Home once it holds the lock
+      Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() [Call](Nothing, "InitializeApplication", New Object() {New String() {"/home:" & other}}))
+      Assert.Equal("Only 1 instance of this application can be hooked to a given Home folder.", ex.Message)
+    Finally
+      first.Kill()
+    End Try
+  End Sub
+
+  <Fact>
   Public Sub DoubleClickZoomsIn2xAboutThePoint()
     Dim g As FractalGenerator = Generator()
     Dim size As Double = g.Fractal.PixelSize

@@ -113,6 +113,7 @@ Public Class ToolsTests
     press("tbShrink")
     Assert.Equal(width, CType(Fld(preview, "m_Preview"), Fractal).Pixels.X)
     Assert.Equal(width, preview.Controls.Find("picFractal", True).Single().Width)
+    Assert.Equal(width, preview.ClientSize.Width)   ' the window shrinks with the image
     press("tbSave")
     Assert.NotEmpty(Directory.GetFiles(ProductInfo.MyFiles, "New Fractal *.xml"))
     Dim generators As Integer = Application.OpenForms.OfType(Of FractalGenerator)().Count()
