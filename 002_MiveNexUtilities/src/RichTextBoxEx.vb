@@ -133,14 +133,15 @@ Partial Public Class RichTextBoxEx
     Public Sub HandleUndo()
         ' The Handle* methods do no ReadOnly or selection checks of their own. The matching Can*
         ' methods report whether each action applies.
-        Undo()
+        Restore(m_Undo, m_Redo)
     End Sub
 
     Public Sub HandleRedo()
-        Redo()
+        Restore(m_Redo, m_Undo)
     End Sub
 
     Public Sub HandleCut()
+        TakeState()
         Cut()
     End Sub
 
@@ -191,13 +192,13 @@ Partial Public Class RichTextBoxEx
     '***************************************************************************************
     '
     Public Function [CanUndo]() As Boolean
-        ' Undo and redo are reported unavailable in read-only mode even when the base control has
+        ' Undo and redo are reported unavailable in read-only mode even when the control has
         ' history.
         If Me.ReadOnly Then
             Return False
         End If
 
-        Return MyBase.CanUndo
+        Return m_Undo.Count <> 0
     End Function
 
     Public Function [CanRedo]() As Boolean
@@ -205,7 +206,7 @@ Partial Public Class RichTextBoxEx
             Return False
         End If
 
-        Return MyBase.CanRedo
+        Return m_Redo.Count <> 0
     End Function
 
 
@@ -642,6 +643,9 @@ Partial Public Class RichTextBoxEx
             Dim i As Integer
             Dim last As Integer
 
+            ' The block is one undo step, back to the selection the user made.
+            TakeState()
+
             '
             '  Select the entire first line and all of the remaining text to
             ' be examined.
@@ -847,6 +851,13 @@ Partial Public Class RichTextBoxEx
                 ProcessBackspace()
                 e.Handled = True
                 Exit Sub
+            ElseIf e.KeyCode = Keys.Z AndAlso e.Modifiers = Keys.Control Then
+                ' Ctrl+Z uses this control's history, as Edit > Undo does, not Mono's.
+                If CanUndo() Then
+                    HandleUndo()
+                End If
+                e.Handled = True
+                Exit Sub
             ElseIf (e.KeyCode = Keys.E AndAlso e.Modifiers = Keys.Control) OrElse _
                  (e.KeyCode = Keys.J AndAlso e.Modifiers = Keys.Control) OrElse _
                  (e.KeyCode = Keys.L AndAlso e.Modifiers = Keys.Control) OrElse _
@@ -881,6 +892,68 @@ Partial Public Class RichTextBoxEx
 
     '
     '***************************************************************************************
+    '  Undo history - Mono's own undo does not give the text back, so each step keeps the
+    ' text, selection start and selection length to go back (or forward) to.
+    '***************************************************************************************
+    '
+    Private m_Undo As New Stack(Of Object())
+    Private m_Redo As New Stack(Of Object())
+    Private m_State As Object() = {"", 0, 0}    ' the text now and the selection before the next change
+    Private m_Taken As Boolean                  ' the selection of the action under way is taken
+    Private m_Typing As Boolean                 ' the last step is a typed run the next character joins
+
+    Private Sub TakeState()
+        ' The first call of an action keeps the user's selection, not the one the action selects.
+        If Not m_Taken Then
+            ' A caret moved since the last typed character starts a new step.
+            m_Typing = m_Typing AndAlso SelectionStart = CInt(m_State(1)) AndAlso SelectedText.Length = 0
+            m_State = {m_State(0), SelectionStart, SelectedText.Length}
+            m_Taken = True
+        End If
+    End Sub
+
+    Private Sub Restore(ByVal from As Stack(Of Object()), ByVal [to] As Stack(Of Object()))
+        Dim state As Object() = from.Pop()
+
+        [to].Push({Text, SelectionStart, SelectedText.Length})
+        m_State = state ' so OnTextChanged finds no change to keep
+        m_Typing = False
+        MyBase.Text = CStr(state(0))
+        [Select](CInt(state(1)), CInt(state(2)))
+    End Sub
+
+    Public Overrides Property Text() As String
+        Get
+            Return MyBase.Text
+        End Get
+        Set(ByVal value As String)
+            ' Text set by the host (a macro or an object loaded) is no step to undo, as on Windows.
+            MyBase.Text = value
+            m_Undo.Clear()
+            m_Redo.Clear()
+        End Set
+    End Property
+
+    Public Overrides Property SelectedText() As String
+        Get
+            Return MyBase.SelectedText
+        End Get
+        Set(ByVal value As String)
+            TakeState()
+            MyBase.SelectedText = value
+        End Set
+    End Property
+
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        ' A key (WM_KEYDOWN, WM_CHAR) takes the selection before Mono changes the text: Mono raises
+        ' SelectionChanged only after the change.
+        If m.Msg = &H100 OrElse m.Msg = &H102 Then TakeState()
+        MyBase.WndProc(m)
+        m_Taken = False
+    End Sub
+
+    '
+    '***************************************************************************************
     '  Pass change related events thru to our parent
     '***************************************************************************************
     '
@@ -890,6 +963,21 @@ Partial Public Class RichTextBoxEx
     End Sub
 
     Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        ' Mono raises TextChanged also where nothing changed, so the text is compared.
+        Dim newText As String = Text
+        If newText <> CStr(m_State(0)) Then
+            ' One character typed at the caret (or over the selection) joins the typed run before it.
+            Dim typed As Boolean = SelectionStart = CInt(m_State(1)) + 1 AndAlso _
+                newText.Length = CStr(m_State(0)).Length - CInt(m_State(2)) + 1
+            If Not (typed AndAlso m_Typing) Then
+                m_Undo.Push(m_State)
+            End If
+            m_Typing = typed
+            m_Redo.Clear()
+        End If
+        m_State = {newText, SelectionStart, SelectedText.Length}
+        m_Taken = False
+
         MyBase.OnTextChanged(e)
         RaiseEvent UpdateEnabled(Me, New System.EventArgs)
 

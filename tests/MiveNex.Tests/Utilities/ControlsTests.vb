@@ -134,6 +134,31 @@ Public Class RichTextBoxExTests
     rtb.HandleUnindent()
     Assert.Equal("a" & vbLf & "  b" & vbLf & "c", rtb.Text)
   End Sub
+
+  <Fact>
+  Public Sub UndoGivesBackTheTextBeforeABlockCommentAndBeforeTyping()
+    Dim rtb As New RichTextBoxEx With {.Text = "a" & vbLf & "b"}
+    Dim wndProc As Reflection.MethodInfo = GetType(RichTextBoxEx).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    Assert.False(rtb.CanUndo())             ' text set by the host is no step
+    rtb.Select(1, 0)
+    For Each c As Char In "xy"
+      wndProc.Invoke(rtb, {Message.Create(rtb.Handle, &H100, New IntPtr(AscW(Char.ToUpper(c))), IntPtr.Zero)})
+      wndProc.Invoke(rtb, {Message.Create(rtb.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
+    Next
+    rtb.Select(2, 3)
+    rtb.HandleComment()
+    Assert.Equal("'axy" & vbLf & "'b", rtb.Text)
+    rtb.HandleUndo()                        ' the block is one step, its selection comes back
+    Assert.Equal("axy" & vbLf & "b", rtb.Text)
+    Assert.Equal("y" & vbLf & "b", rtb.SelectedText)
+    rtb.HandleUndo()                        ' so is the typed run
+    Assert.Equal("a" & vbLf & "b", rtb.Text)
+    Assert.Equal(1, rtb.SelectionStart)
+    Assert.False(rtb.CanUndo())
+    rtb.HandleRedo()
+    rtb.HandleRedo()
+    Assert.Equal("'axy" & vbLf & "'b", rtb.Text)
+  End Sub
 End Class
 
 <Collection("WinForms")>
