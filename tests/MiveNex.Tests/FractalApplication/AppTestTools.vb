@@ -45,6 +45,14 @@ Friend Module AppTestTools
     Assert.True(done(), DebugOutput.Text())
   End Sub
 
+  ''' <summary>Closes the running program's windows, as a user closing the last one, and ends it.</summary>
+  Friend Sub CloseProgram()
+    If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
+      [Call](Nothing, "CloseAllGenerators")
+      EndProgram()
+    End If
+  End Sub
+
   ''' <summary>
   ''' After the last window closed the program ends its message loop when idle: that runs now, which
   ''' also disposes the hidden preview and debug windows, and the test host's loop goes on. The ended

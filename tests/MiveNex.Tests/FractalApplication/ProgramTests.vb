@@ -49,10 +49,7 @@ Public Class ProgramTests
 
   <Fact>
   Public Sub ASecondProcessOnTheSameHomeIsRefused()
-    If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
-      [Call](Nothing, "CloseAllGenerators")
-      EndProgram()
-    End If
+    CloseProgram()
     Dim other As String = Path.Combine(Path.GetTempPath(), "MiveNexApp" & Guid.NewGuid().ToString("N"))
     Dim first As Process = Process.Start("mono", String.Format("""{0}"" ""/home:{1}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiveNex.exe"), other))
     Try
@@ -96,8 +93,7 @@ Public Class ProgramTests
   Public Sub ClosingTheLastWindowSavesStateAndBacksUpMyPrograms()
     Dim g As FractalGenerator = Generator()
     File.WriteAllText(Path.Combine(ProductInfo.MyPrograms, "p.xml"), "<Fractal/>")
-    [Call](Nothing, "CloseAllGenerators")
-    EndProgram()
+    CloseProgram()
     Assert.True(g.IsDisposed)
     Assert.True(File.Exists(Path.Combine(Home, "My Global State.xml")))
     Assert.Single(Directory.GetFiles(ProductInfo.MyBackups, "p.xml", SearchOption.AllDirectories))
@@ -105,10 +101,7 @@ Public Class ProgramTests
 
   <Fact>
   Public Sub StartWithMyMacrosNotCompilingShowsTheMessageAndStaysOpen()
-    If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then
-      [Call](Nothing, "CloseAllGenerators")
-      EndProgram()
-    End If
+    CloseProgram()
     Dim my As ComplexExpr.ComplexExprMacros = ComplexExpr.ComplexExprMacros.MyMacros()
     Dim source As String = my.Source
     my.Reset("half(x) = (x/2")
@@ -124,8 +117,7 @@ Public Class ProgramTests
     Finally
       my.Reset(source)
       ComplexExpr.CompileMacros(my)
-      [Call](Nothing, "CloseAllGenerators")
-      EndProgram()
+      CloseProgram()
     End Try
   End Sub
 

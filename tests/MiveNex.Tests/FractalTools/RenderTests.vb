@@ -98,26 +98,14 @@ Public Class RenderTests
   End Function
 
   <Theory>
-  <InlineData(False)>
-  <InlineData(True)>
-  Public Sub ClassicColoursTheSetApartFromTheEscapingPoints(ByVal julia As Boolean)
+  <InlineData("None")> <InlineData("Julia")> <InlineData("SolidGuessingOff")> <InlineData("SolidGuessing8x8")>
+  <InlineData("RootDetection")> <InlineData("NoCycleDetection")> <InlineData("MagnitudeExpression")> <InlineData("PreviousPointReference")>
+  Public Sub ClassicColoursTheSetApartFromTheEscapingPoints(ByVal fractalOption As String)
     ' Mandelbrot: the main cardioid holds 0, -0.25 and -0.1+0.2i; the Julia set of c = 0 is the
     ' unit disc. -0.9-0.9i escapes from both.
     Dim f As Fractal = OffCentre(Fractal.FractalType.Classic)
-    f.FractalEquation.IsJulia = julia
-    Dim b As Bitmap = Render(f)
-    Dim inside As Color = b.GetPixel(26, 26)
-    Assert.Equal(inside, b.GetPixel(21, 26))
-    Assert.Equal(inside, b.GetPixel(24, 22))
-    Assert.NotEqual(inside, b.GetPixel(8, 44))
-  End Sub
-
-  <Theory>
-  <InlineData("SolidGuessingOff")> <InlineData("SolidGuessing8x8")> <InlineData("RootDetection")>
-  <InlineData("NoCycleDetection")> <InlineData("MagnitudeExpression")> <InlineData("PreviousPointReference")>
-  Public Sub ClassicOptionsKeepTheSetApart(ByVal fractalOption As String)
-    Dim f As Fractal = OffCentre(Fractal.FractalType.Classic)
     Select Case fractalOption
+      Case "Julia" : f.FractalEquation.IsJulia = True
       Case "SolidGuessingOff" : f.SolidGuessing = Fractal.SolidGuessingMode.None
       Case "SolidGuessing8x8" : f.SolidGuessing = Fractal.SolidGuessingMode.Box8x8
       Case "RootDetection" : f.RootDetectionActive = True
