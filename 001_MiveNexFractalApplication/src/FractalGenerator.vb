@@ -525,7 +525,7 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
             If (borderWidth <> 0) AndAlso m_Current.StripBorder Then
                 Dim subimageSize As PointI
                 Dim subimage As Image
-                Dim gr As Graphics
+                Dim gr As Graphics = Nothing
                 Dim sourceRectangle As Rectangle
                 Dim destinationRectangle As Rectangle
                 ' Strips borderWidth pixels from each side. Example: 820 x 620 with a 10 pixel
@@ -533,13 +533,16 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                 ' of each dimension, or the Bitmap constructor throws.
                 subimageSize = New PointI(m_Current.Pixels.X - 2 * borderWidth, m_Current.Pixels.Y - 2 * borderWidth)
                 subimage = New Bitmap(subimageSize.X, subimageSize.Y, m_Current.FractalImage.PixelFormat)
-                gr = Graphics.FromImage(subimage)
-                sourceRectangle = New Rectangle(borderWidth, borderWidth, subimageSize.X, subimageSize.Y)
-                destinationRectangle = New Rectangle(0, 0, subimageSize.X, subimageSize.Y)
-                gr.DrawImage(image, destinationRectangle, sourceRectangle, GraphicsUnit.Pixel)
-                SaveImage(subimage, processAlpha)
-                gr.Dispose()
-                subimage.Dispose()
+                Try
+                    gr = Graphics.FromImage(subimage)
+                    sourceRectangle = New Rectangle(borderWidth, borderWidth, subimageSize.X, subimageSize.Y)
+                    destinationRectangle = New Rectangle(0, 0, subimageSize.X, subimageSize.Y)
+                    gr.DrawImage(image, destinationRectangle, sourceRectangle, GraphicsUnit.Pixel)
+                    SaveImage(subimage, processAlpha)
+                Finally
+                    If gr IsNot Nothing Then gr.Dispose()
+                    subimage.Dispose()
+                End Try
             Else
                 SaveImage(image, processAlpha)
             End If
@@ -577,8 +580,11 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
 
     Private Sub SaveImage(ByVal path As String, ByVal encoder As ImageCodecInfo, ByVal image As Image, Optional ByVal processAlpha As Boolean = False)
         Me.Cursor = Windows.Forms.Cursors.WaitCursor
-        image.Save(path, encoder, CommonTools.MyEncoderParameters(processAlpha))
-        Me.Cursor = Cursors.Default
+        Try
+            image.Save(path, encoder, CommonTools.MyEncoderParameters(processAlpha))
+        Finally
+            Me.Cursor = Cursors.Default
+        End Try
     End Sub
 
     Public Sub AutoSave(ByVal imagePath As String)
@@ -1532,8 +1538,11 @@ PublicKey:="002400000480000094000000060200000024000052534131000400000100010055CA
                             xtr = XMLTools.LoadToContent(saveFile)
                             If xtr IsNot Nothing Then
                                 setFractal = New Fractal
-                                setFractal.Load(xtr)
-                                xtr.Close()
+                                Try
+                                    setFractal.Load(xtr)
+                                Finally
+                                    xtr.Close()
+                                End Try
                                 If sizeConstraint <> ImageSizeConstraint.None Then
                                     imagePoint = New PointI(imageSize, imageSize)
                                     maxOK = True
