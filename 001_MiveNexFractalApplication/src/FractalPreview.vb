@@ -233,7 +233,11 @@ Partial Public Class FractalPreview : Implements ITaskController
       Cursor = Cursors.WaitCursor
       ResetStatusBar("Saving properties...")
       Dim encoders() As ImageCodecInfo = CommonTools.MyEncoders
-      If encoders Is Nothing Then Exit Sub
+      If encoders Is Nothing Then
+        ResetStatusBar()
+        Cursor = Cursors.Default
+        Exit Sub
+      End If
       ' PreviewImageFilterIndex is 1-based. Zero, negative or too-large values fall back to the
       ' first encoder.
       If GlobalState.PreviewImageFilterIndex <= 0 OrElse GlobalState.PreviewImageFilterIndex > encoders.Length Then
