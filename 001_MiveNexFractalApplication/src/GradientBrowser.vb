@@ -338,10 +338,13 @@ Public Class GradientBrowser
         ' written.
         fn = GlobalState.FullPathToMyFile(fn)
         m_Frozen = True
-        Dim ga As New GradientArray(fn)
-        ga.AddRange(objs)
-        ga.Save()
-        m_Frozen = False
+        Try
+          Dim ga As New GradientArray(fn)
+          ga.AddRange(objs)
+          ga.Save()
+        Finally
+          m_Frozen = False
+        End Try
       End If
     Catch ex As Exception
       ' Any failure while saving is reported to the user instead of propagating.
