@@ -135,13 +135,15 @@ Public Class MacroEditor
 
     ''' <summary>
     ''' Each editing command runs with m_Frozen set. TextChanged raised inside the call is ignored
-    ''' by RegisterChange and UpdateData, and the menus are refreshed afterwards.
+    ''' by RegisterChange and UpdateData; a command that changes the text registers the change once
+    ''' afterwards, and the menus are refreshed.
     ''' </summary>
     Private Sub HandleCommand_Cut()
         If Not m_ReadOnly Then
             m_Frozen = True
             txtInstructions.HandleCut()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -158,6 +160,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandlePaste()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -167,17 +170,16 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleDelete()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
 
     Private Sub HandleCommand_SelectAll()
-        If Not m_ReadOnly Then
-            m_Frozen = True
-            txtInstructions.SelectAll()
-            m_Frozen = False
-            UpdateEnabled()
-        End If
+        m_Frozen = True
+        txtInstructions.SelectAll()
+        m_Frozen = False
+        UpdateEnabled()
     End Sub
 
     Private Sub HandleCommand_Undo()
@@ -185,6 +187,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleUndo()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -194,6 +197,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleRedo()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -210,6 +214,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleIndent()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -219,6 +224,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleUnindent()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -228,6 +234,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleComment()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -237,6 +244,7 @@ Public Class MacroEditor
             m_Frozen = True
             txtInstructions.HandleUncomment()
             m_Frozen = False
+            RegisterChange()
             UpdateEnabled()
         End If
     End Sub
@@ -280,6 +288,7 @@ Public Class MacroEditor
         Catch e As Exception
             ' Any failure, including from the save dialog or the write, is shown as a message
             ' instead of propagating.
+            m_Frozen = False
             CommonTools.ShowError(e.Message)
         End Try
     End Sub
@@ -341,8 +350,11 @@ Public Class MacroEditor
                     ' Printing happens only when the user confirms with OK. Cancel does nothing.
                     If (.ShowDialog(Me) = DialogResult.OK) Then
                         Me.Cursor = Cursors.WaitCursor
-                        StartUp.MyPrintDocument.Print()
-                        Me.Cursor = Cursors.Default
+                        Try
+                            StartUp.MyPrintDocument.Print()
+                        Finally
+                            Me.Cursor = Cursors.Default
+                        End Try
                     End If
                 End With
             Catch e As Exception
