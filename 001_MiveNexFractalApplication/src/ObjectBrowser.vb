@@ -635,8 +635,11 @@ Public Class ObjectBrowser
                 ' save current Objects file and update enabled
                 m_Frozen = True
                 ' Frozen so the ObjectsSaved raised by this save does not refresh the list.
-                m_Accessor.SaveToFile(filename, e)
-                m_Frozen = False
+                Try
+                    m_Accessor.SaveToFile(filename, e)
+                Finally
+                    m_Frozen = False
+                End Try
 
             End If
 
@@ -708,8 +711,11 @@ Public Class ObjectBrowser
                 .Document = MyPrintDocument
                 If .ShowDialog(Me) = DialogResult.OK Then
                     Me.Cursor = Cursors.WaitCursor
-                    MyPrintDocument.Print()
-                    Me.Cursor = Cursors.Default
+                    Try
+                        MyPrintDocument.Print()
+                    Finally
+                        Me.Cursor = Cursors.Default
+                    End Try
                 End If
             End With
 
@@ -973,7 +979,7 @@ Public Class ObjectBrowser
 #Region " m_Accessor "
     ''' <summary>
     ''' Raised when the accessor saves, including saves made outside this window. If the accessor
-    ''' now has more objects, exactly one is taken to be appended at the end; otherwise the whole
+    ''' now has more objects, the extra ones are taken to be appended at the end; otherwise the whole
     ''' list is refreshed.
     ''' </summary>
     Private Sub m_Accessor_ObjectsSaved() Handles m_Accessor.ObjectsSaved
@@ -981,11 +987,13 @@ Public Class ObjectBrowser
 
         With m_Accessor
             If .Objects.Count > lstObjs.Items.Count Then
-                ' if a single Object was added, just add it 
+                ' if Objects were appended, just add them
                 m_Frozen = True
-                ' Only the last object is added, so an outside save that appended several objects
-                ' at once leaves the others unlisted.
-                lstObjs.Items.Add(.Objects.Item(.Objects.Count - 1))
+                ' Every object past the listed count is added, so an outside save that appended
+                ' several objects at once lists them all.
+                For i As Integer = lstObjs.Items.Count To .Objects.Count - 1
+                    lstObjs.Items.Add(.Objects.Item(i))
+                Next i
                 m_Frozen = False
             Else
                 ' in other cases of saving data, refresh everything (I'm lazy)
