@@ -44,7 +44,7 @@ Public Class PrintDoc
 
         ' This is the number of lines that fit inside the margins. For example, a margin height of
         ' 1000 with a line height of 12.5 gives 80 lines per page.
-        LineCount = CSng(e.MarginBounds.Height / lineHeight)
+        LineCount = CSng(Math.Floor(e.MarginBounds.Height / lineHeight))
         LineNumber = 0
         l = Nothing
         Do While LineNumber < LineCount
@@ -58,9 +58,9 @@ Public Class PrintDoc
             LineNumber += 1
         Loop
 
-        ' Another page is requested only when this page filled before the reader ran out. The next
+        ' Another page is requested only when the reader still has text left. The next
         ' call carries on from where the reader stopped.
-        e.HasMorePages = (l IsNot Nothing)
+        e.HasMorePages = (m_Reader.Peek() <> -1)
 
     End Sub
 
