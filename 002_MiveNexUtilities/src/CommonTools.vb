@@ -389,10 +389,14 @@ Public Class CommonTools
     Dim browserPath As String
     Dim browserName As String = DefaultBrowserName0()
     If String.IsNullOrEmpty(browserName) Then Return Nothing
-    Dim regPath As String = CommonTools.StartMenuInternet1 & "\" & _
+    Dim regPath As String = CommonTools.StartMenuInternet0 & "\" & _
       browserName & "\shell\open\command"
     Try
       browserPath = CStr(My.Computer.Registry.GetValue(regPath, "", ""))
+      If String.IsNullOrEmpty(browserPath) Then
+        browserPath = CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternet1 & _
+          "\" & browserName & "\shell\open\command", "", ""))
+      End If
     Catch ex As Exception
       browserPath = Nothing
     End Try
