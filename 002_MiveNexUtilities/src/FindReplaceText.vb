@@ -267,4 +267,8 @@ Public Class FindReplaceText
         rtb.Focus()
     End Sub
 
+    Private Sub FindReplaceText_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        Me.rtb = Nothing
+    End Sub
+
 End Class
