@@ -208,6 +208,8 @@ Public Class ListBoxEx
     Public Sub ReplaceItems(ByVal items() As Object, Optional ByVal addDeletedItemsToClipboard As Boolean = False)
         Dim be, bi As ListUpdate
         Dim si As Integer = SelectedIndex
+        ' With no selection nothing is deleted and the items are appended, as PasteItems does.
+        If si < 0 Then si = Count()
         Dim se() As Object = SelectedObjects()
         Dim si2() As Object = items
         be = New ListUpdate(ListUpdate.UpdateType.Delete, se, CreateDeleteIndex(se), True, False)
