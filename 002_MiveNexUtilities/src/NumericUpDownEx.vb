@@ -22,7 +22,7 @@ Public Class NumericUpDownEx
         If (e.KeyChar = ControlChars.Cr) Then
             e.Handled = True
         Else
-            MyBase.OnKeyPress(e)
+            MyBase.OnTextBoxKeyPress(source, e)
         End If
     End Sub
 
