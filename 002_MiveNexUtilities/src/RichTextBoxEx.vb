@@ -429,8 +429,9 @@ Partial Public Class RichTextBoxEx
     '
     Private Sub CloseFindDialog()
         If Not findDialog Is Nothing Then
-            findDialog.Close()
-            findDialog.Dispose()
+            Dim dialog As FindReplaceText = findDialog
+            dialog.Close()
+            dialog.Dispose()
             findDialog = Nothing
 
             ' Clearing owner also detaches its VisibleChanged handler, since owner is declared
