@@ -28,12 +28,14 @@ Public Class TrackBarEx
     End Get
     Set(ByVal Value As Integer)
       m_Height = Value
+      MyBase.Height = m_Height
     End Set
   End Property
 
   Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
     ' Every resize forces the base height back to m_Height.
     MyBase.Height = m_Height
+    MyBase.OnResize(e)
   End Sub
 
 End Class
