@@ -56,6 +56,9 @@ Public Class XMLTools
 
         Catch ex As Exception
             DebugOutput.Alert(String.Format("An error occurred while loading XML file '{0}' ({1}).", fileName, ex.Message))
+            If Not reader Is Nothing Then
+                reader.Close()
+            End If
         End Try
 
         Return Nothing
