@@ -267,7 +267,7 @@ Public Class LSystem
             Dim variableDef As LSystemCommands = m_Symbols.Commands(command.Symbol())
             ' A command is expanded only while it has a rule and levels remain; otherwise it runs
             ' against the state stack.
-            If variableDef Is Nothing OrElse iOrder = 0 Then
+            If variableDef Is Nothing OrElse iOrder <= 0 Then
                 command.Execute(stateStack)
             Else
                 ProcessCommands(controller, variableDef, stateStack, iOrder - 1)
@@ -426,7 +426,7 @@ Public Class LSystem
         End While
         Dim length As Int32 = pos - start
         If length = 0 Then RaiseSyntaxError("missing number found while processing '" & sym & "'")
-        Return Double.Parse(s.Substring(start, length))
+        Return Double.Parse(s.Substring(start, length), System.Globalization.CultureInfo.InvariantCulture)
 
     End Function
 
