@@ -63,7 +63,13 @@ Public Class AdjustAttractorOpacity
 
         SuspendLayout()
 
+        Dim old(gbox.Controls.Count - 1) As Control
+        gbox.Controls.CopyTo(old, 0)
         gbox.Controls.Clear()
+        For Each x In old
+            Me.ToolTip.SetToolTip(x, Nothing)
+            x.Dispose()
+        Next x
         ' With m_Count = 0 this makes an empty array and the loop below adds no rows.
         ReDim m_NumericTextBox(m_Count - 1)
 
