@@ -1166,7 +1166,7 @@ Public Class AlternateValueInfo
                     ' Range of the sampled values. It weights each sample so the minimum counts
                     ' fully and the maximum not at all.
                     pointValue = vMax - vMin
-                    iCos0 = 0 : iCos = 0 : iSin0 = 0 : iSin = 0 : iSum0 = 0 : iSum = 0
+                    iCos0 = 0 : iCos = 0 : iSin0 = 0 : iSin = 0 : iSum0 = 0 : iSum = 0 : activeCount = 0
 
                     For sI = minDwell To maxDwell
 
@@ -2154,6 +2154,7 @@ Public Class AlternateValueInfo
                         End If
                     Next
 
+                    If vMin > Single.MaxValue Then vMin = Single.MaxValue
                     resultValue = CType(vMin, Single)
 
                     ' If no entry passed ApplyAll, tMin and sMin stay zero, so the angle and index
@@ -2526,8 +2527,8 @@ Public Class AlternateValueInfo
 
                                 Case TrapValueStatisticType.ArithmeticMean
                                     If recomputeAngle Then
-                                        meanCosSum += Sin(angleR)
-                                        meanSinSum += Cos(angleR)
+                                        meanCosSum += Cos(angleR)
+                                        meanSinSum += Sin(angleR)
                                     Else
                                         t += t1
                                     End If
