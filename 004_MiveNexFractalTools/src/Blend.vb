@@ -249,7 +249,7 @@ Public Class Blend
                             NaN = True
                             GoTo done0
                         End If
-                        sum += val / numr + val / denr
+                        sum += val / numr - val / denr
                     Case BlendType.GeneralizedMean5
                         sum += Math.Sin(val * BlendArgR)
                     Case BlendType.GeneralizedMean6
