@@ -937,10 +937,13 @@ PixelIsTransparent:
 
 
             ' The ambient and specular terms are added equally to all channels, so they brighten
-            ' toward white. Only the upper bound is clamped before the byte conversion.
+            ' toward white. Each channel is clamped to 0..255 before the byte conversion.
             Dim dr As Double = sampleRGB.Red * b + s + AmbientLight
             Dim dg As Double = sampleRGB.Green * b + s + AmbientLight
             Dim db As Double = sampleRGB.Blue * b + s + AmbientLight
+            If dr < 0 Then dr = 0
+            If dg < 0 Then dg = 0
+            If db < 0 Then db = 0
             If dr > 255 Then dr = 255
             If dg > 255 Then dg = 255
             If db > 255 Then db = 255
