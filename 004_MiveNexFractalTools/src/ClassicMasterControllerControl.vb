@@ -205,10 +205,8 @@ Public Class ClassicMasterControllerControl : Inherits System.Windows.Forms.User
     Private Sub IObjectControl_Reset(ByVal obj As Object, ByVal isReadOnly As Boolean) Implements IObjectControl.Reset
 
         Reset(DirectCast(obj, ClassicMasterController))
-        If isReadOnly Then
-            gbMain.Enabled = False
-            txtInstructions.ReadOnly = True
-        End If
+        gbMain.Enabled = Not isReadOnly
+        txtInstructions.ReadOnly = isReadOnly
 
     End Sub
     Private Sub IObjectControl_UpdateData() Implements IObjectControl.UpdateData
