@@ -276,7 +276,7 @@ Namespace MiveNex.FractalTools
                             g = (b - (m_CutoffLo - 1)) / (m_CutoffHi - (m_CutoffLo - 1))
                         Else
                             b = p.Dwell
-                            g = (b - m_CutoffLo) / (m_CutoffHi - m_CutoffLo)
+                            If m_CutoffHi > m_CutoffLo Then g = (b - m_CutoffLo) / (m_CutoffHi - m_CutoffLo)
                         End If
                         v = g
                     End If
