@@ -2222,10 +2222,10 @@ Public Class CompilerTools
                 End If
             End If
         End If
-        ' Double.Parse uses the current culture, while the patterns accept only '.' as the decimal
+        ' Double.Parse uses the invariant culture, since the patterns accept only '.' as the decimal
         ' point. On .NET Framework an out-of-range value such as "1e400" throws OverflowException,
         ' which propagates out of ParseComplexNumber.
-        result = Double.Parse(s.Substring(pos, M.Length))
+        result = Double.Parse(s.Substring(pos, M.Length), System.Globalization.CultureInfo.InvariantCulture)
         pos += M.Length
         Return True
     End Function
@@ -2246,7 +2246,7 @@ Public Class CompilerTools
         End If
         ' Length-1 drops the trailing 'i', e.g. "-2.5i" parses "-2.5"; pos still moves past the
         ' 'i'.
-        result = Double.Parse(s.Substring(pos, M.Length-1))
+        result = Double.Parse(s.Substring(pos, M.Length-1), System.Globalization.CultureInfo.InvariantCulture)
         pos += M.Length
         Return True
     End Function
