@@ -65,7 +65,7 @@ Namespace MiveNex.FractalTools
                 If sym.IsArray <> arrayContext Then
                     ' array/variable usage mismatch
                     errorFound = True
-                    errorText = String.Format("Symbol '{0}' is used as both array and variable.", s)
+                    errorText = String.Format("Symbol '{0}' is used as both array and variable.", sym.Name)
                     Return Nothing
                 End If
 
@@ -75,13 +75,13 @@ Namespace MiveNex.FractalTools
                     Dim indexObjects As ArrayList = SplitArguments(arrayIndex, True)
                     If indexObjects.Count = 0 Then
                         errorFound = True
-                        errorText = String.Format("Missing array index for array '{0}'.", s)
+                        errorText = String.Format("Missing array index for array '{0}'.", sym.Name)
                         Return Nothing
                     End If
 
                     If sym.ArrayRank <> indexObjects.Count Then
                         errorFound = True
-                        errorText = String.Format("Array '{0}' rank does not match usage. Check that the number of indices is correct.", s)
+                        errorText = String.Format("Array '{0}' rank does not match usage. Check that the number of indices is correct.", sym.Name)
                         Return Nothing
                     End If
 
@@ -106,14 +106,14 @@ Namespace MiveNex.FractalTools
                         treenode.Child(indexIndex) = GenerateTree(indexObject)
                         If treenode.Child(indexIndex) Is Nothing Then
                             errorFound = True
-                            errorText = String.Format("Badly formed index '{0}' for array '{1}'.", indexObject, s)
+                            errorText = String.Format("Badly formed index '{0}' for array '{1}'.", indexObject, sym.Name)
                             Return Nothing
                         End If
                         ' Indices must evaluate to complex values. An expression whose result type
                         ' is an object index is rejected.
                         If treenode.Child(indexIndex).ResultType <> -1 Then
                             errorFound = True
-                            errorText = String.Format("Index '{0}' to array '{1}' is an object.", indexObject, s)
+                            errorText = String.Format("Index '{0}' to array '{1}' is an object.", indexObject, sym.Name)
                             Return Nothing
                         End If
                     Next
@@ -316,6 +316,7 @@ Namespace MiveNex.FractalTools
                     complexReferenceContext = ComplexExprNode.ComplexContext.Complex
                     arrayContext = False
                     pos += id.Length
+                    Return sym
                 End If
             End If
 
