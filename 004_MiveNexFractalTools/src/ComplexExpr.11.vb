@@ -30,7 +30,7 @@ Partial Public Class ComplexExpr
       Me.Type = type
     End Sub
     Public Shared Function CreateArray(ByVal count As Integer, Optional ByVal arrayCheck As ArrayCheckMap = ArrayCheckMap.Prevent, Optional ByVal typeCheck As TypeCheckMap = TypeCheckMap.Require, Optional ByVal type As Integer = -1) As ArgumentDescriptor()
-      Dim a As ArgumentDescriptor() = New ArgumentDescriptor(count) {}
+      Dim a As ArgumentDescriptor() = New ArgumentDescriptor(count - 1) {}
       Dim i As Integer
       For i = 0 To count - 1
         a(i) = New ArgumentDescriptor(arrayCheck, typeCheck, type)
