@@ -789,9 +789,11 @@ Namespace MiveNex.FractalTools
       alpha = 1 - r3
       t0 = alpha * 255
 
-      r0 = r0 / t0
-      r1 = r1 / t0
-      r2 = r2 / t0
+      If t0 > 0 Then
+        r0 = r0 / t0
+        r1 = r1 / t0
+        r2 = r2 / t0
+      End If
 
       If r0 < 0 Then r0 = 0
       If r0 > 1 Then r0 = 1
