@@ -460,7 +460,7 @@ REM   Generate code for the conditional expression
         If node.ResultType() <> -1 Then
             m_ErrorText = "Badly formed While statement conditional expression. The While statement conditional expression cannot return an object."
             m_ErrorIndex = indexWhile  REM Error on the while line
-            Return False
+            GoTo ErrorIn_ProcessWhileStatement
         End If
         REM   Optimize the expression
         node = Optimize(node)
@@ -561,7 +561,7 @@ REM   Generate code for the conditional expression
         If node.ResultType() <> -1 Then
             m_ErrorText = "Badly formed For statement conditional expression. The For statement conditional expression cannot return an object."
             m_ErrorIndex = indexFor  REM Error on the 'for' statement line
-            Return False
+            GoTo ErrorIn_ProcessForStatement
         End If
         REM   Optimize the expression
         node = Optimize(node)
