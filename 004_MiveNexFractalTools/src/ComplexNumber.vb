@@ -82,21 +82,21 @@ Namespace MiveNex.FractalTools
 		''' <returns>A string representation.</returns>
 		Public Overloads Function ToString(ByVal format As String, ByVal formatProvider As IFormatProvider) As String _
 			 Implements IFormattable.ToString
-			' A null or empty format falls back to the plain form. Otherwise the format is spliced
-			' into a composite format string, so one that String.Format rejects throws
-			' FormatException, and the Catch turns that into the plain form too.
+			' A null or empty format uses the general ("G") form in the given culture. Otherwise the
+			' format is spliced into a composite format string, so one that String.Format rejects
+			' throws FormatException, and the Catch turns that into the plain form.
 			If format Is Nothing OrElse format.Length = 0 Then
-				Return Me.ToString()
+				format = "G"
 			End If
 			Try
 				If I = 0 Then
-					Return String.Format("{0:" & format & "}", R)
+					Return String.Format(formatProvider, "{0:" & format & "}", R)
 				ElseIf R = 0 Then
-					Return String.Format("{0:" & format & "}i", I)
+					Return String.Format(formatProvider, "{0:" & format & "}i", I)
 				ElseIf I > 0 Then
-					Return String.Format("{0:" & format & "}+{1:" & format & "}i", R, I)
+					Return String.Format(formatProvider, "{0:" & format & "}+{1:" & format & "}i", R, I)
 				Else
-					Return String.Format("{0:" & format & "}-{1:" & format & "}i", R, (-I))
+					Return String.Format(formatProvider, "{0:" & format & "}-{1:" & format & "}i", R, (-I))
 				End If
 			Catch
 				Return Me.ToString()
