@@ -467,9 +467,9 @@ Namespace MiveNex.FractalTools
 			End If
 
 			' CInt rounds, so pow = ipow holds only for whole values; 2.5 rounds to 2 and fails
-			' the test. A pow outside the Integer range, or NaN, makes CInt throw
-			' OverflowException.
-			Dim ipow As Integer = CInt(pow)
+			' the test. A pow outside [-9, 9], or NaN, skips CInt and leaves ipow at 0, so the
+			' test fails.
+			Dim ipow As Integer = If(pow >= -9 AndAlso pow <= 9, CInt(pow), 0)
 
 			' Whole powers in [-9, 9] use the same chains as the Integer overload. The three Power
 			' functions repeat this table, so a change to one must be made in all three.
@@ -647,7 +647,7 @@ Namespace MiveNex.FractalTools
 			If (z2.I = 0) Then
 				' Real exponents reuse the table. The same CInt range rule as the Double overload
 				' applies here.
-				Dim pow As Integer = CInt(z2.R)
+				Dim pow As Integer = If(z2.R >= -9 AndAlso z2.R <= 9, CInt(z2.R), 0)
 
 				If (z2.R = pow AndAlso pow >= -9 AndAlso pow <= 9) Then
 					Select Case pow
@@ -1419,7 +1419,9 @@ Namespace MiveNex.FractalTools
 			Dim t0 As Double, CosZI, SinZI As Double
 
 			If (z1.I = 0) Then
-				If (z1.R < -m_TrigMax OrElse z1.R > m_TrigMax) Then
+				If (z1.R < -m_TrigMax) Then
+					Sinh.R = Double.NegativeInfinity
+				ElseIf (z1.R > m_TrigMax) Then
 					Sinh.R = Double.PositiveInfinity
 				Else
 					Sinh.R = Math.Sinh(z1.R)
@@ -1870,9 +1872,9 @@ Namespace MiveNex.FractalTools
 				t1 = -t1
 			End If
 
-			' t6 is zero only at z = i, and that input returns ComplexConstants.ComplexZero.
+			' t6 is zero only at z = i, and that input returns ComplexConstants.ComplexInfinity.
 			If (t0 = 0 AndAlso t1 = 0) Then
-				Atan = ComplexConstants.ComplexZero
+				Atan = ComplexConstants.ComplexInfinity
 			Else
 				If (t0 < t1) Then
 					t0 = t6.R / t6.I
@@ -2041,10 +2043,10 @@ Namespace MiveNex.FractalTools
 				t1 = -t1
 			End If
 			' c2 becomes (1+z)/(1-z) by the scaled division, and atanh z = log(c2)/2. At z = 1 the
-			' denominator is zero and the result is ComplexConstants.ComplexZero. At z = -1, c2 is
+			' denominator is zero and the result is ComplexConstants.ComplexInfinity. At z = -1, c2 is
 			' zero and the result is ComplexConstants.ComplexInfinity.
 			If (t0 = 0 AndAlso t1 = 0) Then
-				Atanh = ComplexConstants.ComplexZero
+				Atanh = ComplexConstants.ComplexInfinity
 			Else
 				If (t0 < t1) Then
 					t0 = c2.R / c2.I
