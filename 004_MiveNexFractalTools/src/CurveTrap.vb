@@ -1660,7 +1660,7 @@ Namespace MiveNex.FractalTools
                         DebugOutput.Alert("CurveTrap.AddKnot: Each curve must contain at least 3 points.")
                         Invalid = True
                     End If
-                    If IsEqual(points(StartIndex), points(i)) Then
+                    If PointIndex > 0 AndAlso IsEqual(points(StartIndex), points(i - 1)) Then
                         DebugOutput.Alert("CurveTrap.AddKnot: The first and last points of each curve must be distinct.")
                         Invalid = True
                     End If
@@ -2792,6 +2792,7 @@ Namespace MiveNex.FractalTools
                         ' product), minimised over all neighbouring pairs and divided by l. It is
                         ' small only near an edge and shrinks fastest at corners.
                         Dim mind As Double = Double.MaxValue
+                        Dim mint As Integer = 0
                         For t = 0 To n
                             If t = n Then
                                 u = 0
@@ -2803,8 +2804,10 @@ Namespace MiveNex.FractalTools
                                 mind = d1
                                 If c0(t).Distance < c0(u).Distance Then
                                     dside = c0(t).Side
+                                    mint = t
                                 Else
                                     dside = c0(u).Side
+                                    mint = u
                                 End If
                             End If
                         Next
@@ -2821,6 +2824,7 @@ Namespace MiveNex.FractalTools
                         If uside Then
                             'Save minimum trap information
                             Min.CurveIndex = i
+                            Min.KnotIndex = c.KnotIndex
                             Min.Value = d1
                             Min.Trapped = inside
                             Min.Side = dside
@@ -2830,7 +2834,7 @@ Namespace MiveNex.FractalTools
                             Min.Type = CurveTypes.Curve
 
                             If Min.Delta = -1 Then
-                                Min.Delta = CType(t, Short)
+                                Min.Delta = CType(mint, Short)
                             End If
                         End If
                     End If
@@ -3117,6 +3121,8 @@ Namespace MiveNex.FractalTools
                                         Min.Xt = a0
                                         Min.Yt = a1
                                         Min.PointIndex = u
+                                        Min.KnotIndex = c.KnotIndex
+                                        Min.KnotCurveOffset = c.KnotCurveOffset
                                         Min.Value = d
                                         Min.Trapped = inside
                                         Min.Side = dside
@@ -3965,6 +3971,7 @@ outsideShapeOptimizerTrap:
                                 Dim u As SegmentInfo = CType(m_Segment(Min.CurveIndex), SegmentInfo)
                                 ' Rate / R is 0 at the first point and 1 at the second.
                                 Angle = Min.Rate / u.R
+                                If Angle < 0 Then Angle = 0 Else If Angle > 1 Then Angle = 1
                                 Angle -= 0.5
                                 Angle *= 65534
                         End Select
