@@ -69,7 +69,6 @@ Public Class DataTable
     ''' Compares the specification only; compiled results do not take part.
     ''' </summary>
     Public Function Equals(ByVal target As DataTable) As Boolean
-        ErrorText = ""
         If Title <> target.Title Then Return False
         If Data <> target.Data Then Return False
         If Columns <> target.Columns Then Return False
