@@ -498,6 +498,7 @@ RemapRequired:
         If Not BackColor.Equals(target.BackColor) Then GoTo NeedProcessing
         If BorderWidth <> target.BorderWidth Then GoTo NeedProcessing
         If Not BorderColor.Equals(target.BorderColor) Then GoTo NeedProcessing
+        If StripBorder <> target.StripBorder Then GoTo NeedProcessing
 
         If EmbossImage <> target.EmbossImage Then GoTo NeedProcessing
         If EmbossMonochrome <> target.EmbossMonochrome Then GoTo NeedProcessing
