@@ -449,11 +449,11 @@ Namespace MiveNex.FractalTools
         ''' when oversampling, and anti-aliasing in PostProcessImage scales the result.
         ''' </summary>
         Private Sub GenerateLSystemFractal(ByVal controller As ITaskController, ByVal working As Fractal)
-            Dim processAlpha As Boolean = BackColor.Alpha <> 255
             IsFractalChanged = True
             If (Not working Is Nothing) Then
                 Copy(working)
             End If
+            Dim processAlpha As Boolean = BackColor.Alpha <> 255
             ClearData()
             ClearInfo()
             SolidifyLSystemFractal()
