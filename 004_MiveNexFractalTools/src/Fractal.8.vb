@@ -508,11 +508,11 @@ SkipExceptionCode:
                     If rotationRequired Then
                         ' Rotation by ViewAngle is done in sample space before rounding; CInt
                         ' rounds halves to even.
-                        scaledPointX = CInt(scaledPoint.X * angleCosine - scaledPoint.Y * angleSine) + xmid
-                        scaledPointY = ymid - CInt(scaledPoint.X * angleSine + scaledPoint.Y * angleCosine)
+                        scaledPointX = RoundToSample(scaledPoint.X * angleCosine - scaledPoint.Y * angleSine, Samples.X) + xmid
+                        scaledPointY = ymid - RoundToSample(scaledPoint.X * angleSine + scaledPoint.Y * angleCosine, Samples.Y)
                     Else
-                        scaledPointX = CInt(scaledPoint.X + xmid)
-                        scaledPointY = CInt(ymid - scaledPoint.Y)
+                        scaledPointX = RoundToSample(scaledPoint.X + xmid, Samples.X)
+                        scaledPointY = RoundToSample(ymid - scaledPoint.Y, Samples.Y)
                     End If
 
                     ' add the orbit if its scaled value falls within boundaries
@@ -567,16 +567,27 @@ SkipPlotCode:
         SamplesOk = True   ' verify samples ok
     End Sub
 
+    ' Rounds a sample-space coordinate, limiting it to [-limit..limit] so that far or undefined
+    ' points stay outside the sample bounds.
+    Private Shared Function RoundToSample(ByVal value As Double, ByVal limit As Integer) As Integer
+        If Double.IsNaN(value) OrElse value >= limit Then Return limit
+        If value <= -limit Then Return -limit
+        Return CInt(value)
+    End Function
+
     ''' <summary>
     ''' The display is disposed whether or not InitializeLSystem succeeds; Draw runs only when
     ''' bounds were computed.
     ''' </summary>
     Public Sub GenerateLSystem(ByVal controller As ITaskController, ByVal image As Image)
         Dim display As New LSystemDisplay()
-        If InitializeLSystem(controller, image, display) Then
-            LSystem.Draw(controller, display, LSystemProperties.Order)
-        End If
-        display.Dispose()
+        Try
+            If InitializeLSystem(controller, image, display) Then
+                LSystem.Draw(controller, display, LSystemProperties.Order)
+            End If
+        Finally
+            display.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
