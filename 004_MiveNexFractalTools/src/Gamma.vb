@@ -145,7 +145,8 @@ Public Class Gamma
 
     Public Shared Function Factorial(ByVal n As Integer) As Double
 
-        ' Nothing converts to 0.0 for a Double, so any n <= 0 returns 0.
+        ' Nothing converts to 0.0 for a Double, so any n < 0 returns 0.
+        If n = 0 Then Return 1.0#
         If n <= 0 Then Return Nothing
         If n <= m_FactorialMax Then
             Return m_Factorial(n)
@@ -172,6 +173,7 @@ Public Class Gamma
 
     Public Shared Function RecipFactorial(ByVal n As Integer) As Double
 
+        If n = 0 Then Return 1.0#
         If n <= 0 Then Return Nothing
         If n <= m_FactorialMax Then
             Return m_FactorialRecip(n)
