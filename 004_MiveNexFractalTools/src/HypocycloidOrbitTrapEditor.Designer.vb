@@ -568,7 +568,7 @@ Partial Class HypocycloidOrbitTrapEditor
         Me.Label4.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Label4.AutoEllipsis = True
-        Me.Label4.Location = New System.Drawing.Point(256, 504)
+        Me.Label4.Location = New System.Drawing.Point(256, 536)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(312, 21)
         Me.Label4.TabIndex = 33
