@@ -67,8 +67,8 @@ Partial Public Class LSystemInstructionsEditor
     End Sub
 
     Private Function Instructions() As String
-        ' Every line feed in the text box is replaced with CRLF before it is stored.
-        Instructions = CommonTools.StringReplace(Me.txtInstructions.Text, vbLf, vbCrLf)
+        ' Every line break in the text box is stored as CRLF.
+        Instructions = CommonTools.StringReplace(CommonTools.StringReplace(Me.txtInstructions.Text, vbCrLf, vbLf), vbLf, vbCrLf)
     End Function
 
 #End Region
