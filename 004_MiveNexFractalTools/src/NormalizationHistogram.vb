@@ -38,6 +38,9 @@ Partial Public Class NormalizationHistogram
         'uninitialize
         m_SampleDataNormalizer = Nothing
         m_OrbitalSampleNormalizer = Nothing
+        m_MinValue = 0
+        m_MaxValue = 0
+        m_Total = 0
         Draw()
     End Sub
 
@@ -178,7 +181,9 @@ Partial Public Class NormalizationHistogram
         End If
 
         'set the image
+        Dim oldImage As System.Drawing.Image = Image
         Image = ImageRGB.CreateBitmap(m_Image, False)
+        If Not oldImage Is Nothing Then oldImage.Dispose()
 
         'invalidate the picture box
         Invalidate()
@@ -300,6 +305,7 @@ Partial Public Class NormalizationHistogram
             End With
             brs.Dispose()
             pen.Dispose()
+            str.Dispose()
         End If
     End Sub
 
