@@ -607,15 +607,17 @@ Public Class BlendProcessor
             j = j + 4
         Next i
         ' If coverage is nearly full, the summed colour is used as is. Otherwise it is divided by
-        ' total coverage so the colour is not darkened by the uncovered part. For example, (0.5*c1
-        ' + 0.25*c2) / 0.75.
+        ' total coverage, when that is not zero, so the colour is not darkened by the uncovered
+        ' part. For example, (0.5*c1 + 0.25*c2) / 0.75.
         If transparency < 0.001 Then
             opacity = 1.0
         Else
             opacity = 1.0 - transparency
-            r = r / opacity
-            g = g / opacity
-            b = b / opacity
+            If opacity <> 0 Then
+                r = r / opacity
+                g = g / opacity
+                b = b / opacity
+            End If
         End If
     End Sub
 End Class
