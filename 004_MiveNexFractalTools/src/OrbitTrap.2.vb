@@ -435,7 +435,7 @@ Public Class OrbitTrapValueBlend
                         Exit For
                     End If
 
-                    sibv += innert / caf + innert / caval2
+                    sibv += innert / caf - innert / caval2
 
                 Case BlendType.GeneralizedMean5
                     sibv += Math.Sin(innert * Me.BlendArgR)
