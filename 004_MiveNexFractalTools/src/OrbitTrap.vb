@@ -483,6 +483,7 @@ Public Class OrbitTrap
       ' multiple of the size changes nothing. Example: P1 with N = 4 and PatternRotate = 1 gives
       ' [2,3,4,1]. PatternN must be at least 1, because a size of 0 makes this Mod divide by zero.
       j = PatternRotate Mod dwellPatternSize
+      If j < 0 Then j += dwellPatternSize
       If j <> 0 Then
          Dim index2() As Integer
          ReDim index2(dwellPatternSize - 1)
