@@ -813,10 +813,10 @@ Public Class OrbitTrapArray
                             End If
                             .Trap.Apply(z, p)
                         End With
-                        ' In the trap-major branch, a NaN ends this trap's pass over the remaining
-                        ' symmetry points. The point-major branch below skips only that one point.
+                        ' In the trap-major branch, a NaN skips only that one symmetry point, as in
+                        ' the point-major branch below.
                         If Single.IsNaN(p.TrapValue) Then
-                            Exit For
+                            Continue For
                         End If
                         ' The names are reversed from the composite branch: t is the index and u
                         ' is the delta.
