@@ -294,6 +294,11 @@ Public Class OrbitTrapControllerArrayEditor
         UpdateEnabled()
     End Sub
 
+    Private Sub OrbitTrapControllerArrayEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Detaches ContentsChanged from the shared clipboard once this editor is gone.
+        m_Clipboard = Nothing
+    End Sub
+
 #End Region
 
 
