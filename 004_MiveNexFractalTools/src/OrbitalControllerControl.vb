@@ -334,8 +334,9 @@ Public Class OrbitalControllerControl
     ''' CopyAttractorOpacityAdjustment in UpdateData.
     ''' </summary>
     Private Sub cmdAdjustAttractorOpacity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdjustAttractorOpacity.Click
-        Dim o As New AdjustAttractorOpacity(m_Controller)
-        o.ShowDialog(Me)
+        Using o As New AdjustAttractorOpacity(m_Controller)
+            o.ShowDialog(Me)
+        End Using
     End Sub
 #End Region
 
