@@ -202,6 +202,9 @@ Public Class OrbitalEquationControl
         If (isReadOnly) Then
             Me.gbMain.Enabled = False
             Me.txtInstructions.ReadOnly = True
+        Else
+            Me.gbMain.Enabled = True
+            Me.txtInstructions.ReadOnly = False
         End If
     End Sub
 
