@@ -126,8 +126,8 @@ Public Class PolynomialFunction
 					While n >= 0
 						tmp1.R = z.R * 2
 						tmp1.I = z.I * 2
-						nfn.r = pfn.r * tmp1.r - pfn.i * tmp1.i + d * fn.r
-						nfn.i = pfn.r * tmp1.i + pfn.i * tmp1.r + d * fn.i
+						nfn.r = pfn.r * tmp1.r - pfn.i * tmp1.i - d * fn.r
+						nfn.i = pfn.r * tmp1.i + pfn.i * tmp1.r - d * fn.i
 						fn = pfn : pfn = nfn
 						n -= 1
 						' The weight on the older term grows by 2 each step (2, 4, 6, ...).
