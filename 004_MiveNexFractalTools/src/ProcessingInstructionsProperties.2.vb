@@ -818,9 +818,9 @@ ErrorHandler:
             End If
         Next
 
-        ' Starts at row 1 because row 0 is the fallback result anyway; matching row 0 and matching
+        ' Starts at row 0 so the first matching row wins; matching row 0 and matching
         ' nothing both give 0.
-        For i As Integer = 1 To map.Count - 1
+        For i As Integer = 0 To map.Count - 1
             If mapIndices(i) >= 0 Then Return i
         Next
 
