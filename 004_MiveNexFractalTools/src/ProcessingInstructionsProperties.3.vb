@@ -202,10 +202,10 @@ Partial Public Class ProcessingInstructionsProperties
       Dim literal As ComplexExpr.ComplexSymbol = LookupLiteral(val, literals)
       ' A literal must be a single real value to be inlined; an array or a value with an imaginary
       ' part falls back to full evaluation. Text that is not a literal is read with Double.Parse,
-      ' which follows the current culture.
+      ' using the invariant culture.
       Dim [double] As Double
       If literal Is Nothing Then
-        Try : [double] = Double.Parse(val)
+        Try : [double] = Double.Parse(val, System.Globalization.CultureInfo.InvariantCulture)
         Catch : GoTo evalRequired
         End Try
       Else
@@ -241,7 +241,7 @@ Partial Public Class ProcessingInstructionsProperties
             Dim literal As ComplexExpr.ComplexSymbol = LookupLiteral(val, literals)
             Dim [double] As Double
             If literal Is Nothing Then
-              Try : [double] = Double.Parse(val)
+              Try : [double] = Double.Parse(val, System.Globalization.CultureInfo.InvariantCulture)
               Catch : Exit Select
               End Try
             Else
