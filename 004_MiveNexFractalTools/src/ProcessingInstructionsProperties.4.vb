@@ -276,7 +276,7 @@ Namespace MiveNex.FractalTools
             End If
             index = LookupEnumSpecItemIndex(espec, s)
             If index < 0 Then
-              errorText = String.Format("Badly formed Enum value. Expecting Enum '{0}' item.", spec(index))
+              errorText = String.Format("Badly formed Enum value. Expecting Enum '{0}' item.", espec.Name)
               Return False
             End If
             z.R = index : z.I = 0
@@ -542,12 +542,12 @@ Namespace MiveNex.FractalTools
         errorText = "The option used for the ColorSet dimension must have a default between 1 and 20."
         Return False
       End If
-      limit = CInt(tspec.MinValue)
+      If Double.IsInfinity(tspec.MinValue) Then limit = 0 Else limit = CInt(tspec.MinValue)
       If limit < 1 OrElse limit > 20 Then
         errorText = "The option used for the ColorSet dimension must restrict the range to an integer between 1 and 20."
         Return False
       End If
-      limit = CInt(tspec.MaxValue)
+      If Double.IsInfinity(tspec.MaxValue) Then limit = 0 Else limit = CInt(tspec.MaxValue)
       If limit < 1 OrElse limit > 20 Then
         errorText = "The option used for the ColorSet dimension must restrict the range to an integer between 1 and 20."
         Return False
