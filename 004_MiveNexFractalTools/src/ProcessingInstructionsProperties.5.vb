@@ -278,6 +278,7 @@ FAIL:
         ' name and no name checks run.
         Dim j As Integer = 10
         Dim k As Integer = s.Length - 11
+        Dim n As Integer = indexConst
         ConstName = ""
         If (k > 0) Then
             ConstName = s.Substring(j, k).Trim()
@@ -291,7 +292,6 @@ FAIL:
             End If
         End If
 
-        Dim n As Integer = indexConst
         Do
             Dim numEntries As Integer = indexEndConst - indexConst - 1
             If (numEntries <= 0) Then
@@ -401,6 +401,7 @@ FAIL:
             For q = 0 To options.GetUpperBound(0)
                 If (Not CompilerTools.IsValidIdentifierName(options(q))) Then
                     m_ErrorText = String.Format("Badly formed OptionMap Option name ('{0}' is not a valid identifier).", options(q))
+                    q = indexOptionMap
                     GoTo FAIL
                 End If
             Next
@@ -519,6 +520,7 @@ FAIL:
             For i = 0 To a.GetUpperBound(0)
                 If Not (CompilerTools.IsValidIdentifierName(a(i))) Then
                     m_ErrorText = String.Format("Badly formed Eval identifier ('{0}').", a(i))
+                    i = indexEval
                     GoTo FAIL
                 End If
                 Dim item As EvalSpecIdentifier = New EvalSpecIdentifier(a(i))
