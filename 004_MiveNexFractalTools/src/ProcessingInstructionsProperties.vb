@@ -326,6 +326,7 @@ Partial Public Class ProcessingInstructionsProperties
         ' Eval code runs in the symbol table of the Shared m_ComplexExpr, so that table is common
         ' to every instance. The names listed for the spec are read back from it afterwards.
         If Not m_ComplexExpr.Evaluate(code, literals) Then
+          m_ErrorText = String.Format("Badly formed Eval statement '{0}'.", code)
           GoTo SolidifyFailed
         End If
         For j As Integer = 0 To eSpec.Count - 1
