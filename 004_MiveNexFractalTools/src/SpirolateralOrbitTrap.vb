@@ -351,7 +351,7 @@ Namespace MiveNex.FractalTools
                         If s.Length <> 0 Then
                             s &= ", "
                         End If
-                        s &= StepSize(j).ToString()
+                        s &= StepSize(j).ToString(System.Globalization.CultureInfo.InvariantCulture)
                     Next
                     Return s
                 End If
@@ -378,7 +378,7 @@ Namespace MiveNex.FractalTools
                 Dim value As Single
                 If i < list.Length Then
                     Try
-                        value = Single.Parse(Trim(list(i)))
+                        value = Single.Parse(Trim(list(i)), System.Globalization.CultureInfo.InvariantCulture)
                         ' Missing, unparsable, zero or negative sizes fall back to index + 1, and
                         ' extra entries are ignored. With Steps = 3, "2, x" gives {2, 2, 3}.
                         ok = (value > 0)
