@@ -55,11 +55,12 @@ Public Class TextureListControl
 		AddHandler TextureCache.Cleared, AddressOf ReloadList
 	End Sub
 	''' <summary>
-	''' Removes the handler added in Initialize, or the event source keeps calling ReloadList on a
-	''' disposed control.
+	''' Removes the handler added in Initialize and detaches ContentsChanged from the shared
+	''' clipboard, or the event sources keep calling into a disposed control.
 	''' </summary>
 	Private Sub Terminate()
 		RemoveHandler TextureCache.Cleared, AddressOf ReloadList
+		m_Clipboard = Nothing
 	End Sub
 
 	Public Sub Reset(ByVal t As TextureArray)
@@ -71,6 +72,7 @@ Public Class TextureListControl
 	''' clear.
 	''' </summary>
 	Private Sub ReloadList()
+		If (m_TextureArray Is Nothing) Then Return
 		Me.UpdateData(m_TextureArray)
 		Copy(m_TextureArray)
 	End Sub
