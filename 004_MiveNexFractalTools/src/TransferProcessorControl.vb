@@ -69,8 +69,8 @@ Partial Public Class TransferProcessorControl
     End Sub
 
     Private Sub UpdateEnabled(ByVal sender As Object, ByVal e As EventArgs) Handles cboTransferFunction.SelectedIndexChanged, sdrPower.ValueChanged
-        HandleChange()
         UpdateEnabled()
+        HandleChange()
     End Sub
 
     Private Sub pic_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pic.Paint
