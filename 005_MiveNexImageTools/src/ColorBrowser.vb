@@ -333,7 +333,9 @@ Public Class ColorBrowser
                     End If
                 Next
             Next
+            Dim oldWheelImage As Image = picWheel.Image
             picWheel.Image = ImageRGB.CreateBitmap(m_WheelImage, False)
+            If Not oldWheelImage Is Nothing Then oldWheelImage.Dispose()
 
         End If
     End Sub
@@ -382,7 +384,9 @@ Public Class ColorBrowser
                     m_SliderImage(row, column) = color
                 Next
             Next
+            Dim oldSliderImage As Image = picSlider.Image
             picSlider.Image = ImageRGB.CreateBitmap(m_SliderImage, False)
+            If Not oldSliderImage Is Nothing Then oldSliderImage.Dispose()
 
         End If
 
@@ -683,6 +687,7 @@ Public Class ColorBrowser
         stringFormat.LineAlignment = StringAlignment.Far
         g.DrawString("Hue (angle) / Saturation (distance from center)", textFont, _
             textBrush, wheelX, wheelY, stringFormat)
+        stringFormat.Dispose()
 
     End Sub
 
@@ -835,6 +840,7 @@ Public Class ColorBrowser
 
         ' Draw a box at the point in the wheel that corresponds to the current color
         DrawBox(e.Graphics, m_WheelBoxPosition.X, m_WheelBoxPosition.Y)
+        stringFormat.Dispose()
     End Sub
 
     ' Start dragging for color slider control
@@ -1241,6 +1247,7 @@ Public Class ColorBrowser
                         MessageBoxIcon.Exclamation, _
                         MessageBoxDefaultButton.Button2)
                     If result = DialogResult.Cancel Then
+                        nameSelector.Dispose()
                         Return
                     End If
                     m_MyColors.Remove(Name)
