@@ -185,7 +185,7 @@ Public Class GenerateGradientFromImage
                         Else
                             ' The upper bound of Random.Next is exclusive, so max + 1 lets max
                             ' itself be drawn.
-                            pos += m_Random.Next(min, max + 1)
+                            pos += m_Random.Next(Math.Min(min, max), Math.Max(min, max) + 1)
                         End If
                         count += 1
                     Loop While pos < 400
