@@ -415,6 +415,7 @@ Public Class GradientArray
                 section = SectionType.Gradient
             ElseIf CommonTools.StringMatch(tok, "opacity:") Then
                 section = SectionType.Opacity
+                pos2 = 0
             Else
                 If section = SectionType.None Then
                     ' haven't established whether we are reading gradient data or opacity data
