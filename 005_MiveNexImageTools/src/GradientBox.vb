@@ -165,7 +165,11 @@ Public Class GradientBox
         Array.Copy(m_Gradient.Image, 0, m_Image, 0, m_ImageLength)
         DrawCurve()
         DrawPoints()
+        Dim OldImage As System.Drawing.Image = Me.Image
         Me.Image = ImageRGB.CreateBitmap(m_Image, False)
+        If (OldImage IsNot Nothing) Then
+            OldImage.Dispose()
+        End If
         Me.Refresh()
     End Sub
 
