@@ -1229,12 +1229,12 @@ Public Class GradientController
     ' Each X wraps into 0..1. The smallest result marks the point that must become index 0.
     For j = 0 To m_ControlPointCount - 1
       rx = m_ControlPoint(j).X + deltaRotation
-      If rx < 0 Then
+      While rx < 0
         rx += 1
-      End If
-      If rx > 1.0 Then
+      End While
+      While rx > 1.0
         rx -= 1
-      End If
+      End While
       m_ControlPoint(j).X = rx
       If rx < zeroViolation Then
         zeroViolation = rx
