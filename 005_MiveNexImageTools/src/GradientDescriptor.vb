@@ -253,9 +253,9 @@ Public Class GradientDescriptor
     End Sub
 
     Public Sub ReverseColors()
-        ' Colors is replaced by a new array of exactly Count entries. For example, with Count
-        ' 6 the new slot 0 gets old slot 5. A Count of 0 gives an empty array.
-        Dim array(Count - 1) As Color
+        ' Colors is replaced by a copy of MaxNumberOfColors entries with the first Count reversed.
+        ' For example, with Count 6 the new slot 0 gets old slot 5. Slots past Count are kept.
+        Dim array As Color() = CType(Colors.Clone(), Color())
         Dim k As Integer
         For k = 0 To Count - 1
             array(k) = Colors(Count - 1 - k)
