@@ -430,8 +430,8 @@ Public Class GradientEditor
         Me.HandleResize()
         ' Hiding the opacity curve while it has focus returns focus to colour. Otherwise only a
         ' repaint of the focus border is needed.
-        If Me.m_ViewOpacity <> Me.m_Gradient.OpacityHasFocus Then
-            Me.UpdateGradientController(Me.m_ViewOpacity)
+        If Not Me.m_ViewOpacity AndAlso Me.m_Gradient.OpacityHasFocus Then
+            Me.UpdateGradientController(False)
         Else
             Me.Invalidate()
         End If
@@ -657,8 +657,7 @@ Public Class GradientEditor
         Me.gbGreen.Initialize(Me.m_Gradient, ColorHSL.RGBIndexEnum.Green, False)
         Me.gbBlue.Initialize(Me.m_Gradient, ColorHSL.RGBIndexEnum.Blue, False)
         Me.gbOpacity.Initialize(Me.m_Gradient, 0, True)
-        ' Editing always starts on the colour curve. UpdateViewOpacity may keep it there or move
-        ' focus later.
+        ' Editing always starts on the colour curve, and UpdateViewOpacity keeps it there.
         Me.UpdateGradientController(False)
         Me.UpdateViewOpacity(Me.m_ViewOpacity)
         Me.HandleSelectionChange(False)
