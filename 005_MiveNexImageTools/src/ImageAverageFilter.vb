@@ -37,6 +37,9 @@ Public Class ImageAverageFilter
     'Clone
     '*************************************************************************
     Public Function Clone() As ImageAverageFilter
+        If Not m_Initialized Then
+            Return New ImageAverageFilter()
+        End If
         Return New ImageAverageFilter(m_ScaleFactor)
     End Function
     Private Function ClonePrivate() As Object Implements ICloneable.Clone
