@@ -385,8 +385,8 @@ Public Class ImageGaussianFilter
                 result(y, x).Blue = CByte(newBlue)
 
             Next y
-            If (y And 127) = 0 Then
-                controller.Update((y) / width)
+            If (x And 127) = 0 Then
+                controller.Update((x) / height)
             End If
         Next x
 
@@ -543,8 +543,8 @@ Public Class ImageGaussianFilter
                 result(y, x).Blue = level
 
             Next y
-            If (y And 127) = 0 Then
-                controller.Update((y) / width)
+            If (x And 127) = 0 Then
+                controller.Update((x) / height)
             End If
         Next x
 
