@@ -151,10 +151,11 @@ Public Structure ImageRGB
 
     Public Shared Function LoadImage(ByVal filename As String) As ImageRGB(,)
         Try
-            Dim bm As Bitmap = New Bitmap(filename)
-            ' The file overload reads at processAlpha = True, so the file's alpha channel is
-            ' kept. The Bitmap overload defaults to False and sets every Alpha to 255.
-            Return LoadImage0(bm)
+            Using bm As Bitmap = New Bitmap(filename)
+                ' The file overload reads at processAlpha = True, so the file's alpha channel is
+                ' kept. The Bitmap overload defaults to False and sets every Alpha to 255.
+                Return LoadImage0(bm)
+            End Using
         Catch ex As Exception
             DebugOutput.Alert(String.Format("An error occurred while loading image file '{0}' ({1}).", filename, ex.Message))
         End Try
