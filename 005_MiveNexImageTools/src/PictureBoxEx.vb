@@ -38,6 +38,9 @@ Partial Public Class PictureBoxEx
   Private m_ResetingImage As Boolean = False
   Private m_RedrawingImage As Boolean = False
   Public Sub ResetImageData(ByVal rgb As ImageRGB(,))
+    If m_ResetingImage AndAlso m_Bitmap IsNot Nothing AndAlso m_Bitmap IsNot Me.Image Then
+      m_Bitmap.Dispose()
+    End If
     If rgb Is Nothing Then
       m_Bitmap = Nothing
     Else
@@ -110,11 +113,12 @@ Partial Public Class PictureBoxEx
     fileDialog.OverwritePrompt = True
     fileDialog.FilterIndex = filterIndex
 
+    Try
     If (fileDialog.ShowDialog(Me) = DialogResult.OK) Then
       ' FilterIndex is 1-based while the filter entries follow the array order, hence the -1.
       Dim ienc As ImageCodecInfo = encoders(fileDialog.FilterIndex - 1)
 
-      Dim eparams As New EncoderParameters(2)
+      Using eparams As New EncoderParameters(2)
       ' Quality 100 and a 24-bit depth are requested whatever format is chosen.
       eparams.Param(0) = New EncoderParameter(Encoder.Quality, 100L)
       eparams.Param(1) = New EncoderParameter(Encoder.ColorDepth, 24L)
@@ -127,9 +131,12 @@ Partial Public Class PictureBoxEx
       filterIndex = fileDialog.FilterIndex
 
       Me.Image.Save(filename, ienc, eparams)
+      End Using
     End If
 
+    Finally
     fileDialog.Dispose()
+    End Try
   End Sub
   ''' <summary>
   ''' Counts first and then fills an exactly sized array, skipping GIF in both passes. The order
@@ -858,7 +865,11 @@ Partial Public Class PictureBoxEx
             ' The new bitmap becomes Me.Image only here, on a paint where the zoom box, the
             ' overlay and a pending redraw are all inactive. Until then the previous image stays
             ' on screen.
+            Dim oldImage As Image = Me.Image
             Me.Image = m_Bitmap
+            If oldImage IsNot Nothing AndAlso oldImage IsNot m_Bitmap Then
+              oldImage.Dispose()
+            End If
           End If
         End If
       End If
