@@ -3815,7 +3815,7 @@ Partial Public Class ComplexExpr
 								End If
 							Else
 								If Z3.I = 0.0 Then
-									INat = CInt(Z3.R)
+									INat = If(Z3.R >= -9 AndAlso Z3.R <= 9, CInt(Z3.R), 0)
 									If Z3.R = INat AndAlso INat >= -9 AndAlso INat <= 9 Then
 										Select Case INat
 											Case 0
