@@ -1214,7 +1214,7 @@ Namespace MiveNex.FractalTools
             Dim cos2A As Double = 2.0! * kd * kd - 1.0!
 
             ' cos2A is the double-angle cosine 2 * kd^2 - 1, ranging from -1 at kd 0 to 1 at kd 1.
-            ' An even SpecularN keeps the flare non-negative. With kd 1, SpecularK 0.1 and
+            ' An odd SpecularN makes the flare negative where cos2A is. With kd 1, SpecularK 0.1 and
             ' LightIntensity 220, the flare is 22.
             Dim flare As Double = SpecularK * cos2A ^ SpecularN * LightIntensity
 
@@ -1224,8 +1224,10 @@ Namespace MiveNex.FractalTools
             Dim g As Double = sampleRGB.Green * a1 + flare + AmbientLight
             Dim b As Double = sampleRGB.Blue * a1 + flare + AmbientLight
 
-            ' Only the upper bound is clamped; the lower bound relies on a1, flare and
-            ' AmbientLight staying non-negative.
+            ' Each channel is clamped to 0..255 before the byte conversion.
+            If r < 0.0! Then r = 0.0!
+            If g < 0.0! Then g = 0.0!
+            If b < 0.0! Then b = 0.0!
             If r > 255.0! Then
                 r = 255.0!
             End If
