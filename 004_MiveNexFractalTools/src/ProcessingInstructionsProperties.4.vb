@@ -494,7 +494,7 @@ Namespace MiveNex.FractalTools
           If spec.Type = OptionSpecType.IntegerOption Then
             spec.MinValue = Integer.Parse(smin)
           Else
-            spec.MinValue = Double.Parse(smin)
+            spec.MinValue = Double.Parse(smin, System.Globalization.CultureInfo.InvariantCulture)
           End If
         Catch
           Return False
@@ -505,7 +505,7 @@ Namespace MiveNex.FractalTools
           If spec.Type = OptionSpecType.IntegerOption Then
             spec.MaxValue = Integer.Parse(smax)
           Else
-            spec.MaxValue = Double.Parse(smax)
+            spec.MaxValue = Double.Parse(smax, System.Globalization.CultureInfo.InvariantCulture)
           End If
         Catch
           Return False
