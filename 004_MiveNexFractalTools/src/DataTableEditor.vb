@@ -90,9 +90,8 @@ Partial Public Class DataTableEditor
         m_DataTable.Data = Instructions()
     End Sub
     Private Function Instructions() As String
-        ' The text box returns bare LF line breaks; converting keeps the CRLF form of text loaded
-        ' from a file.
-        Return CommonTools.StringReplace(txtData.Text, vbLf, vbCrLf)
+        ' Every line break in the text box is stored as CRLF, as in text loaded from a file.
+        Return CommonTools.StringReplace(CommonTools.StringReplace(txtData.Text, vbCrLf, vbLf), vbLf, vbCrLf)
     End Function
 
     ' Enable/disable processing
