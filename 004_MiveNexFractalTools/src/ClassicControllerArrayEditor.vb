@@ -463,6 +463,10 @@ Namespace MiveNex.FractalTools
             ' everywhere once something is copied.
             UpdateEnabled()
         End Sub
+        Private Sub ClassicControllerArrayEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+            ' Detaches ContentsChanged from the shared clipboard once this editor is gone.
+            m_Clipboard = Nothing
+        End Sub
 
 #End Region
 

@@ -424,6 +424,10 @@ Public Class GradientListControl
     Private Sub m_Clipboard_ContentsChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_Clipboard.ContentsChanged
         UpdateEnabled()
     End Sub
+    Private Sub GradientListControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Detaches ContentsChanged from the shared clipboard once this control is gone.
+        m_Clipboard = Nothing
+    End Sub
 
     Private Sub MenuViewBuiltinGradients_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuViewBuiltinGradients.Click
         GradientArray.BuiltInGradients.OpenBrowser()

@@ -538,6 +538,10 @@ Public Class OrbitTrapArrayEditor
     Private Sub m_Clipboard_ContentsChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_Clipboard.ContentsChanged
         UpdateEnabled()
     End Sub
+    Private Sub OrbitTrapArrayEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Detaches ContentsChanged from the shared clipboard once this editor is gone.
+        m_Clipboard = Nothing
+    End Sub
 #End Region
 
 #Region " Locals "

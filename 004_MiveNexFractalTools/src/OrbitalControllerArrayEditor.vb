@@ -237,6 +237,10 @@ Public Class OrbitalControllerArrayEditor
     Private Sub m_Clipboard_ContentsChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_Clipboard.ContentsChanged
         UpdateEnabled()
     End Sub
+    Private Sub OrbitalControllerArrayEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Detaches ContentsChanged from the shared clipboard once this editor is gone.
+        m_Clipboard = Nothing
+    End Sub
     Private Function ControlI() As System.Windows.Forms.Control Implements IPropertiesEditor.Control
         Return Me
     End Function

@@ -281,6 +281,10 @@ Public Class TransformationArrayEditor
     Handles m_Clipboard.ContentsChanged
         UpdateEnabled()
     End Sub
+    Private Sub TransformationArrayEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        ' Detaches ContentsChanged from the shared clipboard once this editor is gone.
+        m_Clipboard = Nothing
+    End Sub
 
 #Region " IPropertiesEditor Implementation "
 
