@@ -168,11 +168,55 @@ Public Class BrowserTests
     [Call](Nothing, "CloseAllMacroEditors")
   End Sub
 
+  <Fact>
+  Public Sub MacroEditorEditCommandMarksCompiledMacrosUncompiled()
+    Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
+    [Call](Nothing, "OpenNewMacroEditor", my)
+    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
+    Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
+    txt.Text = "twice(x) = 2*x" & vbLf & "half(x) = x/2"
+    [Call](ed, "HandleCommand_Compile")
+    Assert.True(my.IsValid, DebugOutput.Text())
+    txt.Select(txt.Text.IndexOf("half"), 4)
+    [Call](ed, "HandleCommand_Delete")
+    Assert.False(my.IsValid)
+    Assert.EndsWith("[not compiled]", ed.Text)
+    Assert.True(CType(Fld(ed, "MenuCompile"), MenuItem).Enabled)
+    txt.Text = "twice(x) = 2*x"
+    [Call](ed, "HandleCommand_Compile")
+    [Call](Nothing, "CloseAllMacroEditors")
+  End Sub
+
   <Theory>
   <InlineData(10, 1000, 1)>
   <InlineData(200, 1000, 3)>
   Public Sub PrintingSplitsTheTextIntoPages(ByVal lines As Integer, ByVal height As Integer, ByVal expected As Integer)
     Assert.Equal(expected, Pages(String.Join(vbLf, Enumerable.Repeat("x = 1", lines)), height))
+  End Sub
+
+  <Fact>
+  Public Sub PrintingKeepsLinesInsideTheMarginAndPrintsNoBlankPage()
+    Dim height As Integer
+    Using bmp As New Bitmap(1, 1), g As Graphics = Graphics.FromImage(bmp), f As New Font("Lucida Console", 9.0!)
+      height = CInt(Math.Ceiling(10 * f.GetHeight(g)))   ' ten lines fit, an eleventh would pass the margin
+    End Using
+    Dim doc As New PrintDoc(String.Join(vbLf, Enumerable.Repeat("x = 1", 11)))
+    [Call](doc, "OnBeginPrint", New Printing.PrintEventArgs())
+    Dim more As Boolean = True, pages As Integer
+    Do While more
+      pages += 1
+      Using page As New Bitmap(100, height + 40), g As Graphics = Graphics.FromImage(page)
+        g.Clear(Color.White)
+        Dim e As New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 100, height), New Rectangle(0, 0, 100, height + 40), Nothing)
+        [Call](doc, "OnPrintPage", e)
+        more = e.HasMorePages
+        Dim inked = Function(y0 As Integer, y1 As Integer) Enumerable.Range(y0, y1 - y0).Any(Function(y) Enumerable.Range(0, 100).Any(Function(x) page.GetPixel(x, y).R < 128))
+        Assert.True(inked(0, height), "page " & pages & " is blank")
+        Assert.False(inked(height, height + 40), "page " & pages & " runs past the bottom margin")
+      End Using
+    Loop
+    [Call](doc, "OnEndPrint", New Printing.PrintEventArgs())
+    Assert.Equal(2, pages)
   End Sub
 
   <Fact>
@@ -259,6 +303,21 @@ Public Class BrowserTests
     [Call](Nothing, "CloseAllObjectBrowsers")
     Assert.Equal(n + 1, acc.Objects().Count)
     Assert.Contains(title, IO.File.ReadAllText(acc.Path()))
+  End Sub
+
+  <Fact>
+  Public Sub ObjectBrowserListsAndKeepsEveryObjectSavedElsewhere()
+    Dim acc As IObjectAccessor = Accessor("m_MyBrowsers", 0)
+    [Call](Nothing, "OpenNewObjectBrowser", acc)
+    Dim ob As ObjectBrowser = Application.OpenForms.OfType(Of ObjectBrowser)().Single(Function(x) x.Accessor() Is acc)
+    Dim n As Integer = acc.Objects().Count
+    ' Another window appends two objects to the same list and saves it.
+    acc.Objects().Add(acc.CreateObject())
+    acc.Objects().Add(acc.CreateObject())
+    acc.SaveToFile()
+    Assert.Equal(n + 2, CType(Fld(ob, "lstObjs"), ListBoxEx).Items.Count)
+    [Call](Nothing, "CloseAllObjectBrowsers")
+    Assert.Equal(n + 2, acc.Objects().Count)
   End Sub
 
   <Fact>

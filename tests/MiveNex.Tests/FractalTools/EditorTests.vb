@@ -255,6 +255,19 @@ Public Class EditorTests
   End Sub
 
   ''' <summary>
+  ''' Writing the L-system instructions back keeps each line break a single CRLF.
+  ''' </summary>
+  <Fact>
+  Public Sub LSystemInstructionsEditorKeepsTheLineBreaks()
+    Prepare()
+    Dim f As Fractal = NewFractal(Fractal.FractalType.LSystem)
+    f.LSystem.Instructions = "Koch {" & vbCrLf & "  Axiom F" & vbCrLf & "}"
+    Dim ed As LSystemInstructionsEditor = Open(Of LSystemInstructionsEditor)(f, New Container)
+    DirectCast(ed, IPropertiesEditor).UpdateData()
+    Assert.Equal("Koch {" & vbCrLf & "  Axiom F" & vbCrLf & "}", f.LSystem.Instructions)
+  End Sub
+
+  ''' <summary>
   ''' The transfer box shows the curve: for Power 4 the middle column is drawn near the bottom.
   ''' </summary>
   <Theory>

@@ -1,4 +1,6 @@
 Imports System.Text
+Imports MiveNex.Geometry
+Imports MiveNex.Utilities
 Imports MiveNex.Utilities.XMLTools
 Imports MiveNex.FractalTools
 Imports Xunit
@@ -47,6 +49,36 @@ Public Class EngineTests
     t.ShapeTransformationSet.Solidify()
     u.ShapeTransformationSet.Solidify()
     Assert.Equal(t.ShapeTransformationSet.ComputeShapeDelta(3, 0.3, 0.4), u.ShapeTransformationSet.ComputeShapeDelta(3, 0.3, 0.4))
+  End Sub
+
+  <Fact>
+  Public Sub GeneralizedMeanOfEqualValuesIsThatValue()
+    ' f(x) = x/(R+x) - x/(R-x), undone at the end, so equal values give themselves back.
+    Dim values() As ComplexNumber = {New ComplexNumber(1, 0), New ComplexNumber(1, 0)}
+    Assert.Equal(1.0, Blend.Apply(Blend.BlendType.GeneralizedMean4, 2, True, values, 2), 12)
+  End Sub
+
+  <Fact>
+  Public Sub RealPowersBeyondTheIntegerRangeAreComputed()
+    Dim z As ComplexNumber = ComplexNumber.Power(New ComplexNumber(0, 2), 9.0)
+    Assert.Equal(0.0, z.R)
+    Assert.Equal(512.0, z.I)
+    z = ComplexNumber.Power(New ComplexNumber(1, 0), 3000000000.0)
+    Assert.Equal(1.0, z.R)
+    z = ComplexNumber.Power(New ComplexNumber(1, 0), New ComplexNumber(3000000000.0, 0))
+    Assert.Equal(1.0, z.R)
+  End Sub
+
+  <Fact>
+  Public Sub OrbitalRendersWhenZoomedFarIn()
+    ' Most orbit points then lie billions of samples away and are counted out of bounds.
+    Dim f As New Fractal
+    f.Type = Fractal.FractalType.Orbital
+    f.Resize(New PointI(40, 30))
+    f.MaxCount = 20
+    f.Magnification = 10000000000.0
+    f.GenerateFractalImage(New Task, Nothing, False)
+    Assert.True(f.IsValid, DebugOutput.Text())
   End Sub
 
 End Class

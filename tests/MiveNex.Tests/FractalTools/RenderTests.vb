@@ -172,6 +172,31 @@ Public Class RenderTests
     Assert.True(differ)
   End Sub
 
+  ''' <summary>
+  ''' The generalized mean x/(R+x)-x/(R-x) of equal trap values is that value.
+  ''' </summary>
+  <Fact>
+  Public Sub GeneralizedMeanOfEqualTrapValuesIsThatValue()
+    Dim blend As New OrbitTrapValueBlend
+    blend.Blend = OrbitTrapValueBlend.BlendType.GeneralizedMean4
+    blend.BlendArgR = 1
+    Dim trapped(1) As SamplePoint
+    trapped(0).TrapValue = 0.5F
+    trapped(1).TrapValue = 0.5F
+    Dim i As Integer = blend.Apply(trapped, 2)
+    Assert.Equal(0.5, trapped(i).TrapValue, 5)
+  End Sub
+
+  ''' <summary>
+  ''' Hermite polynomials: H2(z) = 4z² - 2 and H3(z) = 8z³ - 12z, so at z = 1 they give 2 and -4.
+  ''' </summary>
+  <Fact>
+  Public Sub HermitePolynomialsFollowTheirRecurrence()
+    Dim z As New ComplexNumber(1, 0)
+    Assert.Equal(2.0, PolynomialFunction.Evaluate(PolynomialFunction.FunctionType.Hermite, False, 2, z, z).R, 9)
+    Assert.Equal(-4.0, PolynomialFunction.Evaluate(PolynomialFunction.FunctionType.Hermite, False, 3, z, z).R, 9)
+  End Sub
+
   <Fact>
   Public Sub PointInformationAndOrbitFollowTheEquation()
     Dim m As Fractal = NewFractal(Fractal.FractalType.Classic, 60, 48)

@@ -218,6 +218,19 @@ Public Class GradientTests
     End With
     Assert.Equal(64 / 255.0F, a(0).OpacityController(0).Opacity, 4)
   End Sub
+
+  <Fact>
+  Public Sub UltraFractalOpacityWithoutNumnodesStartsAtTheFirstNode()
+    Dim file As String = Path.Combine(Path.GetTempPath(), "MiveNex" & Guid.NewGuid().ToString("N") & ".ugr")
+    IO.File.WriteAllText(file, "One {" & vbLf & "gradient:" & vbLf & " index=0 color=255" & vbLf & " index=399 color=16711680" & vbLf & _
+      "opacity:" & vbLf & " index=0 opacity=64" & vbLf & " index=399 opacity=255" & vbLf & "}" & vbLf)
+    Dim a As New GradientArray(file)
+    a.LoadUFGradient()
+    With a(0).OpacityController
+      Assert.Equal(2, .ControlPointCount)
+      Assert.Equal(64 / 255.0F, .Point(0).Opacity, 4)
+    End With
+  End Sub
 End Class
 
 Public Class FilterTests
@@ -451,5 +464,25 @@ Public Class ImageToolsFormTests
         Assert.All(Enumerable.Range(0, 7), Sub(i) Assert.Contains(.Point(i).ColorHSL.ToHexString(), {"000000", "FFFFFF"}))
       End With
     End Using
+  End Sub
+
+  <Fact>
+  Public Sub GradientFromImageTakesAMinimumAboveTheMaximum()
+    Dim file As String = Path.Combine(Path.GetTempPath(), "MiveNexGfi" & Guid.NewGuid().ToString("N") & ".png")
+    ImageRGB.CreateBitmap(Gray(20, 20, Function(y, x) 128)).Save(file, Imaging.ImageFormat.Png)
+    Dim oldMin As Integer = GlobalState.GFI_MinimumDistance, oldMax As Integer = GlobalState.GFI_MaximumDistance, oldUniform As Boolean = GlobalState.GFI_UniformSpacing
+    GlobalState.GFI_ImagePath = file
+    GlobalState.GFI_UniformSpacing = False
+    GlobalState.GFI_MinimumDistance = 50
+    GlobalState.GFI_MaximumDistance = 10
+    Try
+      Using dlg As New GenerateGradientFromImage(Gradient.DefaultGradient())
+        Assert.InRange(dlg.Gradient().ColorController.ControlPointCount, 8, 40)
+      End Using
+    Finally
+      GlobalState.GFI_MinimumDistance = oldMin
+      GlobalState.GFI_MaximumDistance = oldMax
+      GlobalState.GFI_UniformSpacing = oldUniform
+    End Try
   End Sub
 End Class

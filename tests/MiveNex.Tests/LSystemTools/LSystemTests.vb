@@ -47,6 +47,7 @@ Public Class LSystemTests
   End Function
 
   <Theory>
+  <InlineData(0, 1)>
   <InlineData(1, 1)>
   <InlineData(2, 4)>
   <InlineData(3, 16)>
@@ -64,6 +65,19 @@ Public Class LSystemTests
   <InlineData("Axiom C3F<2F>4F", "C3 0,0-1,0 C5 1,0-2,0 C1 2,0-3,0")>
   Public Sub TurtleCommandsMoveTurnStackAndColour(axiom As String, expected As String)
     Assert.Equal(expected, Drawn(Compiled("Angle 4", axiom), 1))
+  End Sub
+
+  <Fact>
+  Public Sub DecimalPointReadsTheSameInACommaCulture()
+    Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+    Dim l As LSystem
+    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    Try
+      l = Compiled("Angle 4", "Axiom @1.5F")
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Try
+    Assert.Equal("0,0-1.5,0", Drawn(l, 1))
   End Sub
 
   <Fact>

@@ -117,6 +117,19 @@ Public Class RichTextBoxExTests
   End Sub
 
   <Fact>
+  Public Sub HidingTheTextBoxClosesItsFindDialog()
+    Dim f As New Form
+    Dim rtb As New RichTextBoxEx
+    f.Controls.Add(rtb)
+    f.Show()
+    rtb.HandleFind()
+    Dim find As Form = f.OwnedForms.OfType(Of FindReplaceText)().Single()
+    rtb.Visible = False
+    Assert.True(find.IsDisposed)
+    f.Close()
+  End Sub
+
+  <Fact>
   Public Sub BackspaceTakesAWholeIndentAndIndentShiftsEachSelectedLine()
     GlobalState.SpacesToIndent = 2
     Dim rtb As New RichTextBoxEx With {.Text = "a" & vbLf & "    b" & vbLf & "c"}
