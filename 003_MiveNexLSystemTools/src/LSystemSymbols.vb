@@ -5,7 +5,7 @@ Public Class LSystemSymbols
 
     'Holds the command sequences for each symbol in an L-System production
 
-    Public Commands(26) As LSystemCommands 'One for each letter 'a' to 'z', plus NoSymbol
+    Public Commands(NoSymbol) As LSystemCommands 'One for each letter 'a' to 'z', plus NoSymbol
 
     ''' <summary>
     ''' Characters other than letters all share this slot.
