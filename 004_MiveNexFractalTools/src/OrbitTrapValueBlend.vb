@@ -204,14 +204,14 @@ Public Class OrbitTrapValueBlend
         Dim result As Integer = 0
 
         Dim i As Integer
-        Dim sibv As Double, mulv As Double = 1.0
-        Dim lehnum As Double, lehden As Double
+        Dim sum As Double, product As Double = 1.0
+        Dim lehmerNumerator As Double, lehmerDenominator As Double
         Dim bestmin As Double = Single.MaxValue, bestmax As Double = 0.0
-        Dim caval As Double = Single.MaxValue, caf As Double
+        Dim minMagnitudeValue As Double = Single.MaxValue, caf As Double
         Dim mean As Double
-        Dim innert As Double
+        Dim value As Double
         Dim argr As Double
-        Dim abv As Double
+        Dim absValue As Double
 
         ' Variance needs the mean before the deviations can be summed, so it takes an extra pass
         ' with the same BlendAbs folding as the main loop.
@@ -221,12 +221,12 @@ Public Class OrbitTrapValueBlend
                     bErr = True
                     Exit For
                 End If
-                innert = trapped(i).TrapValue
+                value = trapped(i).TrapValue
 
-                If Me.BlendAbs AndAlso innert < 0 Then
-                    innert = -innert
+                If Me.BlendAbs AndAlso value < 0 Then
+                    value = -value
                 End If
-                sibv += innert
+                sum += value
             Next i
 
             ' If an infinite sample stopped that pass, the main loop stops on the same sample and
@@ -234,12 +234,12 @@ Public Class OrbitTrapValueBlend
             If bErr Then
                 mean = 0
             Else
-                mean = CType(sibv / count, Double)
+                mean = CType(sum / count, Double)
             End If
 
             ' Both are reused by the main loop, which must start from zero.
             bErr = False
-            sibv = 0.0
+            sum = 0.0
         End If
 
 
@@ -250,10 +250,10 @@ Public Class OrbitTrapValueBlend
                 FailNonZero = True
                 Exit For
             End If
-            innert = trapped(i).TrapValue
+            value = trapped(i).TrapValue
 
-            If Me.BlendAbs AndAlso innert < 0 Then
-                innert = -innert
+            If Me.BlendAbs AndAlso value < 0 Then
+                value = -value
             End If
 
             'do per sample
@@ -262,26 +262,26 @@ Public Class OrbitTrapValueBlend
                 ' samples. bestmin starts at Single.MaxValue and result at 0, so sample 0 is
                 ' returned when no magnitude is smaller.
                 Case BlendSampleMap.MinimumValue
-                    If innert < 0.0 Then
-                        abv = -innert
+                    If value < 0.0 Then
+                        absValue = -value
                     Else
-                        abv = innert
+                        absValue = value
                     End If
 
-                    If abv < bestmin Then
-                        bestmin = abv
+                    If absValue < bestmin Then
+                        bestmin = absValue
                         result = i
                     End If
                 Case BlendSampleMap.MaximumValue
-                    If innert < 0.0 Then
-                        abv = -innert
+                    If value < 0.0 Then
+                        absValue = -value
                     Else
-                        abv = innert
+                        absValue = value
                     End If
 
                     ' bestmax starts at 0, so when every sample is zero, sample 0 is chosen.
-                    If abv > bestmax Then
-                        bestmax = abv
+                    If absValue > bestmax Then
+                        bestmax = absValue
                         result = i
                     End If
             End Select
@@ -291,281 +291,281 @@ Public Class OrbitTrapValueBlend
                 Case BlendType.Minimum
                     ' Keeps the signed value with the smallest magnitude, starting from
                     ' Single.MaxValue. For -1 and 2 it gives -1.
-                    If Math.Abs(innert) < Math.Abs(caval) Then
-                        caval = innert
+                    If Math.Abs(value) < Math.Abs(minMagnitudeValue) Then
+                        minMagnitudeValue = value
                     End If
                 Case BlendType.Sum
-                    sibv += innert
+                    sum += value
                 Case BlendType.Product
-                    mulv *= innert
+                    product *= value
 
                 Case BlendType.PowerMean0
-                    mulv *= innert
+                    product *= value
                 Case BlendType.PowerMean1
-                    sibv += innert
+                    sum += value
                 ' Squares keep the sign of their sample, and normalization roots the magnitude and
                 ' restores the sign. For 1 and -3: 1 - 9 = -8, then -sqrt(8 / 2) = -2.
                 Case BlendType.PowerMean2
                     Dim sgn As Double
-                    If innert < 0 Then
+                    If value < 0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    sibv += sgn * innert * innert
+                    sum += sgn * value * value
 
                 Case BlendType.PowerMeanNeg1
-                    If innert = 0 Then
+                    If value = 0 Then
                         bErr = True
                         Exit For
                     End If
-                    sibv += 1.0 / innert
+                    sum += 1.0 / value
 
                 Case BlendType.PowerMeanNeg2
-                    If innert = 0 Then
+                    If value = 0 Then
                         bErr = True
                         Exit For
                     End If
 
                     Dim sgn As Double
-                    If innert < 0 Then
+                    If value < 0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    sibv += sgn / (innert * innert)
+                    sum += sgn / (value * value)
 
                 ' A Lehmer mean of order p divides the sum of x^p by the sum of x^(p-1). Here p =
                 ' 0, so the numerator counts samples and the denominator sums reciprocals.
                 Case BlendType.LehmerMean0
-                    If innert = 0 Then
+                    If value = 0 Then
                         bErr = True
                         Exit For
                     End If
-                    lehnum += 1.0
-                    lehden += 1.0 / innert
+                    lehmerNumerator += 1.0
+                    lehmerDenominator += 1.0 / value
 
                 Case BlendType.LehmerMean1
                     'no zero error
-                    lehnum += innert
-                    lehden += 1.0
+                    lehmerNumerator += value
+                    lehmerDenominator += 1.0
 
                 ' Order 2: signed squares over the plain sum. For 1 and 3: (1 + 9) / 4 = 2.5.
                 Case BlendType.LehmerMean2
                     Dim sgn As Double
-                    If innert < 0 Then
+                    If value < 0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    lehnum += sgn * innert * innert
-                    lehden += innert
+                    lehmerNumerator += sgn * value * value
+                    lehmerDenominator += value
 
                 Case BlendType.LehmerMeanNeg1
-                    If innert = 0 Then
+                    If value = 0 Then
                         bErr = True
                         Exit For
                     End If
 
                     Dim sgn As Double
-                    If innert < 0 Then
+                    If value < 0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    lehnum += 1.0 / innert
-                    lehden += sgn / (innert * innert)
+                    lehmerNumerator += 1.0 / value
+                    lehmerDenominator += sgn / (value * value)
 
                 ' Order -2: signed x^-2 over x^-3.
                 Case BlendType.LehmerMeanNeg2
-                    If innert = 0 Then
+                    If value = 0 Then
                         bErr = True
                         Exit For
                     End If
 
                     Dim sgn As Double
-                    If innert < 0 Then
+                    If value < 0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
 
-                    caf = innert * innert
-                    lehnum += sgn / caf
-                    lehden += 1.0 / (innert * caf)
+                    caf = value * value
+                    lehmerNumerator += sgn / caf
+                    lehmerDenominator += 1.0 / (value * caf)
 
                 ' Each generalized mean applies f to every sample, averages, and maps the average
                 ' back through an inverse of f at normalization. Zero denominators in this group
                 ' set FailNonZero, not bErr.
                 Case BlendType.GeneralizedMean1
-                    argr = innert - Me.BlendArgR
+                    argr = value - Me.BlendArgR
                     If argr = 0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += (innert + Me.BlendArgR) / argr
+                    sum += (value + Me.BlendArgR) / argr
 
                 Case BlendType.GeneralizedMean2
-                    caf = innert + Me.BlendArgR
+                    caf = value + Me.BlendArgR
                     If caf = 0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += (BlendArgR - innert) / caf
+                    sum += (BlendArgR - value) / caf
 
                 Case BlendType.GeneralizedMean3
-                    caf = Me.BlendArgR + innert
-                    Dim caval2 As Double = Me.BlendArgR - innert
+                    caf = Me.BlendArgR + value
+                    Dim denominator As Double = Me.BlendArgR - value
 
-                    If caf = 0 OrElse caval2 = 0 Then
+                    If caf = 0 OrElse denominator = 0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += 1.0 / caf + 1.0 / caval2
+                    sum += 1.0 / caf + 1.0 / denominator
 
                 Case BlendType.GeneralizedMean4
-                    caf = Me.BlendArgR + innert
-                    Dim caval2 As Double = Me.BlendArgR - innert
+                    caf = Me.BlendArgR + value
+                    Dim denominator As Double = Me.BlendArgR - value
 
-                    If caf = 0 OrElse caval2 = 0 Then
+                    If caf = 0 OrElse denominator = 0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += innert / caf - innert / caval2
+                    sum += value / caf - value / denominator
 
                 Case BlendType.GeneralizedMean5
-                    sibv += Math.Sin(innert * Me.BlendArgR)
+                    sum += Math.Sin(value * Me.BlendArgR)
                 Case BlendType.GeneralizedMean6
-                    sibv += Math.Cos(innert * Me.BlendArgR)
+                    sum += Math.Cos(value * Me.BlendArgR)
                 Case BlendType.GeneralizedMean7
-                    Dim TanVal As Double = Math.Tan(innert * Me.BlendArgR)
+                    Dim TanVal As Double = Math.Tan(value * Me.BlendArgR)
                     If Double.IsInfinity(TanVal) Then
                         FailNonZero = True
                         Exit For
                     End If
-                    sibv += TanVal
+                    sum += TanVal
 
                 Case BlendType.GeneralizedMean8
-                    Dim TanVal As Double = Math.Tan(innert * Me.BlendArgR)
+                    Dim TanVal As Double = Math.Tan(value * Me.BlendArgR)
 
                     If TanVal = 0.0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += 1.0 / TanVal
+                    sum += 1.0 / TanVal
 
                 Case BlendType.GeneralizedMean9
-                    Dim CosVal As Double = Math.Cos(innert * Me.BlendArgR)
+                    Dim CosVal As Double = Math.Cos(value * Me.BlendArgR)
 
                     If CosVal = 0.0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += 1.0 / CosVal
+                    sum += 1.0 / CosVal
 
                 Case BlendType.GeneralizedMean10
-                    Dim SinVal As Double = Math.Sin(innert * Me.BlendArgR)
+                    Dim SinVal As Double = Math.Sin(value * Me.BlendArgR)
 
                     If SinVal = 0.0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += 1.0 / SinVal
+                    sum += 1.0 / SinVal
 
                 Case BlendType.GeneralizedMean11
-                    sibv += Math.Sinh(innert)
+                    sum += Math.Sinh(value)
                 Case BlendType.GeneralizedMean12
-                    Dim SinhVal As Double = Math.Sinh(innert)
+                    Dim SinhVal As Double = Math.Sinh(value)
 
                     If SinhVal = 0.0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += 1.0 / SinhVal
+                    sum += 1.0 / SinhVal
 
                 Case BlendType.GeneralizedMean13
                     ' Log of a zero magnitude has no finite value, so a zero sample fails here.
-                    If innert = 0 Then
+                    If value = 0 Then
                         FailNonZero = True
                         Exit For
                     End If
 
-                    sibv += Math.Log(Math.Abs(innert))
+                    sum += Math.Log(Math.Abs(value))
                 Case BlendType.GeneralizedMean14
-                    sibv += Math.Exp(innert)
+                    sum += Math.Exp(value)
 
                 Case BlendType.Variance
-                    caf = innert - mean
-                    sibv += caf * caf
+                    caf = value - mean
+                    sum += caf * caf
             End Select
         Next i
 
         'do normalization
         If FailNonZero Then
-            innert = Single.MaxValue
+            value = Single.MaxValue
         ElseIf bErr Then
-            innert = 0
+            value = 0
         Else
             Select Case Me.Blend
                 Case BlendType.Minimum
-                    innert = caval
+                    value = minMagnitudeValue
                 Case BlendType.Sum
-                    innert = sibv
+                    value = sum
                 Case BlendType.Product
-                    innert = mulv
+                    value = product
 
                 ' Roots the product's magnitude and restores its sign. For 2 and 8: sqrt(16) = 4.
                 ' For -2 and 8: -4.
                 Case BlendType.PowerMean0
                     Dim sgn As Double
 
-                    If mulv < 0.0 Then
+                    If product < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
 
                     'questionable - may disable and return NaN
-                    innert = sgn * Math.Pow(Math.Abs(mulv), 1.0 / count)
+                    value = sgn * Math.Pow(Math.Abs(product), 1.0 / count)
 
                 Case BlendType.PowerMean1
-                    innert = sibv / count
+                    value = sum / count
 
                 Case BlendType.PowerMean2
                     Dim sgn As Double
 
-                    If sibv < 0.0 Then
+                    If sum < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
 
-                    innert = sgn * Math.Sqrt(Math.Abs(sibv) / count)
+                    value = sgn * Math.Sqrt(Math.Abs(sum) / count)
 
                 ' Harmonic mean: count over the sum of reciprocals. For 1 and 3: 2 / (4/3) = 1.5.
                 Case BlendType.PowerMeanNeg1
-                    innert = count / sibv
+                    value = count / sum
 
                 ' Signed reciprocal squares. For 1 and 2: 1 + 0.25 = 1.25, then sqrt(2 / 1.25) ≈
                 ' 1.265.
                 Case BlendType.PowerMeanNeg2
                     Dim sgn As Double
 
-                    If sibv < 0.0 Then
+                    If sum < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
 
-                    innert = sgn * Math.Sqrt(count / Math.Abs(sibv))
+                    value = sgn * Math.Sqrt(count / Math.Abs(sum))
 
                 Case BlendType.LehmerMean0, _
                 BlendType.LehmerMean1, _
@@ -575,133 +575,133 @@ Public Class OrbitTrapValueBlend
 
                     ' The denominator can sum to zero without any zero sample, for example 1 and
                     ' -1 under order 2.
-                    If lehden = 0.0 Then
+                    If lehmerDenominator = 0.0 Then
                         'see powermean if max error not desired
                         '       does appear to help some though
-                        innert = Double.MaxValue
+                        value = Double.MaxValue
                     Else
-                        innert = lehnum / lehden
+                        value = lehmerNumerator / lehmerDenominator
                     End If
 
                 ' Inverse of f(x) = (x+R)/(x-R) is x = R(y+1)/(y-1). With R = 1 and samples 2 and
                 ' 3, f gives 3 and 2, y = 2.5, and the result is 3.5 / 1.5 ≈ 2.33. An average of
                 ' exactly 1 gives Double.MaxValue.
                 Case BlendType.GeneralizedMean1
-                    innert = sibv / count
-                    Dim caval2 As Double = innert - 1.0
-                    If caval2 = 0 Then
-                        innert = Double.MaxValue
+                    value = sum / count
+                    Dim denominator As Double = value - 1.0
+                    If denominator = 0 Then
+                        value = Double.MaxValue
                     Else
-                        innert = (innert + 1.0) / caval2 * Me.BlendArgR
+                        value = (value + 1.0) / denominator * Me.BlendArgR
                     End If
 
                 ' Inverse of (R-x)/(x+R) is x = R(1-y)/(1+y).
                 Case BlendType.GeneralizedMean2
-                    innert = sibv / count
-                    Dim caval2 As Double = innert + 1.0
-                    If caval2 = 0 Then
-                        innert = Double.MaxValue
+                    value = sum / count
+                    Dim denominator As Double = value + 1.0
+                    If denominator = 0 Then
+                        value = Double.MaxValue
                     Else
-                        innert = (1.0 - innert) / caval2 * Me.BlendArgR
+                        value = (1.0 - value) / denominator * Me.BlendArgR
                     End If
 
                 ' Solves y = 2R/(R²-x²) for x. The square root makes this result never negative.
                 Case BlendType.GeneralizedMean3
-                    innert = sibv / count
-                    If innert = 0 Then
-                        innert = Double.MaxValue
+                    value = sum / count
+                    If value = 0 Then
+                        value = Double.MaxValue
                     Else
-                        innert = Math.Sqrt(Math.Abs(BlendArgR * (BlendArgR - 2.0 / innert)))
+                        value = Math.Sqrt(Math.Abs(BlendArgR * (BlendArgR - 2.0 / value)))
                     End If
 
-                ' When the average is 0, innert stays 0.
+                ' When the average is 0, value stays 0.
                 Case BlendType.GeneralizedMean4
-                    innert = sibv / count
-                    If innert <> 0 Then
-                        Dim caval2 As Double = 1.0 - 2.0 / innert
-                        If caval2 = 0 Then
-                            innert = Double.MaxValue
+                    value = sum / count
+                    If value <> 0 Then
+                        Dim denominator As Double = 1.0 - 2.0 / value
+                        If denominator = 0 Then
+                            value = Double.MaxValue
                         Else
-                            innert = Math.Sqrt(Math.Abs(BlendArgR * BlendArgR / caval2))
+                            value = Math.Sqrt(Math.Abs(BlendArgR * BlendArgR / denominator))
                         End If
                     End If
 
                 Case BlendType.GeneralizedMean5
-                    innert = sibv / count
-                    innert = Math.Asin(innert) / BlendArgR
+                    value = sum / count
+                    value = Math.Asin(value) / BlendArgR
 
                 Case BlendType.GeneralizedMean6
-                    innert = sibv / count
-                    innert = Math.Acos(innert)
-                    innert -= Math.PI / 2.0
-                    innert /= BlendArgR
+                    value = sum / count
+                    value = Math.Acos(value)
+                    value -= Math.PI / 2.0
+                    value /= BlendArgR
 
                 Case BlendType.GeneralizedMean7
-                    innert = sibv / count
-                    innert = Math.Atan(innert) / BlendArgR
+                    value = sum / count
+                    value = Math.Atan(value) / BlendArgR
 
                 Case BlendType.GeneralizedMean8
-                    innert = sibv / count
-                    innert = Math.PI / 2.0 - Math.Atan(innert)
-                    innert -= Math.PI / 2.0
-                    innert /= BlendArgR
+                    value = sum / count
+                    value = Math.PI / 2.0 - Math.Atan(value)
+                    value -= Math.PI / 2.0
+                    value /= BlendArgR
 
                 Case BlendType.GeneralizedMean9
                     Dim sgn As Double
 
-                    innert = sibv / count
-                    If innert < 0.0 Then
+                    value = sum / count
+                    If value < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    innert = Math.PI / 2.0 - Math.Atan(sgn / Math.Sqrt(innert * innert - 1.0))
-                    innert -= Math.PI / 2.0
-                    innert /= BlendArgR
+                    value = Math.PI / 2.0 - Math.Atan(sgn / Math.Sqrt(value * value - 1.0))
+                    value -= Math.PI / 2.0
+                    value /= BlendArgR
 
                 Case BlendType.GeneralizedMean10
                     Dim sgn As Double
 
-                    innert = sibv / count
-                    If innert < 0.0 Then
+                    value = sum / count
+                    If value < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
-                    innert = Math.Atan(sgn / Math.Sqrt(innert * innert - 1.0)) / BlendArgR
+                    value = Math.Atan(sgn / Math.Sqrt(value * value - 1.0)) / BlendArgR
 
                 ' Inverse hyperbolic sine, written as log(y + sqrt(y²+1)).
                 Case BlendType.GeneralizedMean11
-                    innert = sibv / count
-                    innert = Math.Log(innert + Math.Sqrt(innert * innert + 1.0))
+                    value = sum / count
+                    value = Math.Log(value + Math.Sqrt(value * value + 1.0))
 
                 ' Inverse hyperbolic cosecant. The sign picks the branch, so a negative average
                 ' gives a negative result.
                 Case BlendType.GeneralizedMean12
                     Dim sgn As Double
 
-                    innert = sibv / count
-                    If innert < 0.0 Then
+                    value = sum / count
+                    If value < 0.0 Then
                         sgn = -1.0
                     Else
                         sgn = 1.0
                     End If
 
-                    innert = Math.Log((sgn * Math.Sqrt(innert * innert + 1.0) + 1.0) / innert)
+                    value = Math.Log((sgn * Math.Sqrt(value * value + 1.0) + 1.0) / value)
 
                 ' With f the log of the magnitude, this is the geometric mean of magnitudes and is
                 ' never negative. For 2 and 8: exp((ln 2 + ln 8) / 2) = 4.
                 Case BlendType.GeneralizedMean13
-                    innert = sibv / count
-                    innert = Math.Exp(innert)
+                    value = sum / count
+                    value = Math.Exp(value)
 
                 Case BlendType.GeneralizedMean14
-                    innert = sibv / count
-                    innert = Math.Log(innert)
+                    value = sum / count
+                    value = Math.Log(value)
 
                 ' Population variance divides by count. For 1 and 3: mean 2, (1 + 1) / 2 = 1.
                 Case BlendType.Variance
-                    innert = CType(sibv / count, Double)
+                    value = CType(sum / count, Double)
             End Select
         End If
 
@@ -715,14 +715,14 @@ Public Class OrbitTrapValueBlend
             Case BlendSampleMap.MinimumDelta
                 If Not FailNonZero Then
                     For i = 0 To count - 1
-                        abv = CType(innert - trapped(i).TrapValue, Double)
+                        absValue = CType(value - trapped(i).TrapValue, Double)
 
-                        If abv < 0 Then
-                            abv = -abv
+                        If absValue < 0 Then
+                            absValue = -absValue
                         End If
 
-                        If abv < bestmin Then
-                            bestmin = abv
+                        If absValue < bestmin Then
+                            bestmin = absValue
                             result = i
                         End If
                     Next i
@@ -732,14 +732,14 @@ Public Class OrbitTrapValueBlend
             Case BlendSampleMap.MaximumDelta
                 If Not FailNonZero Then
                     For i = 0 To count - 1
-                        abv = CType(innert - trapped(i).TrapValue, Double)
+                        absValue = CType(value - trapped(i).TrapValue, Double)
 
-                        If abv < 0 Then
-                            abv = -abv
+                        If absValue < 0 Then
+                            absValue = -absValue
                         End If
 
-                        If abv > bestmax Then
-                            bestmax = abv
+                        If absValue > bestmax Then
+                            bestmax = absValue
                             result = i
                         End If
                     Next i
@@ -748,7 +748,7 @@ Public Class OrbitTrapValueBlend
 
         'output 
 
-        trapped(result).TrapValue = CType(innert, Single)
+        trapped(result).TrapValue = CType(value, Single)
 
         Return result
     End Function

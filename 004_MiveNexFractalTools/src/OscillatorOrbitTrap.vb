@@ -197,30 +197,30 @@ Public Class OscillatorOrbitTrap
     ''' dividing by zero.
     ''' </summary>
     Private Sub GenerateCurves()
-        Dim cuv0 As Double
+        Dim deltaK As Double
         If Me.Curves = 1 Then
-            cuv0 = 0.0
+            deltaK = 0.0
         Else
-            cuv0 = (Me.CurveK1 - Me.CurveK0) / (Me.Curves - 1)
+            deltaK = (Me.CurveK1 - Me.CurveK0) / (Me.Curves - 1)
         End If
 
         Dim i As Integer
         For i = 0 To Me.Curves - 1
-            Dim cuva As Double
+            Dim curveK As Double
             Dim osc As Oscillator
-            Dim scl0 As OscillatorParallel
+            Dim parallelCurve As OscillatorParallel
             Dim p0 As PointR()
 
-            cuva = Me.CurveK0 + cuv0 * i
+            curveK = Me.CurveK0 + deltaK * i
             ' A zero offset uses Oscillator; any other offset uses OscillatorParallel with that
             ' offset.
-            If cuva = 0 Then
+            If curveK = 0 Then
                 osc = New Oscillator(CType(Me.Amplitude.X, Double), CType(Me.Amplitude.Y, Double), CType(Me.Frequency.X, Double), CType(Me.Frequency.Y, Double), CType(Me.PhaseDiff, Double))
                 ' Points + 1 points are generated, while the count passed on is Points.
                 p0 = osc.GenerateCurve(Me.Points + 1)
             Else
-                scl0 = New OscillatorParallel(CType(Me.Amplitude.X, Double), CType(Me.Amplitude.Y, Double), CType(Me.Frequency.X, Double), CType(Me.Frequency.Y, Double), CType(Me.PhaseDiff, Double), cuva)
-                p0 = scl0.GenerateCurve(Me.Points + 1)
+                parallelCurve = New OscillatorParallel(CType(Me.Amplitude.X, Double), CType(Me.Amplitude.Y, Double), CType(Me.Frequency.X, Double), CType(Me.Frequency.Y, Double), CType(Me.PhaseDiff, Double), curveK)
+                p0 = parallelCurve.GenerateCurve(Me.Points + 1)
             End If
 
             If Me.PointStep = 1 Then
