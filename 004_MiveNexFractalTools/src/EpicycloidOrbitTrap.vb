@@ -45,15 +45,15 @@ Namespace MiveNex.FractalTools
 			MyBase.New("Epicycloid")
 
 			Points = Default_Points
-			PointStep = 1
-			Cusps = 5
-			Revolutions = 2
-			Delta = 3
-			Radius = 1
-			Curves = 1
-			CurveK0 = 0
-			CurveK1 = 0
-			MergeMode = MergeModes.Blend
+			PointStep = Default_PointStep
+			Cusps = Default_Cusps
+			Revolutions = Default_Revolutions
+			Delta = Default_Delta
+			Radius = Default_Radius
+			Curves = Default_Curves
+			CurveK0 = Default_CurveK0
+			CurveK1 = Default_CurveK1
+			MergeMode = Default_MergeMode
 		End Sub
 
 		' *************************************************************
