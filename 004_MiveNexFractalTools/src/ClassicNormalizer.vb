@@ -177,7 +177,7 @@ Namespace MiveNex.FractalTools
                     Dim t As Integer = CInt(m_Total * cutoff)
                     slots = 0 'index of the slot
                     m_Count = 0 'number of merged slots
-                    Dim xxx As Integer = 0
+                    Dim groupPoints As Integer = 0
                     For i = m_CutoffLo To m_CutoffHi
                         ' The merge threshold grows with distance from the lowest dwell: log(0 +
                         ' e) = 1, so the first group closes once it holds t points, while 20 bands
@@ -189,10 +189,10 @@ Namespace MiveNex.FractalTools
                             ' position inside its group.
                             .CompressedIndex = m_Count
                             .CompressedSlot = slots
-                            xxx += .Count
+                            groupPoints += .Count
                             ' The highest band always closes the last group, even when that group
                             ' holds fewer than q points.
-                            If xxx < q AndAlso i <> m_CutoffHi Then
+                            If groupPoints < q AndAlso i <> m_CutoffHi Then
                                 slots += 1
                             Else
                                 m_Count += 1
@@ -202,7 +202,7 @@ Namespace MiveNex.FractalTools
                                     m_DwellMap(k).CompressedSlots = slots + 1
                                 Next
                                 slots = 0
-                                xxx = 0
+                                groupPoints = 0
                             End If
                         End With
                     Next

@@ -970,7 +970,7 @@ REM   --(2) Load the case branch node
 REM   --(3) Generate code for each of the Case blocks
         Dim blockList As New ArrayList(32)
         Dim elseIndex As Integer = -1
-        Dim alru As ComplexExprNode
+        Dim branchNode As ComplexExprNode
         Dim switchIndices() As Integer
         Dim switchBlock1, switchBlock2 As Integer
         Dim unc As ComplexExprNode
@@ -1018,8 +1018,8 @@ REM   backpatch all the unconditional switch statement branches
         For i = 0 To blockList.Count - 1
             ' The end index is known only after all cases are emitted, so the branches are patched
             ' here.
-            alru = CType(blockList(i), ComplexExprNode)
-            alru.Info.BranchIndex = nodeArray.Count
+            branchNode = CType(blockList(i), ComplexExprNode)
+            branchNode.Info.BranchIndex = nodeArray.Count
         Next i
 
 REM   Point to the start of the else block or

@@ -634,7 +634,7 @@ Public Class OrbitTrap
    ''' the sample point determined by the TrapDirective value.
    ''' </summary>
    Public Function ProcessTrappedPoints(ByRef p As SamplePoint) As Integer
-      Dim elminator As Boolean
+      Dim jSortsFirst As Boolean
       Dim idx As Integer, idx2 As Integer, imin As Integer, imax As Integer
       Dim istep As Integer
       Dim ival As Integer, jval As Integer, tval As Integer
@@ -771,14 +771,14 @@ Public Class OrbitTrap
                         ' With BlendMatchingPoints, ties put the smaller absolute trap value
                         ' first. Without it the magnitudes are never read.
                         If m_MatchSmallestValue Then
-                           elminator = ival > jval
+                           jSortsFirst = ival > jval
                         Else
-                           elminator = ival < jval
+                           jSortsFirst = ival < jval
                         End If
-                        If Not elminator AndAlso BlendMatchingPoints AndAlso ival = jval Then
-                           elminator = imagnitude > jmagnitude
+                        If Not jSortsFirst AndAlso BlendMatchingPoints AndAlso ival = jval Then
+                           jSortsFirst = imagnitude > jmagnitude
                         End If
-                        If elminator Then
+                        If jSortsFirst Then
                            tval = m_TrapIdx(jdx)
                            m_TrapIdx(jdx) = m_TrapIdx(jdx + 1)
                            m_TrapIdx(jdx + 1) = tval
@@ -819,14 +819,14 @@ Public Class OrbitTrap
                         If jmagnitude < 0 Then jmagnitude = -jmagnitude
                      End If
                      If m_MatchSmallestValue Then
-                        elminator = ival > jval
+                        jSortsFirst = ival > jval
                      Else
-                        elminator = ival < jval
+                        jSortsFirst = ival < jval
                      End If
-                     If Not elminator AndAlso BlendMatchingPoints AndAlso ival = jval Then
-                        elminator = imagnitude > jmagnitude
+                     If Not jSortsFirst AndAlso BlendMatchingPoints AndAlso ival = jval Then
+                        jSortsFirst = imagnitude > jmagnitude
                      End If
-                     If elminator Then
+                     If jSortsFirst Then
                         imin = jdx
                         ival = jval
                         imagnitude = jmagnitude
