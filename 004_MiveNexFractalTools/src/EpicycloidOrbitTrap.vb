@@ -221,9 +221,9 @@ Namespace MiveNex.FractalTools
 					' Points + 1 points are generated, but only the first Points are passed on.
 					p0 = epi.GenerateCurve(Points + 1)
 				Else
-					Dim pcep As New EpicycloidParallel(Cusps, Revolutions, Delta, k2)
-					scale = Radius / pcep.OuterRadius
-					p0 = pcep.GenerateCurve(Points + 1)
+					Dim parallelCurve As New EpicycloidParallel(Cusps, Revolutions, Delta, k2)
+					scale = Radius / parallelCurve.OuterRadius
+					p0 = parallelCurve.GenerateCurve(Points + 1)
 				End If
 
 				' *************************************************************
