@@ -117,9 +117,9 @@ Public Class GradientPointAdjustor
         Dim valueBox As NumericUpDownEx = DirectCast(sender, NumericUpDownEx)
         Dim value As Integer = CInt(valueBox.Value)
         If value > MaxHueAdjustment Then
-            valueBox.Value = CDec(-179)
+            valueBox.Value = CDec(MinHueAdjustment)
         ElseIf value < MinHueAdjustment Then
-            valueBox.Value = CDec(180)
+            valueBox.Value = CDec(MaxHueAdjustment)
         Else
             ResetController()
         End If
