@@ -488,9 +488,9 @@ Public Class ColorBrowser
 
             ' Update RGB values from text fields and sync the HSL value
             m_CurrentColor.ResetRGB( _
-                Me.numRed.Value / 255, _
-                Me.numGreen.Value / 255, _
-                Me.numBlue.Value / 255)
+                Me.numRed.Value / MaxRGB, _
+                Me.numGreen.Value / MaxRGB, _
+                Me.numBlue.Value / MaxRGB)
 
             ' Update all fields except RGB
             FinishUpdate(UpdateMask.AllButRGB)
@@ -523,9 +523,9 @@ Public Class ColorBrowser
 
         ' Update RGB?
         If (mask And UpdateMask.RGB) <> 0 Then
-            Me.numRed.Value = CInt(m_CurrentColor.Red * 255)
-            Me.numGreen.Value = CInt(m_CurrentColor.Green * 255)
-            Me.numBlue.Value = CInt(m_CurrentColor.Blue * 255)
+            Me.numRed.Value = CInt(m_CurrentColor.Red * MaxRGB)
+            Me.numGreen.Value = CInt(m_CurrentColor.Green * MaxRGB)
+            Me.numBlue.Value = CInt(m_CurrentColor.Blue * MaxRGB)
         End If
 
         ' Update HSL?

@@ -75,11 +75,11 @@ Public Class GradientEditor
         Me.numOpacity.Minimum = 0
         Me.numOpacity.Maximum = MaxOpacity
         Me.numRed.Minimum = 0
-        Me.numRed.Maximum = 255
+        Me.numRed.Maximum = MaxRGB
         Me.numGreen.Minimum = 0
-        Me.numGreen.Maximum = 255
+        Me.numGreen.Maximum = MaxRGB
         Me.numBlue.Minimum = 0
-        Me.numBlue.Maximum = 255
+        Me.numBlue.Maximum = MaxRGB
         ' These limits are one step wider than the real hue range, so a spin past 359 or below 0
         ' still raises ValueChanged. HValueChanged then wraps the value around. Position and
         ' rotation use the same trick.
@@ -305,9 +305,9 @@ Public Class GradientEditor
             Me.m_SuspendEvents = True
             Dim c As ColorHSL = Me.m_CurrentPoint.ColorHSL
             Me.picPreview.BackColor = c.Color
-            Me.numRed.Value = CInt(c.Red * 255)
-            Me.numGreen.Value = CInt(c.Green * 255)
-            Me.numBlue.Value = CInt(c.Blue * 255)
+            Me.numRed.Value = CInt(c.Red * MaxRGB)
+            Me.numGreen.Value = CInt(c.Green * MaxRGB)
+            Me.numBlue.Value = CInt(c.Blue * MaxRGB)
             Me.numHue.Value = CInt(c.Hue)
             Me.numSaturation.Value = CInt(c.Saturation * 100)
             Me.numLightness.Value = CInt(c.Lightness * 100)
@@ -319,7 +319,7 @@ Public Class GradientEditor
         If Me.m_CurrentPoint IsNot Nothing AndAlso Not Me.m_SuspendEvents Then
             Me.m_SuspendEvents = True
             Dim v As Single = Me.m_CurrentPoint.Opacity
-            Me.numOpacity.Value = CInt(v * 255)
+            Me.numOpacity.Value = CInt(v * MaxOpacity)
             Me.m_SuspendEvents = False
         End If
     End Sub
@@ -342,9 +342,9 @@ Public Class GradientEditor
             Me.m_SuspendEvents = True
             Dim c As ColorHSL = ColorHSL.FromHSL(CSng(Me.numHue.Value), CSng(Me.numSaturation.Value / MaxSaturation), CSng(Me.numLightness.Value / MaxLightness))
             Me.picPreview.BackColor = c.Color
-            Me.numRed.Value = CInt(c.Red * 255)
-            Me.numGreen.Value = CInt(c.Green * 255)
-            Me.numBlue.Value = CInt(c.Blue * 255)
+            Me.numRed.Value = CInt(c.Red * MaxRGB)
+            Me.numGreen.Value = CInt(c.Green * MaxRGB)
+            Me.numBlue.Value = CInt(c.Blue * MaxRGB)
             With Me.m_CurrentPoint.ColorHSL
                 ' Applied as deltas from the current point's HSL, so every selected point shifts
                 ' by the same amount instead of all taking one colour. Saturation and lightness
