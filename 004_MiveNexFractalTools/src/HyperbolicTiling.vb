@@ -56,12 +56,12 @@ Partial Public Class HyperbolicTiling
         m_Center = Nothing
         m_RotateAboutEdge = Nothing
         m_Mobius = Nothing
-        m_Mobius0 = Nothing
+        m_MobiusInRadius = Nothing
         m_Weights = Nothing
         m_MobiusIndex = Nothing
         m_MobiusIndexPending = Nothing
         m_MobiusCount = 0
-        m_MobiusCount0 = 0
+        m_MobiusInRadiusCount = 0
         m_PointCount = 0
         m_SymmetryCount = 0
         m_PendingCount = 0
@@ -269,7 +269,7 @@ LabelExit:
         ' this m_Mobius covers one sector only.
         For j = 0 To m_MobiusCount - 1
             cTry = m_Mobius(j).Mobius.ForwardTransform0()
-            If j = 0 OrElse EdgeIndex0(cTry) Then
+            If j = 0 OrElse IsInSector0(cTry) Then
                 m_Mobius(c) = m_Mobius(j)
                 c = c + 1
             End If
@@ -316,9 +316,9 @@ LabelExit:
                 ErrorMessage = "HyperbolicTiling.InitializeWeights must be called before calling HyperbolicTiling.Apply."
                 Return False
             End If
-            z = Apply1(z, reflectOdd)
+            z = ApplyOrbital(z, reflectOdd)
         Else
-            z = Apply0(z, reflectOdd)
+            z = ApplyNonOrbital(z, reflectOdd)
         End If
         Return True
     End Function
@@ -335,11 +335,11 @@ LabelExit:
             End If
             Return m_SymmetryCount
         Else
-            If m_Mobius0 Is Nothing Then
+            If m_MobiusInRadius Is Nothing Then
                 ErrorMessage = "HyperbolicTiling.InitializeTransformations must be called before calling HyperbolicTiling.SymmetryCount."
                 Return 0
             End If
-            Return m_MobiusCount0
+            Return m_MobiusInRadiusCount
         End If
     End Function
 
@@ -349,9 +349,9 @@ LabelExit:
             Return 0
         End If
         If m_IsOrbital Then
-            Return PopulateSymmetryArray1(z, reflectOdd, symmetryArray)
+            Return PopulateSymmetryArrayOrbital(z, reflectOdd, symmetryArray)
         Else
-            Return PopulateSymmetryArray0(z, reflectOdd, symmetryArray)
+            Return PopulateSymmetryArrayNonOrbital(z, reflectOdd, symmetryArray)
         End If
     End Function
 
@@ -368,7 +368,7 @@ LabelExit:
         End If
 
         ' Optimize runs lazily on the first Apply or InitializeWeights and discards all sectors
-        ' but one. m_Mobius0 therefore has to be copied from the full list before that happens.
+        ' but one. m_MobiusInRadius therefore has to be copied from the full list before that happens.
         If m_IsOptimized Then
             ErrorMessage = "HyperbolicTiling.InitializeTransformations must be called before calling HyperbolicTiling.Apply or HyperbolicTiling.PopulateSymmetryArray."
             Return False
@@ -376,27 +376,27 @@ LabelExit:
 
         radiusSqr = radius * radius
 
-        m_MobiusCount0 = 0
+        m_MobiusInRadiusCount = 0
         For i = 0 To m_MobiusCount - 1
             ' Counts, then copies, the tiles of every sector whose center lies within the given
             ' radius of the origin.
             If m_Mobius(i).Delta <= radiusSqr Then
-                m_MobiusCount0 = m_MobiusCount0 + 1
+                m_MobiusInRadiusCount = m_MobiusInRadiusCount + 1
             End If
         Next i
-        ReDim m_Mobius0(m_MobiusCount0 - 1)
-        m_MobiusCount0 = 0
+        ReDim m_MobiusInRadius(m_MobiusInRadiusCount - 1)
+        m_MobiusInRadiusCount = 0
         For i = 0 To m_MobiusCount - 1
             If m_Mobius(i).Delta <= radiusSqr Then
-                m_Mobius0(m_MobiusCount0) = m_Mobius(i)
-                m_MobiusCount0 = m_MobiusCount0 + 1
+                m_MobiusInRadius(m_MobiusInRadiusCount) = m_Mobius(i)
+                m_MobiusInRadiusCount = m_MobiusInRadiusCount + 1
             End If
         Next i
 
         Return True
     End Function
 
-    Private Function Apply0(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean) As ComplexNumber
+    Private Function ApplyNonOrbital(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean) As ComplexNumber
         Dim iEdge As Integer, iTry As Integer
         Dim cTry As ComplexNumber
         Dim isInside As Boolean
@@ -461,23 +461,23 @@ LabelExit:
         Return z
     End Function
 
-    Private Function PopulateSymmetryArray0(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean, ByVal symmetryArray() As ComplexNumber) As Integer
+    Private Function PopulateSymmetryArrayNonOrbital(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean, ByVal symmetryArray() As ComplexNumber) As Integer
         Dim k, iTry, oddSum As Integer
         Dim iEdge As Integer
         Dim c As ComplexNumber
         Dim cn As ComplexNumber
 
-        If m_Mobius0 Is Nothing Then
+        If m_MobiusInRadius Is Nothing Then
             ErrorMessage = "HyperbolicTiling.InitializeTransformations must be called before calling HyperbolicTiling.PopulateSymmetryArray."
             Return 0
         End If
         ' The output holds two entries per tile: the point, then a number whose R part is Index
         ' (even p) or parity (odd p, even q). When both p and q are odd that number stays 0.
-        If symmetryArray.Length < 2 * m_MobiusCount0 Then
+        If symmetryArray.Length < 2 * m_MobiusInRadiusCount Then
             ErrorMessage = "HyperbolicTiling.PopulateSymmetryArray: the argument array is dimensioned too small."
             Return 0
         End If
-        z = Apply0(z, False)
+        z = ApplyNonOrbital(z, False)
         ' A point that cannot be folded returns 0 with an empty ErrorMessage, unlike the setup
         ' errors.
         If z.IsNaN() Then
@@ -486,9 +486,9 @@ LabelExit:
         End If
 
         k = 0
-        For iTry = 0 To m_MobiusCount0 - 1
+        For iTry = 0 To m_MobiusInRadiusCount - 1
             c = z
-            oddSum = Me.IsOdd + m_Mobius0(iTry).IsOdd
+            oddSum = Me.IsOdd + m_MobiusInRadius(iTry).IsOdd
             ' An oddSum of 2 means two odd steps, which counts as even.
             If oddSum = 1 Then
                 If reflectOdd AndAlso m_IsEvenQ Then
@@ -499,21 +499,21 @@ LabelExit:
             End If
             If m_IsEvenP Then
                 If oddSum = 0 Then
-                    iEdge = WrapQ(Me.Index - m_Mobius0(iTry).Index)
+                    iEdge = WrapQ(Me.Index - m_MobiusInRadius(iTry).Index)
                 Else
-                    iEdge = WrapQ(Me.Index + m_Mobius0(iTry).Index)
+                    iEdge = WrapQ(Me.Index + m_MobiusInRadius(iTry).Index)
                 End If
                 cn.R = iEdge
             ElseIf m_IsEvenQ Then
                 cn.R = oddSum
             End If
-            symmetryArray(k) = m_Mobius0(iTry).Mobius.InverseTransform(c)
+            symmetryArray(k) = m_MobiusInRadius(iTry).Mobius.InverseTransform(c)
             k = k + 1
             symmetryArray(k) = cn
             k = k + 1
         Next iTry
 
-        Return m_MobiusCount0
+        Return m_MobiusInRadiusCount
     End Function
 
 #End Region
@@ -529,8 +529,8 @@ LabelExit:
     Private m_DistanceToCenter As Double
     Private m_EdgeRadius As Double
     Private m_DistanceToMidpoint As Double
-    Private m_Mobius0() As Transform
-    Private m_MobiusCount0 As Integer
+    Private m_MobiusInRadius() As Transform
+    Private m_MobiusInRadiusCount As Integer
 
 
     Private Const m_PendingMax As Integer = 4000
@@ -635,8 +635,8 @@ LabelExit:
             cTry = m_Mobius(I).Mobius.ForwardTransform0()
             ' A tile whose center also falls in sector 0 after a ±2pi/p turn lies on the sector
             ' boundary. It is shared with the neighboring sector, so it counts at half weight.
-            If EdgeIndex0(ComplexNumber.Multiply(cTry, cisOuter)) OrElse _
-               EdgeIndex0(ComplexNumber.Multiply(cTry, cisInv1)) Then
+            If IsInSector0(ComplexNumber.Multiply(cTry, cisOuter)) OrElse _
+               IsInSector0(ComplexNumber.Multiply(cTry, cisInv1)) Then
                 area = 0.5
             Else
                 area = 1
@@ -741,7 +741,7 @@ LabelExit:
         Return a
     End Function
 
-    Private Function Apply1(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean) As ComplexNumber
+    Private Function ApplyOrbital(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean) As ComplexNumber
         Dim iTry, i As Integer
         Dim iHgh As Integer
         Dim random1 As Double
@@ -832,7 +832,7 @@ LabelExit:
         Return z
     End Function
 
-    Private Function PopulateSymmetryArray1(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean, ByVal symmetryArray() As ComplexNumber) As Integer
+    Private Function PopulateSymmetryArrayOrbital(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean, ByVal symmetryArray() As ComplexNumber) As Integer
 
         If m_Weights Is Nothing Then
             ErrorMessage = "HyperbolicTiling.InitializeWeights must be called before calling HyperbolicTiling.PopulateSymmetryArray."
@@ -1027,7 +1027,7 @@ NextTry:
         Return -1
     End Function
 
-    Private Function EdgeIndex0(ByVal z As ComplexNumber) As Boolean
+    Private Function IsInSector0(ByVal z As ComplexNumber) As Boolean
         Dim j0, j1 As Double
         Dim deltaR, deltaI As Double
 

@@ -211,9 +211,9 @@ Public Class SquareLimit
             Return False
         End If
         If m_IsOrbital Then
-            z = Apply1(z)
+            z = ApplyOrbital(z)
         Else
-            z = Apply0(z)
+            z = ApplyNonOrbital(z)
         End If
         Return True
     End Function
@@ -224,9 +224,9 @@ Public Class SquareLimit
             Return 0
         End If
         If m_IsOrbital Then
-            Return PopulateSymmetryArray1(z, symmetryArray)
+            Return PopulateSymmetryArrayOrbital(z, symmetryArray)
         Else
-            Return PopulateSymmetryArray0(z, symmetryArray)
+            Return PopulateSymmetryArrayNonOrbital(z, symmetryArray)
         End If
     End Function
 
@@ -237,7 +237,7 @@ Public Class SquareLimit
     ''' The first match in table order wins, so the order of m_Affine decides which copy a point is
     ''' assigned to.
     ''' </summary>
-    Private Function Apply0(ByVal z As ComplexNumber) As ComplexNumber
+    Private Function ApplyNonOrbital(ByVal z As ComplexNumber) As ComplexNumber
         If Not m_IsOptimized Then
             Optimize()
         End If
@@ -276,7 +276,7 @@ Public Class SquareLimit
         Return z
     End Function
 
-    Private Function PopulateSymmetryArray0(ByVal z As ComplexNumber, ByVal symmetryArray() As ComplexNumber) As Integer
+    Private Function PopulateSymmetryArrayNonOrbital(ByVal z As ComplexNumber, ByVal symmetryArray() As ComplexNumber) As Integer
     End Function
 
     ''' <summary>
@@ -320,10 +320,10 @@ Public Class SquareLimit
     Public Function InitializeWeights(ByVal power As Double) As Boolean
     End Function
 
-    Private Function Apply1(ByVal z As ComplexNumber) As ComplexNumber
+    Private Function ApplyOrbital(ByVal z As ComplexNumber) As ComplexNumber
     End Function
 
-    Private Function PopulateSymmetryArray1(ByVal z As ComplexNumber, ByVal symmetryArray() As ComplexNumber) As Integer
+    Private Function PopulateSymmetryArrayOrbital(ByVal z As ComplexNumber, ByVal symmetryArray() As ComplexNumber) As Integer
     End Function
 
     ''' <summary>
