@@ -13,9 +13,9 @@ Public Class CommonTools
   Private Shared m_SystemShupdownInProgress As Boolean = False
   Private Shared reBlockedExt As New Regex(BlockedExt, _
     RegexOptions.Compiled Or RegexOptions.IgnoreCase)
-  Private Shared StartMenuInternet0 As String = "HKEY_CURRENT_USER\Software" & _
+  Private Shared StartMenuInternetCurrentUser As String = "HKEY_CURRENT_USER\Software" & _
     "\Clients\StartMenuInternet"
-  Private Shared StartMenuInternet1 As String = "HKEY_LOCAL_MACHINE\Software" & _
+  Private Shared StartMenuInternetLocalMachine As String = "HKEY_LOCAL_MACHINE\Software" & _
     "\Clients\StartMenuInternet"
   Private Shared IE As String = "IEXPLORE.EXE"
   ' FILE AND DIRECTORY METHODS
@@ -369,32 +369,32 @@ Public Class CommonTools
     End Try
   End Sub
 
-  Private Shared Function DefaultBrowserName0() As String
+  Private Shared Function DefaultBrowserNameCurrentUser() As String
     Try
-      Return CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternet0, "", ""))
+      Return CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternetCurrentUser, "", ""))
     Catch ex As Exception
       Return Nothing
     End Try
   End Function
 
-  Private Shared Function DefaultBrowserName1() As String
+  Private Shared Function DefaultBrowserNameLocalMachine() As String
     Try
-      Return CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternet1, "", ""))
+      Return CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternetLocalMachine, "", ""))
     Catch ex As Exception
       Return Nothing
     End Try
   End Function
 
-  Private Shared Function DefaultBrowserPath0() As String
+  Private Shared Function DefaultBrowserPathCurrentUser() As String
     Dim browserPath As String
-    Dim browserName As String = DefaultBrowserName0()
+    Dim browserName As String = DefaultBrowserNameCurrentUser()
     If String.IsNullOrEmpty(browserName) Then Return Nothing
-    Dim regPath As String = CommonTools.StartMenuInternet0 & "\" & _
+    Dim regPath As String = CommonTools.StartMenuInternetCurrentUser & "\" & _
       browserName & "\shell\open\command"
     Try
       browserPath = CStr(My.Computer.Registry.GetValue(regPath, "", ""))
       If String.IsNullOrEmpty(browserPath) Then
-        browserPath = CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternet1 & _
+        browserPath = CStr(My.Computer.Registry.GetValue(CommonTools.StartMenuInternetLocalMachine & _
           "\" & browserName & "\shell\open\command", "", ""))
       End If
     Catch ex As Exception
@@ -403,11 +403,11 @@ Public Class CommonTools
     Return browserPath
   End Function
 
-  Private Shared Function DefaultBrowserPath1() As String
+  Private Shared Function DefaultBrowserPathLocalMachine() As String
     Dim browserPath As String
-    Dim browserName As String = DefaultBrowserName1()
+    Dim browserName As String = DefaultBrowserNameLocalMachine()
     If String.IsNullOrEmpty(browserName) Then Return Nothing
-    Dim regPath As String = CommonTools.StartMenuInternet1 & "\" & _
+    Dim regPath As String = CommonTools.StartMenuInternetLocalMachine & "\" & _
       browserName & "\shell\open\command"
     Try
       browserPath = CStr(My.Computer.Registry.GetValue(regPath, "", ""))
@@ -418,11 +418,11 @@ Public Class CommonTools
   End Function
 
   Private Shared Function DefaultBrowserPath() As String
-    Dim browserPath As String = CommonTools.DefaultBrowserPath0()
+    Dim browserPath As String = CommonTools.DefaultBrowserPathCurrentUser()
     ' The HKEY_CURRENT_USER lookup wins over the HKEY_LOCAL_MACHINE one. IEXPLORE.EXE is the last
     ' resort.
     If Not String.IsNullOrEmpty(browserPath) Then Return browserPath
-    browserPath = CommonTools.DefaultBrowserPath1()
+    browserPath = CommonTools.DefaultBrowserPathLocalMachine()
     If Not String.IsNullOrEmpty(browserPath) Then Return browserPath
     Return CommonTools.IE
   End Function
