@@ -80,8 +80,8 @@ Public Class DataTable
     Public Overloads Function Clone() As DataTable
         Clone = New DataTable(Me)
     End Function
-    Private Overloads Function Clone1() As Object Implements ICloneable.Clone
-        Clone1 = Clone()
+    Private Overloads Function ICloneable_Clone() As Object Implements ICloneable.Clone
+        ICloneable_Clone = Clone()
     End Function
 
     ' Compile

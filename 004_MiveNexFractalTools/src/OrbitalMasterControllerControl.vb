@@ -189,7 +189,7 @@ Partial Public Class OrbitalMasterControllerControl : Implements IObjectControl
     End If
     Return False
   End Function
-  Private Sub CodeView1(ByVal enabled As Boolean) Implements IObjectControl.CodeView
+  Private Sub IObjectControl_CodeView(ByVal enabled As Boolean) Implements IObjectControl.CodeView
     CodeView(enabled)
   End Sub
 #End Region

@@ -283,7 +283,7 @@ Partial Public Class ProcessingInstructionsProperties
         ''' <summary>
         ''' ICloneable callers get the typed Clone, so both routes copy deeply in the same way.
         ''' </summary>
-        Private Overloads Function Clone1() As Object Implements System.ICloneable.Clone
+        Private Overloads Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
             Return Clone()
         End Function   'Clone
 

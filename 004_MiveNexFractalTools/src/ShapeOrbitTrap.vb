@@ -107,11 +107,11 @@ Namespace MiveNex.FractalTools
         ''' <summary>
         ''' The typed Clone serves the Clone members of both interfaces.
         ''' </summary>
-        Private Function Clone2() As Object Implements System.ICloneable.Clone
+        Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
             Return Clone()
         End Function
 
-        Private Function Clone3() As IOrbitTrap Implements IOrbitTrap.Clone
+        Private Function IOrbitTrap_Clone() As IOrbitTrap Implements IOrbitTrap.Clone
             Return Clone()
         End Function
 

@@ -150,7 +150,7 @@ Public Class ShapeOrbitTrapEditor
         Return m_ControlSize
     End Function
 
-    Private Sub UpdateData2() Implements IPropertiesEditor.UpdateData
+    Private Sub IPropertiesEditor_UpdateData() Implements IPropertiesEditor.UpdateData
         Call UpdateData()
     End Sub
 
