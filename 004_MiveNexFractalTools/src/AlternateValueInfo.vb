@@ -508,9 +508,9 @@ Public Class AlternateValueInfo
     ''' GenerateSamples caches the fractal, resets the processors and flags, and reads every symbol.
     ''' NormalizeData uses the fractal cached by that step, so GenerateSamples must run first.
     ''' </summary>
-    Public Sub Solidify(ByVal f As Fractal, ByVal step0 As Fractal.ProcessingStep)
+    Public Sub Solidify(ByVal f As Fractal, ByVal processingStep As Fractal.ProcessingStep)
 
-        Select Case step0
+        Select Case processingStep
 
             Case Fractal.ProcessingStep.GenerateSamples
 

@@ -148,8 +148,8 @@ Public Class Classic
     ''' MapToImage uses the fractal stored during NormalizeData and ignores f. NormalizeData must be
     ''' solidified first, or m_Fractal is Nothing here.
     ''' </summary>
-    Public Sub Solidify(ByVal f As Fractal, ByVal step0 As Fractal.ProcessingStep)
-        Select Case step0
+    Public Sub Solidify(ByVal f As Fractal, ByVal processingStep As Fractal.ProcessingStep)
+        Select Case processingStep
             Case Fractal.ProcessingStep.NormalizeData
                 m_Fractal = f
                 ClassicOutsideNormalizer.Solidify( _

@@ -725,9 +725,9 @@ FullyOpaque:
         SamplePointSize = PixelSize / scaleFactor
     End Sub
 
-    Private Sub SolidifyClassicFractal(ByVal step0 As ProcessingStep)
+    Private Sub SolidifyClassicFractal(ByVal processingStep As ProcessingStep)
 
-        If step0 = ProcessingStep.GenerateSamples Then
+        If processingStep = ProcessingStep.GenerateSamples Then
 
             ComputeOrbitTrapImageOnTheFly = ComputeOrbitTrapImageOnTheFlyRequired(Me)
             InitializeSampleInfo()
@@ -814,26 +814,26 @@ FullyOpaque:
 
         ' Alternate1 and Alternate2 are solidified on every step, while Classic and OrbitTrap are
         ' solidified only when their mode is not None.
-        Alternate1.Solidify(Me, step0)
-        Alternate2.Solidify(Me, step0)
+        Alternate1.Solidify(Me, processingStep)
+        Alternate2.Solidify(Me, processingStep)
         If ClassicProcessing <> ProcessingMode.None Then
-            Classic.Solidify(Me, step0)
+            Classic.Solidify(Me, processingStep)
         End If
 
         If OrbitTrapProcessing <> ProcessingMode.None Then
-            OrbitTrap.Solidify(Me, step0)
+            OrbitTrap.Solidify(Me, processingStep)
         End If
         ' These flags read the per-algorithm objects, so they are set after those objects have
         ' been solidified for this step.
-        If step0 = ProcessingStep.GenerateSamples Then
+        If processingStep = ProcessingStep.GenerateSamples Then
             m_OrbitTransformationRequired = OrbitTransformation.IsRequired AndAlso OrbitTransformationRequired()
             m_TriangleMetricRequired = TriangleMetricRequired()
         End If
     End Sub
 
-    Private Sub SolidifyOrbitalFractal(ByVal step0 As ProcessingStep)
+    Private Sub SolidifyOrbitalFractal(ByVal processingStep As ProcessingStep)
 
-        Select Case step0
+        Select Case processingStep
             ' Only GenerateSamples rebuilds sample sizes and the orbital equation; every other
             ' step re-solidifies Orbital only.
             Case ProcessingStep.GenerateSamples
@@ -845,14 +845,14 @@ FullyOpaque:
                 OrbitalEquation.Solidify(Me, m_OrbitalEquationOperands)
                 OperandZ.IsReadOnly = True
 
-                Orbital.Solidify(Me, step0)
+                Orbital.Solidify(Me, processingStep)
                 OrbitTransformation.Solidify(Me, True)
                 TriangleMetricSet.Solidify(Me)
                 m_OrbitTransformationRequired = OrbitTransformation.IsRequired AndAlso OrbitalOrbitTransformationRequired()
                 m_TriangleMetricRequired = OrbitalTriangleMetricRequired()
 
             Case Else
-                Orbital.Solidify(Me, step0)
+                Orbital.Solidify(Me, processingStep)
         End Select
 
     End Sub

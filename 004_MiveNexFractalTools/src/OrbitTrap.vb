@@ -562,8 +562,8 @@ Public Class OrbitTrap
    ''' Like Classic.Solidify, each step prepares only what its stage reads. The sorting directives
    ''' reorder m_TrapIdx, so only they reset it for every point.
    ''' </summary>
-   Public Sub Solidify(ByVal f As Fractal, ByVal step0 As Fractal.ProcessingStep)
-      Select Case step0
+   Public Sub Solidify(ByVal f As Fractal, ByVal processingStep As Fractal.ProcessingStep)
+      Select Case processingStep
          Case Fractal.ProcessingStep.GenerateSamples
             m_Fractal = f
             OrbitTrapArray.Solidify(m_Fractal, False, False)

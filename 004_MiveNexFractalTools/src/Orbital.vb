@@ -334,8 +334,8 @@ Public Class Orbital
     ''' Only GenerateSamples stores f; the later steps use that stored fractal and ignore their own
     ''' f, so GenerateSamples must run on this instance first or m_Fractal is still Nothing.
     ''' </summary>
-    Public Sub Solidify(ByVal f As Fractal, ByVal step0 As Fractal.ProcessingStep)
-        Select Case step0
+    Public Sub Solidify(ByVal f As Fractal, ByVal processingStep As Fractal.ProcessingStep)
+        Select Case processingStep
             Case Fractal.ProcessingStep.GenerateSamples
                 m_Fractal = f
                 OrbitVariation.Solidify(m_Fractal, True)
