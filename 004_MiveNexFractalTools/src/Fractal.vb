@@ -231,7 +231,7 @@ Partial Public Class Fractal
         ' Indexes 0 to 14 cover the fifteen fixed expressions in
         ' MagnitudeValueExpressionMapDescriptors. The sixteenth entry, "Magnitude Expression" at
         ' index 15, is outside this range.
-        If i < 0 OrElse i > 14 Then Return False
+        If i < 0 OrElse i > MagnitudeValueExpressionMap.XmulY Then Return False
         Return True
     End Function
 
@@ -365,7 +365,7 @@ Partial Public Class Fractal
 
     Public Shared Function IsValidMagnitudeReferencePoint(ByVal i As Integer) As Boolean
         ' Indexes 0 to 3 match the four entries of MagnitudeReferencePointMapDescriptors.
-        If i < 0 OrElse i > 3 Then Return False
+        If i < 0 OrElse i > MagnitudeReferencePointMap.PreviousAngleCurrentMagnitude Then Return False
         Return True
     End Function
 
@@ -376,7 +376,7 @@ Partial Public Class Fractal
 
     Public Shared Function IsValidAngleReferencePoint(ByVal i As Integer) As Boolean
         ' Indexes 0 to 2 match the three entries of AngleReferencePointMapDescriptors.
-        If i < 0 OrElse i > 2 Then Return False
+        If i < 0 OrElse i > AngleReferencePointMap.SecondPreviousOrbitPoint Then Return False
         Return True
     End Function
 
