@@ -294,12 +294,12 @@ Namespace MiveNex.FractalTools
                 If ArrayIdentifierMatch(sym, s, pos, arrayIndex, objectReferenceContext, complexReferenceContext) Then
                     ' ReferenceCount rises on every successful lookup, including the retry that
                     ' follows an implicit creation.
-                    DirectCast(sym, ComplexSymbol).ReferenceCount += 1
+                    sym.ReferenceCount += 1
                     arrayContext = True
                     Return sym
                 End If
                 If IdentifierMatch(sym, s, pos, objectReferenceContext, complexReferenceContext) Then
-                    DirectCast(sym, ComplexSymbol).ReferenceCount += 1
+                    sym.ReferenceCount += 1
                     arrayContext = False
                     Return sym
                 End If
@@ -311,7 +311,7 @@ Namespace MiveNex.FractalTools
             If id IsNot Nothing Then
                 sym = symbolTable.LookupSymbol(id)
                 If sym IsNot Nothing Then
-                    DirectCast(sym, ComplexSymbol).ReferenceCount += 1
+                    sym.ReferenceCount += 1
                     objectReferenceContext = -1
                     complexReferenceContext = ComplexExprNode.ComplexContext.Complex
                     arrayContext = False
@@ -335,7 +335,7 @@ Namespace MiveNex.FractalTools
                 sym = m_SymbolTable.LookupSymbol(name)
             End If
             If sym IsNot Nothing Then
-                DirectCast(sym, ComplexSymbol).ReferenceCount += 1
+                sym.ReferenceCount += 1
             End If
             Return sym
         End Function

@@ -234,7 +234,7 @@ Public Class OrbitTrapValueBlend
             If bErr Then
                 mean = 0
             Else
-                mean = CType(sum / count, Double)
+                mean = sum / count
             End If
 
             ' Both are reused by the main loop, which must start from zero.
@@ -701,7 +701,7 @@ Public Class OrbitTrapValueBlend
 
                 ' Population variance divides by count. For 1 and 3: mean 2, (1 + 1) / 2 = 1.
                 Case BlendType.Variance
-                    value = CType(sum / count, Double)
+                    value = sum / count
             End Select
         End If
 
@@ -715,7 +715,7 @@ Public Class OrbitTrapValueBlend
             Case BlendSampleMap.MinimumDelta
                 If Not FailNonZero Then
                     For i = 0 To count - 1
-                        absValue = CType(value - trapped(i).TrapValue, Double)
+                        absValue = value - trapped(i).TrapValue
 
                         If absValue < 0 Then
                             absValue = -absValue
@@ -732,7 +732,7 @@ Public Class OrbitTrapValueBlend
             Case BlendSampleMap.MaximumDelta
                 If Not FailNonZero Then
                     For i = 0 To count - 1
-                        absValue = CType(value - trapped(i).TrapValue, Double)
+                        absValue = value - trapped(i).TrapValue
 
                         If absValue < 0 Then
                             absValue = -absValue

@@ -959,7 +959,7 @@ Public Class OrbitalEquation
 	End Function
 
 	Private Function Data() As Object Implements IProcessingInstructionsOwner.Data
-		Return CType(Me, OrbitalEquation)
+		Return Me
 	End Function
 
 	Private Function HelpPath() As String Implements IProcessingInstructionsOwner.HelpPath

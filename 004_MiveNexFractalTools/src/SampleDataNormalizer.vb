@@ -549,7 +549,7 @@ Public Class SampleDataNormalizer
     Public Sub ComputeRange(ByRef min As Double, ByRef max As Double, ByRef total As Integer)
         ' Index data is taken from 0 to 2^15 - 1 (32767), zeros included. min is then forced to 0,
         ' so the index scale always starts at zero whatever the smallest sample.
-        ComputeRange(Region.All, CDbl(0.0), CDbl(2 ^ 15 - 1), False, min, max, total)
+        ComputeRange(Region.All, 0.0, 2 ^ 15 - 1, False, min, max, total)
         min = 0.0
     End Sub
 
@@ -727,7 +727,7 @@ Public Class SampleDataNormalizer
                 'compute a *linear* histogram
                 ComputeHistogram(rgn, min, max, cutoffexcludezero, Tfun.Linear, Nothing, buckets, m_BucketCount)
                 'performs a cumulative sum of relative frequencies
-                granularity = CDbl(1.0) / cutoffCount
+                granularity = 1.0 / cutoffCount
                 accumulator = 0.0
                 For bucket = 0 To m_BucketCount - 1
                     accumulator += buckets(bucket)
@@ -735,7 +735,7 @@ Public Class SampleDataNormalizer
                 Next bucket
             Else
                 'linear values
-                granularity = CDbl(1.0) / (m_BucketCount - 1)
+                granularity = 1.0 / (m_BucketCount - 1)
                 For bucket = 0 To m_BucketCount - 1
                     buckets(bucket) = bucket * granularity
                 Next bucket
@@ -789,7 +789,7 @@ Public Class SampleDataNormalizer
             target += CInt(buckets(bucket))
 
             'narrow in
-            granularity = (maxvalue - minvalue) / CDbl(10000.0)
+            granularity = (maxvalue - minvalue) / 10000.0
             lowvalue = minvalue + granularity * bucket
             highvalue = minvalue + granularity * (bucket + 1)
             ComputeRange(Region.All, lowvalue, highvalue, False, minvalue, maxvalue, cutoffCount)
@@ -836,7 +836,7 @@ Public Class SampleDataNormalizer
             target += CInt(buckets(bucket))
 
             'narrow in
-            granularity = (maxvalue - minvalue) / CDbl(10000.0)
+            granularity = (maxvalue - minvalue) / 10000.0
             lowvalue = minvalue + (granularity * bucket)
             highvalue = minvalue + (granularity * (bucket + 1))
             ' This re-measures the real min and max inside the chosen bucket; both limits are
