@@ -90,10 +90,10 @@ Public Class Blend
         Dim Infinity, NaN As Boolean
         Dim best As Double = Double.MaxValue
         Dim product As Double = 1
-        Dim Sign, i As Integer, r, num, den, sum2 As Double, inv As Double = Double.MaxValue
+        Dim Sign, i As Integer, num, den, sum2 As Double, inv As Double = Double.MaxValue
 
         sum2 = 0
-        Dim sum, numr, numi, denr, deni, sqmod, val, lam, asinr, sinhr, coshr, tanr, tanhr As Double
+        Dim sum, numr, denr, sqmod, val, lam, asinr, sinhr, coshr, tanr, tanhr As Double
         ' Variance needs the mean before the squared deviations, so this first pass stores it in
         ' asinr. An infinite value makes that mean 0.
         If Blend = BlendType.Variance Then

@@ -107,14 +107,13 @@ Partial Public Class HyperbolicTiling
     End Function
 
     Private Sub Initialize()
-        Dim i, j, k, iCenter As Integer, m As Integer, omega, omegaA As Double
+        Dim i, j, k, iCenter As Integer, m As Integer, omegaA As Double
         Dim iQ, iTry As Integer
         Dim cis As ComplexNumber
         Dim otherVertex As ComplexNumber
         Dim cMobius As MobiusTransform
         Dim transMobius As MobiusTransform
         Dim rotMobius As MobiusTransform
-        Dim delta As Double
         Dim distsqr0 As Double
         Dim cTry As ComplexNumber
         Dim c As ComplexNumber
@@ -398,7 +397,6 @@ LabelExit:
 
     Private Function ApplyNonOrbital(ByVal z As ComplexNumber, ByVal reflectOdd As Boolean) As ComplexNumber
         Dim iEdge As Integer, iTry As Integer
-        Dim cTry As ComplexNumber
         Dim isInside As Boolean
         Dim c As ComplexNumber
 

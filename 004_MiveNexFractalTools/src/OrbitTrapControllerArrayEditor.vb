@@ -238,9 +238,8 @@ Public Class OrbitTrapControllerArrayEditor
 #Region " Private Event Handlers "
 
     Private Sub tbToolbar_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbToolbar.ButtonClick
-        Dim True_ As Boolean = True
         ' Runs the first Case whose Is test is true.
-        Select Case True_
+        Select Case True
             Case e.Button Is tbNew : HandleCommand_New()
             Case e.Button Is tbCut : HandleCommand_Cut()
             Case e.Button Is tbCopy : HandleCommand_Copy()
