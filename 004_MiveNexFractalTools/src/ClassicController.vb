@@ -109,7 +109,7 @@ Namespace MiveNex.FractalTools
 
         Public Id As Guid
         Public Title As String = "My Controller"
-        Public OpacityFactor As Single = 1
+        Public OpacityFactor As Single = Default_OpacityFactor
 
         Public ClearMSetPoints As Boolean = True
 
@@ -119,11 +119,11 @@ Namespace MiveNex.FractalTools
         Public Instructions As ProcessingInstructions
 
         Public ColorSpace As ColorSpaceMap = ColorSpaceMap.HSL
-        Public HueAdjustment As Integer = 0
-        Public SaturationAdjustment As Integer = 0
-        Public LightnessAdjustment As Integer = 0
-        Public ContrastAdjustment As Single = 1
-        Public ContrastAdjustmentCenter As Single = 0.5
+        Public HueAdjustment As Integer = Default_HueAdjustment
+        Public SaturationAdjustment As Integer = Default_SaturationAdjustment
+        Public LightnessAdjustment As Integer = Default_LightnessAdjustment
+        Public ContrastAdjustment As Single = Default_ContrastAdjustment
+        Public ContrastAdjustmentCenter As Single = Default_ContrastAdjustmentCenter
         Public BrightnessCorrection As Single = Default_BrightnessCorrection
         Public ContrastCorrection As Single = Default_ContrastCorrection
         Public ContrastCenter As Single = Default_ContrastCenter

@@ -347,31 +347,31 @@ Namespace MiveNex.FractalTools
 
             ' The default arguments here must equal the Default_ constants. Some are written as
             ' literals and have to be kept in step by hand.
-            xtw.SaveAttribute("OpacityFactor", OpacityFactor, 1.0!)
-            xtw.SaveAttribute("OpacityMin", OpacityMin, 1.0!)
-            xtw.SaveAttribute("OpacityMax", OpacityMax, 1.0!)
-            xtw.SaveAttribute("OpacityDecay", OpacityDecay, 1.0!)
+            xtw.SaveAttribute("OpacityFactor", OpacityFactor, Default_OpacityFactor)
+            xtw.SaveAttribute("OpacityMin", OpacityMin, Default_OpacityMin)
+            xtw.SaveAttribute("OpacityMax", OpacityMax, Default_OpacityMax)
+            xtw.SaveAttribute("OpacityDecay", OpacityDecay, Default_OpacityDecay)
 
             ' Enums are stored by member name, so renaming a member changes the saved text.
             xtw.SaveAttribute("ColorSpace", ColorSpace.ToString, ColorSpaceMap.HSL.ToString)
-            xtw.SaveAttribute("HueAdjustment", HueAdjustment, 0)
-            xtw.SaveAttribute("SaturationAdjustment", SaturationAdjustment, 0)
-            xtw.SaveAttribute("LightnessAdjustment", LightnessAdjustment, 0)
+            xtw.SaveAttribute("HueAdjustment", HueAdjustment, Default_HueAdjustment)
+            xtw.SaveAttribute("SaturationAdjustment", SaturationAdjustment, Default_SaturationAdjustment)
+            xtw.SaveAttribute("LightnessAdjustment", LightnessAdjustment, Default_LightnessAdjustment)
 
-            xtw.SaveAttribute("ContrastAdjustment", ContrastAdjustment, 1.0!)
-            xtw.SaveAttribute("ContrastAdjustmentCenter", ContrastAdjustmentCenter, 0.5!)
-            xtw.SaveAttribute("BrightnessCorrection", BrightnessCorrection, 0.0!)
-            xtw.SaveAttribute("ContrastCorrection", ContrastCorrection, 1.0!)
-            xtw.SaveAttribute("ContrastCenter", ContrastCenter, 0.5!)
+            xtw.SaveAttribute("ContrastAdjustment", ContrastAdjustment, Default_ContrastAdjustment)
+            xtw.SaveAttribute("ContrastAdjustmentCenter", ContrastAdjustmentCenter, Default_ContrastAdjustmentCenter)
+            xtw.SaveAttribute("BrightnessCorrection", BrightnessCorrection, Default_BrightnessCorrection)
+            xtw.SaveAttribute("ContrastCorrection", ContrastCorrection, Default_ContrastCorrection)
+            xtw.SaveAttribute("ContrastCenter", ContrastCenter, Default_ContrastCenter)
             xtw.SaveAttribute("ContrastLuminance", ContrastLuminance, False)
-            xtw.SaveAttribute("GammaCorrection", GammaCorrection, 1.0!)
+            xtw.SaveAttribute("GammaCorrection", GammaCorrection, Default_GammaCorrection)
 
             ' Depth settings are written only when ApplyDepth is on; with it off they are left out
             ' of the file entirely.
             xtw.SaveAttribute("ApplyDepth", ApplyDepth, True)
             If ApplyDepth Then
-                xtw.SaveAttribute("DepthPower", DepthPower, 1.0!)
-                xtw.SaveAttribute("DepthFactor", DepthFactor, 0.8!)
+                xtw.SaveAttribute("DepthPower", DepthPower, Default_DepthPower)
+                xtw.SaveAttribute("DepthFactor", DepthFactor, Default_DepthFactor)
                 xtw.SaveAttribute("HighlightDepth", HighlightDepth, False)
             End If
 
@@ -385,14 +385,14 @@ Namespace MiveNex.FractalTools
                 xtw.SaveAttribute("SpecularN", SpecularN, Default_SpecularN)
                 xtw.SaveAttribute("Curvature", Curvature, Default_Curvature)
                 xtw.SaveAttribute("Style3D", Style3D.ToString, Style3DType.Rounded.ToString)
-                xtw.SaveAttribute("Shadow", Shadow, 0.5!)
-                xtw.SaveAttribute("ShadowCycles", ShadowCycles, 0)
+                xtw.SaveAttribute("Shadow", Shadow, Default_Shadow)
+                xtw.SaveAttribute("ShadowCycles", ShadowCycles, Default_ShadowCycles)
                 xtw.SaveAttribute("Peak", Peak.ToString, OrbitTrapArray.PeakType.Center.ToString)
                 xtw.SaveAttribute("PeakArgS", PeakArgS, Default_PeakArgS)
-                xtw.SaveAttribute("PeakArgN", PeakArgN, 4)
+                xtw.SaveAttribute("PeakArgN", PeakArgN, Default_PeakArgN)
                 xtw.SaveAttribute("ApplyDepth3D", ApplyDepth3D, False)
-                xtw.SaveAttribute("DepthPower3D", DepthPower3D, 1.0!)
-                xtw.SaveAttribute("DepthFactor3D", DepthFactor3D, 0.8!)
+                xtw.SaveAttribute("DepthPower3D", DepthPower3D, Default_DepthPower3D)
+                xtw.SaveAttribute("DepthFactor3D", DepthFactor3D, Default_DepthFactor3D)
             End If
 
             GradientArray.Save(xtw)

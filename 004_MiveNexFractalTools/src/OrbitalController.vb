@@ -131,22 +131,22 @@ Namespace MiveNex.FractalTools
             ' Enums are written by name and compared against the default's name.
             xtw.SaveAttribute("OpacityMapping", OpacityMapping.ToString, OpacityMap.None.ToString)
             xtw.SaveAttribute("InvertOpacity", InvertOpacity, False)
-            xtw.SaveAttribute("OpacityFactor", OpacityFactor, 0.5!)
-            xtw.SaveAttribute("AttractorOpacityAdjustmentCount", AttractorOpacityAdjustmentCount, 0)
+            xtw.SaveAttribute("OpacityFactor", OpacityFactor, Default_OpacityFactor)
+            xtw.SaveAttribute("AttractorOpacityAdjustmentCount", AttractorOpacityAdjustmentCount, Default_AttractorOpacityAdjustmentCount)
             ' Written as index:value pairs with zeros left out. Example: {0, 25, 0, -10} becomes
             ' "1:25,3:-10".
             xtw.SaveAttribute("AttractorOpacityAdjustment", AttractorOpacityAdjustmentToString(AttractorOpacityAdjustment, AttractorOpacityAdjustmentCount), "")
             xtw.SaveAttribute("AdjustDepth", AdjustDepth, True)
             If AdjustDepth Then
                 xtw.SaveAttribute("ScaleDepth", ScaleDepth, False)
-                xtw.SaveAttribute("MinDepth", MinDepth, 0.4!)
-                xtw.SaveAttribute("MaxDepth", MaxDepth, 1!)
+                xtw.SaveAttribute("MinDepth", MinDepth, Default_MinDepth)
+                xtw.SaveAttribute("MaxDepth", MaxDepth, Default_MaxDepth)
                 DepthTransferProcessor.Save(xtw)
             End If
             xtw.SaveAttribute("AdjustLightness", AdjustLightness, True)
             If AdjustLightness Then
                 xtw.SaveAttribute("ScaleLightness", ScaleLightness, False)
-                xtw.SaveAttribute("MinLightness", MinLightness, 0.4!)
+                xtw.SaveAttribute("MinLightness", MinLightness, Default_MinLightness)
                 xtw.SaveAttribute("MaxLightness", MaxLightness, Default_MaxLightness)
                 LightnessTransferProcessor.Save(xtw)
             End If
@@ -155,7 +155,7 @@ Namespace MiveNex.FractalTools
             xtw.SaveAttribute("HueAdjustment", HueAdjustment, Default_HueAdjustment)
             xtw.SaveAttribute("SaturationAdjustment", SaturationAdjustment, Default_SaturationAdjustment)
             xtw.SaveAttribute("LightnessAdjustment", LightnessAdjustment, Default_LightnessAdjustment)
-            xtw.SaveAttribute("ContrastAdjustment", ContrastAdjustment, 1!)
+            xtw.SaveAttribute("ContrastAdjustment", ContrastAdjustment, Default_ContrastAdjustment)
             xtw.SaveAttribute("ContrastAdjustmentCenter", ContrastAdjustmentCenter, Default_ContrastAdjustmentCenter)
             xtw.SaveAttribute("BrightnessCorrection", BrightnessCorrection, Default_BrightnessCorrection)
             xtw.SaveAttribute("ContrastCorrection", ContrastCorrection, Default_ContrastCorrection)
@@ -1099,31 +1099,31 @@ Namespace MiveNex.FractalTools
         Public BlendColors As Boolean = True
         Public OpacityMapping As OpacityMap = OpacityMap.None
         Public InvertOpacity As Boolean = False
-        Public OpacityFactor As Single = 0.5
-        Public AttractorOpacityAdjustmentCount As Integer = 0
+        Public OpacityFactor As Single = Default_OpacityFactor
+        Public AttractorOpacityAdjustmentCount As Integer = Default_AttractorOpacityAdjustmentCount
         Public AttractorOpacityAdjustment() As Integer = AttractorOpacityAdjustmentFromString("", 0)
         Public GradientArray As New GradientArray
         Public TextureArray As New TextureArray()
         Public Instructions As ProcessingInstructions
         Public ColorSpace As ColorSpaceMap = ColorSpaceMap.HSL
-        Public HueAdjustment As Integer = 0
-        Public SaturationAdjustment As Integer = 0
-        Public LightnessAdjustment As Integer = 0
-        Public ContrastAdjustment As Single = 1.0!
-        Public ContrastAdjustmentCenter As Single = 0.5!
-        Public BrightnessCorrection As Single = 0!
-        Public ContrastCorrection As Single = 2.0!
-        Public ContrastCenter As Single = 0.5!
+        Public HueAdjustment As Integer = Default_HueAdjustment
+        Public SaturationAdjustment As Integer = Default_SaturationAdjustment
+        Public LightnessAdjustment As Integer = Default_LightnessAdjustment
+        Public ContrastAdjustment As Single = Default_ContrastAdjustment
+        Public ContrastAdjustmentCenter As Single = Default_ContrastAdjustmentCenter
+        Public BrightnessCorrection As Single = Default_BrightnessCorrection
+        Public ContrastCorrection As Single = Default_ContrastCorrection
+        Public ContrastCenter As Single = Default_ContrastCenter
         Public ContrastLuminance As Boolean = False
-        Public GammaCorrection As Single = 2
+        Public GammaCorrection As Single = Default_GammaCorrection
         Public AdjustDepth As Boolean = True
         Public ScaleDepth As Boolean = False
-        Public MinDepth As Single = 0.4!
-        Public MaxDepth As Single = 1.0!
+        Public MinDepth As Single = Default_MinDepth
+        Public MaxDepth As Single = Default_MaxDepth
         Public DepthTransferProcessor As New TransferProcessor("Depth", TransferFunction.TransferFunctionType.Power, 4)
         Public AdjustLightness As Boolean = True
         Public ScaleLightness As Boolean = False
-        Public MinLightness As Single = 0.4!
+        Public MinLightness As Single = Default_MinLightness
         Public MaxLightness As Single = Default_MaxLightness
         Public LightnessTransferProcessor As New TransferProcessor("Lightness", TransferFunction.TransferFunctionType.Power, 4)
         Public DepthLightnessBlend As DepthLightnessBlendType = DepthLightnessBlendType.DensityMapDepthToLightness

@@ -53,7 +53,7 @@ Namespace MiveNex.FractalTools
       If xtr.IsElement(ElementName) Then
         LoadCurveAttributes(xtr)
         Points = xtr.LoadAttribute("Points", Default_Points)
-        ' The literal 1 here and in Save equals Default_PointStep. Load and Save must pass the
+        ' The literal 1 here equals Default_PointStep, which Save passes. Load and Save must pass the
         ' same default for each attribute.
         PointStep = xtr.LoadAttribute("PointStep", 1)
         Numerator = xtr.LoadAttribute("Numerator", Default_Numerator)
@@ -76,7 +76,7 @@ Namespace MiveNex.FractalTools
 
       SaveCurveAttributes(xtw)
       xtw.SaveAttribute("Points", Points, Default_Points)
-      xtw.SaveAttribute("PointStep", PointStep, 1)
+      xtw.SaveAttribute("PointStep", PointStep, Default_PointStep)
       xtw.SaveAttribute("Numerator", Numerator, Default_Numerator)
       xtw.SaveAttribute("Denominator", Denominator, Default_Denominator)
       xtw.SaveAttribute("Radius", Radius, Default_Radius)
