@@ -788,7 +788,7 @@ Namespace MiveNex.FractalTools
                 Select Case Me.ColorSpace
                     Case ColorSpaceMap.HSL
                         Dim cHSL As ColorHSL = ColorHSL.FromImageRGB(sampleRGB)
-                        Dim neglH As Single
+                        Dim adjustment As Single
                         ' A nonzero Single reads as True. The wrap adds or subtracts 360 only
                         ' once, so the hue stays in 0..359 only while the adjustment is within
                         ' ±360.
@@ -797,19 +797,19 @@ Namespace MiveNex.FractalTools
                             If cHSL.Hue < 0 Then cHSL.Hue += 360
                             If cHSL.Hue >= 360 Then cHSL.Hue -= 360
                         End If
-                        neglH = Me.m_SaturationAdjustment
+                        adjustment = Me.m_SaturationAdjustment
                         ' Setting values of ±100 become ±1. Positive values move saturation toward
                         ' 1 and negative values scale it down. Example: S 0.4 at +50 gives 0.7,
                         ' and at -50 gives 0.2.
-                        If neglH > 0 Then ' additive relationship
+                        If adjustment > 0 Then ' additive relationship
                             cHSL.Saturation += (1 - cHSL.Saturation) * Me.m_SaturationAdjustment
-                        ElseIf neglH < 0 Then
+                        ElseIf adjustment < 0 Then
                             cHSL.Saturation *= 1 + Me.m_SaturationAdjustment
                         End If
-                        neglH = Me.m_LightnessAdjustment
-                        If neglH > 0 Then ' additive relationship
+                        adjustment = Me.m_LightnessAdjustment
+                        If adjustment > 0 Then ' additive relationship
                             cHSL.Lightness = cHSL.Lightness + ((1 - cHSL.Lightness) * Me.m_LightnessAdjustment)
-                        ElseIf neglH < 0 Then ' multiplicative relationship
+                        ElseIf adjustment < 0 Then ' multiplicative relationship
                             cHSL.Lightness = cHSL.Lightness * (1 + Me.m_LightnessAdjustment)
                         End If
                         ' Stretches lightness about the centre and clamps it to 0..1. Example: L
@@ -826,22 +826,22 @@ Namespace MiveNex.FractalTools
                         sampleRGB.Blue = CByte(cHSL.Blue * 255)
                     Case ColorSpaceMap.HSV
                         Dim HSV As ColorHSV = ColorHSV.FromImageRGB(sampleRGB)
-                        Dim neglH As Single
+                        Dim adjustment As Single
                         If Me.m_HueAdjustment Then
                             HSV.Hue += Me.m_HueAdjustment
                             If HSV.Hue < 0 Then HSV.Hue += 360
                             If HSV.Hue >= 360 Then HSV.Hue -= 360
                         End If
-                        neglH = Me.m_SaturationAdjustment
-                        If neglH > 0 Then ' additive relationship
+                        adjustment = Me.m_SaturationAdjustment
+                        If adjustment > 0 Then ' additive relationship
                             HSV.Saturation += (1 - HSV.Saturation) * Me.m_SaturationAdjustment
-                        ElseIf neglH < 0 Then
+                        ElseIf adjustment < 0 Then
                             HSV.Saturation *= 1 + Me.m_SaturationAdjustment
                         End If
-                        neglH = Me.m_LightnessAdjustment
-                        If neglH > 0 Then ' additive relationship
+                        adjustment = Me.m_LightnessAdjustment
+                        If adjustment > 0 Then ' additive relationship
                             HSV.Value += (1 - HSV.Value) * Me.m_LightnessAdjustment
-                        ElseIf neglH < 0 Then ' multiplicative relationship
+                        ElseIf adjustment < 0 Then ' multiplicative relationship
                             HSV.Value *= 1 + Me.m_LightnessAdjustment
                         End If
                         If Me.ContrastAdjustment <> 1.0! Then
