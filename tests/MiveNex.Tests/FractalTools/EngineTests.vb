@@ -52,13 +52,6 @@ Public Class EngineTests
   End Sub
 
   <Fact>
-  Public Sub GeneralizedMeanOfEqualValuesIsThatValue()
-    ' f(x) = x/(R+x) - x/(R-x), undone at the end, so equal values give themselves back.
-    Dim values() As ComplexNumber = {New ComplexNumber(1, 0), New ComplexNumber(1, 0)}
-    Assert.Equal(1.0, Blend.Apply(Blend.BlendType.GeneralizedMean4, 2, True, values, 2), 12)
-  End Sub
-
-  <Fact>
   Public Sub RealPowersBeyondTheIntegerRangeAreComputed()
     Dim z As ComplexNumber = ComplexNumber.Power(New ComplexNumber(0, 2), 9.0)
     Assert.Equal(0.0, z.R)

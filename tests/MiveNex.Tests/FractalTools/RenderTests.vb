@@ -173,18 +173,21 @@ Public Class RenderTests
   End Sub
 
   ''' <summary>
-  ''' The generalized mean x/(R+x)-x/(R-x) of equal trap values is that value.
+  ''' The generalized mean x/(R+x)-x/(R-x), undone at the end, gives equal values back, both for
+  ''' trap values and for blended values.
   ''' </summary>
   <Fact>
-  Public Sub GeneralizedMeanOfEqualTrapValuesIsThatValue()
-    Dim blend As New OrbitTrapValueBlend
-    blend.Blend = OrbitTrapValueBlend.BlendType.GeneralizedMean4
-    blend.BlendArgR = 1
+  Public Sub GeneralizedMeanOfEqualValuesIsThatValue()
+    Dim valueBlend As New OrbitTrapValueBlend
+    valueBlend.Blend = OrbitTrapValueBlend.BlendType.GeneralizedMean4
+    valueBlend.BlendArgR = 1
     Dim trapped(1) As SamplePoint
     trapped(0).TrapValue = 0.5F
     trapped(1).TrapValue = 0.5F
-    Dim i As Integer = blend.Apply(trapped, 2)
+    Dim i As Integer = valueBlend.Apply(trapped, 2)
     Assert.Equal(0.5, trapped(i).TrapValue, 5)
+    Dim values() As ComplexNumber = {New ComplexNumber(1, 0), New ComplexNumber(1, 0)}
+    Assert.Equal(1.0, Blend.Apply(Blend.BlendType.GeneralizedMean4, 2, True, values, 2), 12)
   End Sub
 
   ''' <summary>
