@@ -35,9 +35,10 @@ Public Class BrowserTests
   Friend Shared Sub Answer(ByVal action As Action, ByVal answer As Action(Of Form))
     Dim before As Form() = Application.OpenForms.Cast(Of Form)().ToArray()
     Dim err As Exception = Nothing, t As New Timer With {.Interval = 100}
+    ' Mono's "Printing" status windows of earlier print jobs can show up late: they are never the answer.
     AddHandler t.Tick, Sub()
-                         Dim f As Form = If(Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso Not before.Contains(x)), Form.ActiveForm)
-                         If f Is Nothing OrElse before.Contains(f) Then Return
+                         Dim f As Form = If(Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso Not before.Contains(x) AndAlso x.Text <> "Printing"), Form.ActiveForm)
+                         If f Is Nothing OrElse before.Contains(f) OrElse f.Text = "Printing" Then Return
                          t.Stop()
                          Try
                            answer(f)
