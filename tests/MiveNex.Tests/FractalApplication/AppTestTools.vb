@@ -45,6 +45,22 @@ Friend Module AppTestTools
     Assert.True(done(), DebugOutput.Text())
   End Sub
 
+  ''' <summary>
+  ''' Stops a file dialog's thumbnail thread and waits for its lock, before an answer changes the filter
+  ''' or closes the dialog: under Mono that thread holds the lock while it waits for the message loop,
+  ''' and both stop it from the loop, which deadlocks on a folder with images.
+  ''' </summary>
+  Friend Sub StopThumbnails(ByVal dialog As FileDialog)
+    Dim creator As Object = Fld(Fld(dialog, "mwfFileView"), "thumbCreator")
+    If creator Is Nothing Then Return
+    creator.GetType().GetField("stopped", Flags).SetValue(creator, True)
+    Dim lock As Object = Fld(creator, "lockobject")
+    Do Until Threading.Monitor.TryEnter(lock, 20)
+      Application.DoEvents()
+    Loop
+    Threading.Monitor.Exit(lock)
+  End Sub
+
   ''' <summary>Closes the running program's windows, as a user closing the last one, and ends it.</summary>
   Friend Sub CloseProgram()
     If Application.OpenForms.OfType(Of FractalGenerator)().Any() Then

@@ -57,6 +57,7 @@ Public Class BrowserTests
 
   ''' <summary>Types a full path into a save dialog and presses Save.</summary>
   Private Shared Sub SaveAs(ByVal f As Form, ByVal file As String)
+    StopThumbnails(Fld(f, "owner"))
     All(f).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("*")).Text = file
     All(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
   End Sub

@@ -139,6 +139,7 @@ Public Class ToolsTests
     GlobalState.ImageFilterIndex = Array.FindIndex(CommonTools.MyEncoders(), Function(e) e.FormatID = Imaging.ImageFormat.Png.Guid) + 1
     WhenShown("DialogForm", Sub(d, t)
                               Dim save As Object = d.GetType().GetField("owner", Flags).GetValue(d)
+                              StopThumbnails(save)
                               WhenShown("GenerateScaledImage", Sub(p, pt)
                                                                  CType(p.Controls.Find("cboScaleFactor", True).Single(), ComboBox).SelectedIndex = 1
                                                                  Click(p, "cmdOk")

@@ -82,8 +82,12 @@ Public Class ViewTests
   ''' </summary>
   Private Shared Sub WhenAsked(ByVal file As String, Optional ByVal filter As Integer = 0)
     WhenShown("DialogForm", Sub(f, t)
-                              Dim d As Object = Fld(f, "owner")
-                              If filter > 0 Then CType(Fld(d, "fileTypeComboBox"), ComboBox).SelectedIndex = filter - 1
+                              Dim d As FileDialog = Fld(f, "owner")
+                              StopThumbnails(d)
+                              If filter > 0 Then
+                                CType(Fld(d, "fileTypeComboBox"), ComboBox).SelectedIndex = filter - 1
+                                StopThumbnails(d)
+                              End If
                               CType(Fld(d, "fileNameComboBox"), ComboBox).Text = file
                               CType(Fld(d, "openSaveButton"), Button).PerformClick()
                             End Sub)
