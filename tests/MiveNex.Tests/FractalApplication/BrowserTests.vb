@@ -109,11 +109,15 @@ Public Class BrowserTests
     Assert.Fail("nothing printed into " & pdfs.FullName & " " & DebugOutput.Text())
   End Sub
 
+  ''' <summary>Opens My Macros in a macro editor, as the Open menu does.</summary>
+  Private Shared Function OpenMyMacros() As MacroEditor
+    [Call](Nothing, "OpenNewMacroEditor", ComplexExprMacros.MyMacros())
+    Return Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is ComplexExprMacros.MyMacros())
+  End Function
+
   <Fact>
   Public Sub MacroEditorCompilesExportsPrintsAndSavesOnClose()
-    Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
-    [Call](Nothing, "OpenNewMacroEditor", my)
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
+    Dim ed As MacroEditor = OpenMyMacros(), my As ComplexExprMacros = ed.Macros()
     Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
     txt.Text = "twice(x) = 2*x"
     [Call](ed, "HandleCommand_Compile")
@@ -142,9 +146,7 @@ Public Class BrowserTests
 
   <Fact>
   Public Sub MacroEditorFindReplacesAndSaves()
-    Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
-    [Call](Nothing, "OpenNewMacroEditor", my)
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
+    Dim ed As MacroEditor = OpenMyMacros(), my As ComplexExprMacros = ed.Macros()
     Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
     txt.Text = "a(x) = x" & vbLf & "b(x) = x*x"
     [Call](ed, "HandleCommand_Find")
@@ -172,9 +174,7 @@ Public Class BrowserTests
 
   <Fact>
   Public Sub MacroEditorEditCommandMarksCompiledMacrosUncompiled()
-    Dim my As ComplexExprMacros = ComplexExprMacros.MyMacros()
-    [Call](Nothing, "OpenNewMacroEditor", my)
-    Dim ed As MacroEditor = Application.OpenForms.OfType(Of MacroEditor)().Single(Function(x) x.Macros() Is my)
+    Dim ed As MacroEditor = OpenMyMacros(), my As ComplexExprMacros = ed.Macros()
     Dim txt As RichTextBoxEx = Fld(ed, "txtInstructions")
     txt.Text = "twice(x) = 2*x" & vbLf & "half(x) = x/2"
     [Call](ed, "HandleCommand_Compile")
