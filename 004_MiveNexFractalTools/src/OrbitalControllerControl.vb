@@ -213,11 +213,13 @@ Public Class OrbitalControllerControl
         obj.MinDepth = Me.txtMinDepth.Value
         obj.MaxDepth = Me.txtMaxDepth.Value
         Me.depthProcessor.UpdateData()
+        obj.DepthTransferProcessor.Copy(m_Controller.DepthTransferProcessor)
         obj.AdjustLightness = Me.chkAdjustLightness.Checked
         obj.ScaleLightness = Me.chkScaleLightness.Checked
         obj.MinLightness = Me.txtMinLightness.Value
         obj.MaxLightness = Me.txtMaxLightness.Value
         Me.lightnessProcessor.UpdateData()
+        obj.LightnessTransferProcessor.Copy(m_Controller.LightnessTransferProcessor)
         obj.DepthLightnessBlend = CType(Me.cboDepthLightnessBlend.SelectedIndex, OrbitalController.DepthLightnessBlendType)
 
 

@@ -189,6 +189,17 @@ Public Class EditorTests
   End Sub
 
   <Fact>
+  Public Sub OrbitalControllerControlMatchesItsControllerWithOwnTransferCurves()
+    Prepare()
+    Dim c As New OrbitalController
+    c.DepthTransferProcessor.TransferFunction = TransferFunction.TransferFunctionType.Linear
+    c.LightnessTransferProcessor.TransferFunction = TransferFunction.TransferFunctionType.Linear
+    Dim ctl As IObjectControl = New OrbitalController.ObjectAccessor(OrbitalControllerArray.BuiltInControllers()).CreateControl()
+    ctl.Reset(c, False)
+    Assert.True(ctl.ObjectMatch(c))
+  End Sub
+
+  <Fact>
   Public Sub ClassicControllerControlWritesItsOwnSettings()
     Prepare()
     Dim c As New ClassicController
