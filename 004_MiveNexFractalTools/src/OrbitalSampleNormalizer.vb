@@ -94,9 +94,9 @@ Namespace MiveNex.FractalTools
                     ApplyHistogramEqualization = target.ApplyHistogramEqualization AndAlso _
                     TransferFunction = target.TransferFunction AndAlso _
                     TransferPower = target.TransferPower Then
-                    Return False
+                    Return True
                 End If
-                Return True
+                Return False
             End Function
         End Structure
 
@@ -165,7 +165,7 @@ Namespace MiveNex.FractalTools
             Descriptor = source.Descriptor
         End Sub
         Public Function Equals(ByVal target As OrbitalSampleNormalizer) As Boolean
-            Return Not Descriptor.Equals(target.Descriptor)
+            Return Descriptor.Equals(target.Descriptor)
         End Function
         ''' <summary>
         ''' Copies DataType, Member and Descriptor only. The clone has no fractal or table until

@@ -175,6 +175,17 @@ Public Class ModelTests
   End Sub
 
   <Fact>
+  Public Sub OrbitalNormalizersCompareByTheirSettings()
+    Dim a As New OrbitalSampleNormalizer("Speed", OrbitalSampleNormalizer.OrbitalSampleMember.Speed)
+    Dim b As OrbitalSampleNormalizer = a.Clone()
+    Assert.True(a.Descriptor.Equals(b.Descriptor))
+    Assert.True(a.Equals(b))
+    b.Descriptor.MinCutoffActive = Not a.Descriptor.MinCutoffActive
+    Assert.False(a.Descriptor.Equals(b.Descriptor))
+    Assert.False(a.Equals(b))
+  End Sub
+
+  <Fact>
   Public Sub DefaultsAreLeftOutAndRestored()
     Prepare()
     Dim xml As String = SaveText(New Fractal)
