@@ -253,7 +253,7 @@ Public Class XMLTools
             Dim value As String = GetAttribute(name)
             If value Is Nothing Then Return defaultValue
             ' The numeric and Boolean overloads throw FormatException on present but unparsable
-            ' text. The numeric ones parse with the current culture, just as SaveAttribute formats
+            ' text. Single and Double parse with the invariant culture, just as SaveAttribute formats
             ' with it.
             Return Boolean.Parse(value)
         End Function
@@ -261,13 +261,13 @@ Public Class XMLTools
         Public Function LoadAttribute(ByVal name As String, ByVal defaultValue As Single) As Single
             Dim value As String = GetAttribute(name)
             If value Is Nothing Then Return defaultValue
-            Return Single.Parse(value)
+            Return Single.Parse(value, Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Function LoadAttribute(ByVal name As String, ByVal defaultValue As Double) As Double
             Dim value As String = GetAttribute(name)
             If value Is Nothing Then Return defaultValue
-            Return Double.Parse(value)
+            Return Double.Parse(value, Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Function LoadAttribute(ByVal name As String, ByVal defaultValue As Integer) As Integer
@@ -333,11 +333,11 @@ Public Class XMLTools
         End Sub
 
         Public Sub SaveAttribute(ByVal name As String, ByVal currentValue As Single, ByVal defaultValue As Single)
-            If currentValue <> defaultValue Then WriteAttributeString(name, currentValue.ToString())
+            If currentValue <> defaultValue Then WriteAttributeString(name, currentValue.ToString(Globalization.CultureInfo.InvariantCulture))
         End Sub
 
         Public Sub SaveAttribute(ByVal name As String, ByVal currentValue As Double, ByVal defaultValue As Double)
-            If currentValue <> defaultValue Then WriteAttributeString(name, currentValue.ToString())
+            If currentValue <> defaultValue Then WriteAttributeString(name, currentValue.ToString(Globalization.CultureInfo.InvariantCulture))
         End Sub
 
         Public Sub SaveAttribute(ByVal name As String, ByVal currentValue As Integer, ByVal defaultValue As Integer)

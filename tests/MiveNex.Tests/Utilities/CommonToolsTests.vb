@@ -103,6 +103,27 @@ Public Class XMLToolsTests
     IO.File.WriteAllText(file, "<Item>unclosed")
     Assert.Null(LoadValue(file))
   End Sub
+
+  <Fact>
+  Public Sub NumbersReadBackTheSameInAnotherCulture()
+    Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+    Dim sb As New Text.StringBuilder
+    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+    Try
+      Dim w As New XMLTools.XmlTextWriterEx(sb)
+      w.WriteStartElement("Item")
+      w.SaveAttribute("D", 1.5, 0.0)
+      w.SaveAttribute("S", 2.5F, 0.0F)
+      w.WriteEndElement()
+      w.Close()
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Try
+    Dim r As New XMLTools.XmlTextReaderEx(sb.ToString())
+    r.MoveToContent()
+    Assert.Equal(1.5, r.LoadAttribute("D", 0.0))
+    Assert.Equal(2.5F, r.LoadAttribute("S", 0.0F))
+  End Sub
 End Class
 
 Public Class GlobalStateTests
