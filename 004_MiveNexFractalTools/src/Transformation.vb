@@ -288,8 +288,8 @@ Partial Public Class Transformation
                 ZOperand.Data = z
                 'Evaluate the expression
                 TransformProcessingSection.ComplexExpr.Evaluate()
-                'Read symmetryCount
-                pointCount = CInt(SymmetryCountOperand.Data.R)
+                'Read symmetryCount, at most SymmetryCountMax
+                pointCount = Math.Min(CInt(SymmetryCountOperand.Data.R), SymmetryCountMax)
                 If pointCount <= 0 Then
                     pointCount = 0
                 Else
