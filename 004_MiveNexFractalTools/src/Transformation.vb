@@ -1408,7 +1408,7 @@ Partial Public Class Transformation
                                 z = arg
                                 Exit Sub
                             End If
-                            z = ComplexNumber.Divide(z, ComplexNumber.Log(z))
+                            z = ComplexNumber.Divide(z, ComplexNumber.Subtract(ComplexNumber.Log(arg0), ComplexNumber.Log(arg)))
                         Case ExpressionType.Power2Mean
                             arg = ComplexNumber.Power(arg, 2)
                             arg0 = ComplexNumber.Power(arg0, 2)
