@@ -74,15 +74,4 @@ Public Class EngineTests
     Assert.True(f.IsValid, DebugOutput.Text())
   End Sub
 
-  <Fact>
-  Public Sub SymmetryCountAboveTheArraySizeKeepsToTheArray()
-    Dim f As New Fractal
-    f.Type = Fractal.FractalType.Orbital
-    f.Resize(New PointI(40, 30))
-    f.MaxCount = 20
-    f.Orbital.SymmetryTransformation.Instructions.Reset("global:" & vbLf & "  SymmetryTransformationInfo symmetryArray[1]" & vbLf & "transform:" & vbLf & "  symmetryArray[0].z = z" & vbLf & "  symmetryCount = 2")
-    f.GenerateFractalImage(New Task, Nothing, False)
-    Assert.True(f.IsValid, DebugOutput.Text())
-  End Sub
-
 End Class

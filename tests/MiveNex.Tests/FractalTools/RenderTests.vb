@@ -151,6 +151,14 @@ Public Class RenderTests
     Assert.False(Marked(b, back, 23, 29, 23, 29))
   End Sub
 
+  <Fact>
+  Public Sub SymmetryCountAboveTheArraySizeKeepsToTheArray()
+    Dim f As Fractal = NewFractal(Fractal.FractalType.Orbital, 40, 30)
+    f.MaxCount = 20
+    f.Orbital.SymmetryTransformation.Instructions.Reset("global:" & vbLf & "  SymmetryTransformationInfo symmetryArray[1]" & vbLf & "transform:" & vbLf & "  symmetryArray[0].z = z" & vbLf & "  symmetryCount = 2")
+    Render(f)
+  End Sub
+
   <Theory>
   <InlineData(0)> <InlineData(1)> <InlineData(2)> <InlineData(3)> <InlineData(4)> <InlineData(5)> <InlineData(6)>
   <InlineData(7)> <InlineData(8)> <InlineData(9)> <InlineData(10)> <InlineData(11)> <InlineData(12)> <InlineData(13)>
